@@ -1,0 +1,36 @@
+Imports SoldaZa.Data
+Imports BrateNoCommon.Core.Attributes
+Imports BrateNoCommon.Entities
+Imports BrateNoCommon.Enums
+
+Namespace DAL
+Public Class EventLogReceiptDetailsDal
+
+    Private ReadOnly _connectionString As String
+
+    <ExcludeFromCodeCoverage(ExcludeFromCodeCoverageReasons.Other)>
+    Public Sub New()
+        _connectionString = My.Settings.PrimaryConnectionString
+    End Sub
+
+    <ExcludeFromCodeCoverage(ExcludeFromCodeCoverageReasons.Other)>
+    Public Sub New(connectionString As String)
+        _connectionString = connectionString
+    End Sub
+
+
+    <ExcludeFromCodeCoverage(ExcludeFromCodeCoverageReasons.Database)>
+    Public Sub InsertLog(ByRef eventLog As EventLogReceiptDetailsEntity)
+
+        ' Each call opens its own context, so the entity is tracked only here. A failed
+        ' SaveChanges throws to the caller.
+        Using context As BrateNoDataContext = New BrateNoDataContext(_connectionString)
+            context.EventLogReceiptDetailsEntities.Add(eventLog)
+            context.SaveChanges()
+        End Using
+
+    End Sub
+
+
+End Class
+End Namespace

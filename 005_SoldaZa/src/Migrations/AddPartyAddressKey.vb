@@ -1,0 +1,5 @@
+Namespace Migrations
+Partial Public Class AddPartyAddressKey
+
+End Class
+End Namespace

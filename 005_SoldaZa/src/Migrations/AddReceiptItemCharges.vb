@@ -1,0 +1,5 @@
+Namespace Migrations
+Partial Public Class AddReceiptItemCharges
+
+End Class
+End Namespace

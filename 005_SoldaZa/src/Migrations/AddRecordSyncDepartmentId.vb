@@ -1,0 +1,5 @@
+Namespace Migrations
+Partial Public Class AddRecordSyncDepartmentId
+
+End Class
+End Namespace

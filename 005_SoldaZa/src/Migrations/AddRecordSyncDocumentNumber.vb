@@ -1,0 +1,5 @@
+Namespace Migrations
+Partial Public Class AddRecordSyncDocumentNumber
+
+End Class
+End Namespace

@@ -1,0 +1,53 @@
+Imports System.CodeDom.Compiler
+Imports System.Data.Entity.Migrations
+Imports System.Data.Entity.Migrations.Infrastructure
+Imports System.Resources
+
+Namespace Migrations
+    
+    <GeneratedCode("EntityFramework.Migrations", "6.2.0-61023")>
+    Public NotInheritable Class AddRecordSyncInstrumentId
+        Inherits DbMigration
+        Implements IMigrationMetadata
+        Implements IDBUpdate
+    
+        Private ReadOnly Resources As ResourceManager = New ResourceManager(GetType(AddRecordSyncInstrumentId))
+        
+        Private Const RELEASE_VERSION As String = "2019.3.0.0"
+        
+        Private ReadOnly Property Id() As String Implements IMigrationMetadata.Id
+            Get
+                Return "201904182247001_2019_3_2_1"
+            End Get
+        End Property
+        
+        Private ReadOnly Property Source() As String Implements IMigrationMetadata.Source
+            Get
+                Return Nothing
+            End Get
+        End Property
+        
+        Private ReadOnly Property Target() As String Implements IMigrationMetadata.Target
+            Get
+                Return Resources.GetString("Target")
+            End Get
+        End Property
+
+        Public ReadOnly Property UpdateDescriptions As List(Of DocuProCommon.POCO.DBUpdate) Implements IDBUpdate.UpdateDescriptions
+            Get
+                Dim descriptions As New List(Of DocuProCommon.POCO.DBUpdate)
+                descriptions.Add(New DocuProCommon.POCO.DBUpdate("Adding InstrumentID to RecordSyncQueue Table", RELEASE_VERSION))
+                Return descriptions
+
+            End Get
+        End Property
+        
+        Public Overrides Sub Up()
+            AddColumn("dbo.RecordSyncQueue", "InstrumentId", Function(c) c.Int(nullable := False, defaultValue := 0))
+        End Sub
+        
+        Public Overrides Sub Down()
+            DropColumn("dbo.RecordSyncQueue", "InstrumentId")
+        End Sub
+    End Class
+End Namespace

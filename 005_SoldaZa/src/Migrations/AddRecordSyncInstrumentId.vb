@@ -1,0 +1,5 @@
+Namespace Migrations
+Partial Public Class AddRecordSyncInstrumentId
+
+End Class
+End Namespace

@@ -1,0 +1,31 @@
+Imports System.CodeDom.Compiler
+Imports System.Data.Entity.Migrations
+Imports System.Data.Entity.Migrations.Infrastructure
+Imports System.Resources
+
+Namespace Migrations
+    <GeneratedCode("EntityFramework.Migrations", "6.2.0-61023")>
+    Partial Public NotInheritable Class DatabaseSyncNoOpMigration
+        Implements IMigrationMetadata
+
+        Private ReadOnly Resources As ResourceManager = New ResourceManager(GetType(DatabaseSyncNoOpMigration))
+
+        Private ReadOnly Property IMigrationMetadata_Id() As String Implements IMigrationMetadata.Id
+            Get
+                Return "201911121754375_2020_1_4_2"
+            End Get
+        End Property
+
+        Private ReadOnly Property IMigrationMetadata_Source() As String Implements IMigrationMetadata.Source
+            Get
+                Return Nothing
+            End Get
+        End Property
+
+        Private ReadOnly Property IMigrationMetadata_Target() As String Implements IMigrationMetadata.Target
+            Get
+                Return Resources.GetString("Target")
+            End Get
+        End Property
+    End Class
+End Namespace

@@ -1,0 +1,5 @@
+Namespace Migrations
+Partial Public Class ExportProfileSecurityUpdate
+
+End Class
+End Namespace

@@ -1,0 +1,5 @@
+Namespace Migrations
+Partial Public Class ReplaceRecordSyncItemWithDocumentAndImage
+
+End Class
+End Namespace

@@ -1,0 +1,5 @@
+Namespace Migrations
+Partial Public Class SyncForeignKeysWithModel
+
+End Class
+End Namespace

@@ -1,0 +1,69 @@
+''' <summary>Connector that consumes the alternate eRecording web service.</summary>
+Public Class AlternateServiceWebBasedConnector
+  Inherits AConnector
+
+  ''' <summary>Service client we are connecting to.</summary>
+  Private _erecordingService As WebService.ERecordingAlternateClient
+
+  ''' <summary>Creates an instance of type AlternateServiceWebBasedConnector.</summary>
+  ''' <param name="configurationName">Name (as it appears in the configuration file) of the endpoint.</param>
+  ''' <param name="endpointAddress">Location of the service.</param>
+  Public Sub New(ByVal configurationName As String, ByVal endpointAddress As String)
+    _configurationName = configurationName
+    _endpointAddress = endpointAddress
+  End Sub
+
+  ''' <summary>Creates and opens a connection with the service.</summary>
+  Public Overrides Sub Connect()
+    If Not String.IsNullOrWhiteSpace(_endpointAddress) Then
+      _erecordingService = New WebService.ERecordingAlternateClient(_configurationName, _endpointAddress)
+    Else
+      _erecordingService = New WebService.ERecordingAlternateClient(_configurationName)
+    End If
+    _erecordingService.ClientCredentials.UserName.UserName = Authentication.UserAuthenticationValidator.UserName
+    _erecordingService.ClientCredentials.UserName.Password = Authentication.UserAuthenticationValidator.Password
+    _erecordingService.Open()
+  End Sub
+
+  ''' <summary>Closes the connection with the service.</summary>
+  Public Overrides Sub Disconnect()
+    If _erecordingService IsNot Nothing Then
+      _erecordingService.Close()
+      With _erecordingService.InnerChannel
+        .Close()
+        .Dispose()
+      End With
+    End If
+  End Sub
+
+  Public Overrides Function GetDocumentTypes() As String
+    Return _erecordingService.GetDocumentTypes(Authentication.UserAuthenticationValidator.UserName,
+                                               Authentication.UserAuthenticationValidator.Password)
+  End Function
+
+  Public Overrides Function GetDocumentTypesWithFees() As String
+    Return _erecordingService.GetDocumentTypesWithFees(Authentication.UserAuthenticationValidator.UserName,
+                                                       Authentication.UserAuthenticationValidator.Password)
+  End Function
+
+  Public Overrides Function TransferPackage(ByVal pria_Package As String) As String
+    Return _erecordingService.SubmitPackage(pria_Package, Authentication.UserAuthenticationValidator.UserName,
+                                            Authentication.UserAuthenticationValidator.Password)
+  End Function
+
+  Public Overrides Function GetStatus(ByVal packageId As String) As String
+    Return _erecordingService.GetStatus(packageId, Authentication.UserAuthenticationValidator.UserName,
+                                        Authentication.UserAuthenticationValidator.Password)
+  End Function
+
+  Public Overrides Function RetrieveRecordedPackage(ByVal packageId As String) As String
+    Return _erecordingService.RetrieveRecordedPackage(packageId, Authentication.UserAuthenticationValidator.UserName,
+                                                      Authentication.UserAuthenticationValidator.Password)
+  End Function
+
+  Public Overrides Function RetrieveRejectedPackage(ByVal packageId As String) As String
+    Return _erecordingService.RetrieveRejectedPackage(packageId, Authentication.UserAuthenticationValidator.UserName,
+                                                      Authentication.UserAuthenticationValidator.Password)
+  End Function
+
+End Class

@@ -1,0 +1,44 @@
+Imports System.IdentityModel.Selectors
+Public Class UserAuthenticationValidator
+    Inherits UserNamePasswordValidator
+
+    Private Shared _userName As String = String.Empty
+    Private Shared _password As String = String.Empty
+
+
+    Public Shared ReadOnly Property UserName() As String
+        Get
+            Return _userName
+        End Get
+    End Property
+
+
+    Public Shared ReadOnly Property Password() As String
+        Get
+            Return _password
+        End Get
+    End Property
+
+#Region "Overrides"
+    Public Overrides Sub Validate(ByVal userName As String, ByVal password As String)
+        If (Not String.IsNullOrEmpty(userName) _
+                    AndAlso Not String.IsNullOrEmpty(password)) Then
+            UserAuthenticationValidator._userName = userName
+            UserAuthenticationValidator._password = password
+        Else
+            Throw New Security.SecurityException("Access Denied. Username and Password must have values.")
+        End If
+    End Sub
+#End Region
+
+
+    Public Shared Function UserAuthenticated(ByVal username As String, ByVal password As String) As Boolean
+
+        If (username = "J" AndAlso password = "M") Then
+            Return True
+        Else
+            Throw New Security.SecurityException("Access denied.")
+        End If
+
+    End Function
+End Class

@@ -1,0 +1,134 @@
+Imports System.Text.RegularExpressions
+Imports DocuProCommon
+Imports DocuProCommon.POCO.DataIntegrationWizard
+Imports DocuProDL
+Imports MoreLinq
+
+Partial Public Class DataIntegrationProcessor
+
+#Region "Write Results"
+#Region "Images Only - Create New Documents"
+    <Core.Attributes.ExcludeFromCodeCoverage(Enums.ExcludeFromCodeCoverageReasons.FileIO)>
+    Private Sub _WriteImagesOnlyAddNewDocumentsResults(validationOnly As Boolean, baseTitle As String, secondaryTitle As String,
+                                                       connectionText As String)
+        _WriteImagesOnlyAddNewDocumentsSummaryFile(validationOnly, baseTitle, secondaryTitle, connectionText)
+
+        If _imagesOnlyCreateNewResults.DocumentsCreated.Any() Then _
+            _WriteImagesOnlyAddNewDocumentsDocsAddedDetailFile(
+                validationOnly, baseTitle, secondaryTitle, connectionText)
+
+        ' Non-sequential documents that were still created do not trigger this file. They appear
+        ' only in the summary and the non-sequential pages file.
+        If _imagesOnlyCreateNewResults.ExistingDocuments.Any() OrElse
+           _imagesOnlyCreateNewResults.ImagesWithInvalidFileNameFormats.Any() OrElse
+           _imagesOnlyCreateNewResults.NonSequentialPages.Any(Function(item As NonSequentialPagesListing) Not item.DocumentCreated) _
+            Then _WriteImagesOnlyAddNewDocumentsDocsNotAddedDetailFile(
+                                                                    validationOnly, baseTitle, secondaryTitle, connectionText)
+
+        If _imagesOnlyCreateNewResults.NonSequentialPages.Any() Then _
+                    _WriteImagesOnlyAddNewDocumentsNonSequentialPagesFile(validationOnly, baseTitle, secondaryTitle, connectionText)
+        ' Explorer opens whichever detail files were written. Only the summary is attempted every
+        ' time.
+        Process.Start("explorer.exe", _wizardData.SharedSettings.OutputFileFolder)
+
+    End Sub
+
+    <Core.Attributes.ExcludeFromCodeCoverage(Enums.ExcludeFromCodeCoverageReasons.FileIO)>
+    Private Sub _WriteImagesOnlyAddNewDocumentsSummaryFile(validationOnly As Boolean, baseTitle As String, secondaryTitle As String,
+                                                           connectionText As String)
+        ' With no results or settings, no summary is written.
+        If _imagesOnlyCreateNewResults Is Nothing OrElse _wizardData Is Nothing Then _
+                    Exit Sub
+
+        ' The validate_ prefix keeps validation reports apart from real-run reports. All files
+        ' from one run share the StartTime stamp.
+        Dim shortFileName As String = $"images_create_{If(validationOnly, "validate_", String.Empty)}summary_{StartTime.ToString("yyyyMMddhhmmss")}.txt"
+        Dim fileName As String = IO.Path.Combine(_wizardData.SharedSettings.OutputFileFolder, shortFileName)
+
+        Dim sb As New Text.StringBuilder
+
+        Dim TitleText As String
+        TitleText = GetFormattedReviewText(baseTitle, secondaryTitle, connectionText,
+                                            True)
+        ' The lazy pattern strips each markup tag separately, so the plain-text report keeps the
+        ' text between tags. Any literal text in angle brackets in a title is removed too.
+        TitleText = Regex.Replace(TitleText, "<.*?>", String.Empty)
+
+        Dim images As New List(Of String)
+        images.AddRange(_imagesOnlyCreateNewResults.ExistingDocuments)
+        images.AddRange(_imagesOnlyCreateNewResults.NonSequentialPages.DistinctBy(Function(item) item.DocumentNumber).
+                                                        Select(Function(item) item.DocumentNumber).ToList())
+        images.AddRange(_imagesOnlyCreateNewResults.ImagesWithInvalidFileNameFormats)
+
+        sb.AppendLine(TitleText)
+        ' N0 adds culture-specific group separators with no decimals, so 1234 shows as 1,234 in
+        ' en-US.
+        sb.AppendLine($"Number of .tif files found in source directory: {_imagesOnlyCreateNewResults.TifFilesOnDiskCount.ToString("N0")}")
+        sb.AppendLine($"Number of documents found in source files: {_imagesOnlyCreateNewResults.DocumentsInSource.Count.ToString("N0")}")
+        sb.AppendLine(
+            $"Number of documents {If(validationOnly, "that would be created", "created")}: {_imagesOnlyCreateNewResults.DocumentsCreated.Count.ToString("N0")}")
+        sb.AppendLine(
+            $"Number of images {If(validationOnly, "that would not generate documents (or be added to documents)", "that did not generate documents and were not added to documents")}: {images.Distinct().Count.ToString("N0")}")
+
+        sb.AppendLine($"  Number of documents that already exist: {_imagesOnlyCreateNewResults.ExistingDocuments.Distinct().Count.ToString("N0")}")
+        sb.AppendLine(
+            $"  Number of documents created where pages were not added due to missing previous pages: {_imagesOnlyCreateNewResults.NonSequentialPages.Where(Function(item) item.DocumentCreated).Count.ToString("N0")}")
+        sb.AppendLine(
+            $"  Number of documents not created due to missing page 1: {_imagesOnlyCreateNewResults.NonSequentialPages.Where(Function(item) Not item.DocumentCreated).Count.ToString("N0")}")
+        sb.AppendLine(
+            $"  Number of .tif files with invalid file formats: {_imagesOnlyCreateNewResults.ImagesWithInvalidFileNameFormats.Count.ToString("N0")}")
+
+        ' WriteAllText replaces any existing file with the same name.
+        System.IO.File.WriteAllText(fileName, sb.ToString)
+    End Sub
+#End Region
+
+#Region "Images Only - Add to Existing Documents"
+    <Core.Attributes.ExcludeFromCodeCoverage(Enums.ExcludeFromCodeCoverageReasons.FileIO)>
+    Private Sub _WriteImagesOnlyAttachToExistingDocumentsImagesAddedDetailFile(validationOnly As Boolean, baseTitle As String,
+                                                                               secondaryTitle As String, connectionText As String)
+        ' Nothing is written unless both the results and the settings are present.
+        If _imagesOnlyAttachToExistingResults IsNot Nothing AndAlso _wizardData IsNot Nothing Then
+
+            Dim shortFileName As String =
+                    $"images_attach_{If(validationOnly, "validate_", String.Empty)}images_added_{StartTime.ToString("yyyyMMddhhmmss")}.txt"
+            Dim fileName As String = IO.Path.Combine(_wizardData.SharedSettings.OutputFileFolder, shortFileName)
+
+            Dim sb As New Text.StringBuilder
+
+            Dim TitleText As String
+            TitleText = GetFormattedReviewText(baseTitle, secondaryTitle, connectionText, True)
+            TitleText = Regex.Replace(TitleText, "<.*?>", String.Empty)
+            sb.AppendLine(TitleText)
+
+            ' Documents with no page flagged AddToDocumentPro are left out of both counts and the
+            ' listing.
+            Dim documents As List(Of DocumentWithPagesListing) =
+                    _imagesOnlyAttachToExistingResults.DocumentsFromImages.Where(
+                        Function(item) item.Pages.Any(Function(image) image.AddToDocumentPro)).ToList()
+
+            Dim pagesList = documents.
+                Select(Function(doc) New With {.DocumentNumber = doc.DocumentNumber, .PagesAdded = doc.Pages.Where(Function(page) page.AddToDocumentPro).ToList()}).
+                ToList()
+
+            sb.AppendLine(
+                $"Number of documents found that images {If(validationOnly, "will be added to", "were added to")}: {documents.Count.ToString("N0")}")
+            sb.AppendLine(
+                $"Number of images {If(validationOnly, "that would be added", "added")}: {pagesList.Sum(Function(item) item.PagesAdded.Count).ToString("N0")}")
+            sb.AppendLine()
+
+            For Each page In pagesList
+                ' Pages are sorted within each document, while documents keep their source order.
+                For Each image In page.PagesAdded.OrderBy(Function(item) item.PageNumber).ToList()
+                    sb.AppendLine($"{page.DocumentNumber} - Page {image.PageNumber}")
+                Next
+            Next
+
+            System.IO.File.WriteAllText(fileName, sb.ToString)
+        End If
+    End Sub
+
+#End Region
+#End Region
+
+End Class
