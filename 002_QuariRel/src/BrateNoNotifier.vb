@@ -7,7 +7,7 @@ Public Class BrateNoNotifier
 
     Public Event PackageStatusNotification As PackageNotificationEvent
 
-    Public Overridable Sub OnDocumentDeletion(ByVal e As BrateNoEventArgs(Of Document))
+    Public Overridable Sub OnDocumentDeletion(ByVal e As DocuProEventArgs(Of Document))
         RaiseEvent DocumentDeleted(Me, e)
     End Sub
 
@@ -15,7 +15,7 @@ Public Class BrateNoNotifier
     ''' Called from NotificationConnectionManager.receiveERecording for each e-recording
     ''' notification.
     ''' </summary>
-    Public Overridable Sub OnPackageStatusNotification(ByVal e As BrateNoEventArgs(Of BrateNoNotificationModule.INotification))
+    Public Overridable Sub OnPackageStatusNotification(ByVal e As DocuProEventArgs(Of DocuProNotificationModule.INotification))
         RaiseEvent PackageStatusNotification(Me, e)
     End Sub
 

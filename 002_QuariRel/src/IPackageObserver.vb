@@ -1,4 +1,4 @@
-Imports BrateNoNotificationModule
+Imports DocuProNotificationModule
 
 Public Interface IPackageObserver
 
@@ -7,5 +7,5 @@ Public Interface IPackageObserver
     ''' <summary>
     ''' Takes the same event args that OnPackageStatusNotification raises.
     ''' </summary>
-    Sub PackageReceived(ByVal sender As Object, ByVal e As BrateNoEventArgs(Of INotification))
+    Sub PackageReceived(ByVal sender As Object, ByVal e As DocuProEventArgs(Of INotification))
 End Interface

@@ -7,7 +7,7 @@ Public Class LogMessageObserver
     ''' </summary>
     ''' <param name="logMessageObserver">The observer that raised the event</param>
     ''' <param name="eventArgs">The additional event args</param>
-    Public Shared Event NewLogEntry(ByVal logMessageObserver As LogMessageObserver, ByVal eventArgs As BrateNoEventArgs(Of NotificationLogEntry))
+    Public Shared Event NewLogEntry(ByVal logMessageObserver As LogMessageObserver, ByVal eventArgs As DocuProEventArgs(Of NotificationLogEntry))
 
     ''' <summary>
     ''' Sends a new message to the log manager
@@ -15,6 +15,6 @@ Public Class LogMessageObserver
     ''' <param name="logentry">The message entry to add to the log</param>
     Public Shared Sub AddNewMessage(ByVal logentry As NotificationLogEntry)
         'Blindly raise the notification event
-        RaiseEvent NewLogEntry(New LogMessageObserver, New BrateNoEventArgs(Of NotificationLogEntry)(logentry))
+        RaiseEvent NewLogEntry(New LogMessageObserver, New DocuProEventArgs(Of NotificationLogEntry)(logentry))
     End Sub
 End Class

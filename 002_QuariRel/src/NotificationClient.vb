@@ -1,4 +1,4 @@
-Imports BrateNoNotificationModule
+Imports DocuProNotificationModule
 
 ''' <summary>
 ''' Duplex-callback client that registers a name with a communicator service and raises instance
@@ -86,7 +86,7 @@ Public Class NotificationClient
     ''' <summary>
     ''' Inbound notification from the server
     ''' </summary>
-    Public Sub NotificationReceived(ByVal notification As String) Implements BrateNoNotificationModule.IClientCallback.NotificationReceived
+    Public Sub NotificationReceived(ByVal notification As String) Implements DocuProNotificationModule.IClientCallback.NotificationReceived
         Try
             Dim _notificationFactory = New BroadcastFactory
             Dim _notificationData = _notificationFactory.ConvertToNotification(notification)

@@ -1,6 +1,6 @@
 #Region "Namespaces"
 
-Imports BrateNoNotificationModule
+Imports DocuProNotificationModule
 Imports Utilities.Networking
 Imports Utilities.Contracts
 Imports System.ServiceModel
@@ -179,7 +179,7 @@ Public Class NotificationConnectionManager
     ''' event.
     ''' </summary>
     Private Sub receiveERecording(ByVal sender As Object, ByVal e As NotificationEventArgs)
-        modMain.BrateNoNotifier.OnPackageStatusNotification(New BrateNoEventArgs(Of INotification)(e.Notification))
+        modMain.BrateNoNotifier.OnPackageStatusNotification(New DocuProEventArgs(Of INotification)(e.Notification))
     End Sub
 #End Region
 

@@ -1,4 +1,4 @@
-Imports BrateNoNotificationModule
+Imports DocuProNotificationModule
 
 ''' <summary>
 ''' Carries the parsed notification to BroadcastReceived and ERecordingBroadcast handlers.

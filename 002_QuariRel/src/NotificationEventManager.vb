@@ -1,4 +1,4 @@
-Imports BrateNoNotificationModule
+Imports DocuProNotificationModule
 
 ''' <summary>
 ''' Shared entry point for notifications arriving at the hosted NotifierService; both events are

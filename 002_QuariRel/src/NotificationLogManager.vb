@@ -1,4 +1,4 @@
-Imports BrateNoNotificationModule
+Imports DocuProNotificationModule
 
 ''' <summary>
 ''' A class for inserting dynamic messages into the message space

@@ -3,9 +3,9 @@
 ''' lives in NotificationEventManager.
 ''' </summary>
 Public Class NotifierService
-    Implements BrateNoNotificationModule.INotifierService
+    Implements DocuProNotificationModule.INotifierService
 
-    Public Sub Notify(ByVal notification As String) Implements BrateNoNotificationModule.INotifierService.Notify
+    Public Sub Notify(ByVal notification As String) Implements DocuProNotificationModule.INotifierService.Notify
         'Handles all of the notifications that are received from the server
         NotificationEventManager.NotificationReceived(notification)
     End Sub

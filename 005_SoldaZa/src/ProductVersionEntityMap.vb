@@ -1,7 +1,7 @@
 Imports System.ComponentModel.DataAnnotations.Schema
-Imports BrateNoCommon.Core.Attributes
-Imports BrateNoCommon.Entities
-Imports BrateNoCommon.Enums
+Imports DocuProCommon.Core.Attributes
+Imports DocuProCommon.Entities
+Imports DocuProCommon.Enums
 Imports System.Data.Entity.ModelConfiguration
 
 Public Class ProductVersionEntityMap

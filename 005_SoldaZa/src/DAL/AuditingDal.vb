@@ -1,7 +1,7 @@
-Imports BrateNoCommon.Entities.BratenoAuditing
-Imports BrateNoCommon.Criteria
-Imports BrateNoCommon.Core.Attributes
-Imports BrateNoCommon.Enums
+Imports DocuProCommon.Entities.DocuproAuditing
+Imports DocuProCommon.Criteria
+Imports DocuProCommon.Core.Attributes
+Imports DocuProCommon.Enums
 Imports SoldaZa.Data
 Imports MoreLinq
 
@@ -25,7 +25,7 @@ Namespace DAL
 
     <ExcludeFromCodeCoverage(ExcludeFromCodeCoverageReasons.DatabaseTransactions)>
     Public Sub DeleteAuditRecords(stopDate As Date, databaseName As String)
-      Using context As New BratenoAuditingDataContext(_connectionString)
+      Using context As New DocuproAuditingDataContext(_connectionString)
         Using dbContextTransaction = context.Database.BeginTransaction
           Try
             Try
@@ -46,14 +46,14 @@ Namespace DAL
 
 
     <ExcludeFromCodeCoverage(ExcludeFromCodeCoverageReasons.DatabaseQueries)>
-    Public Function GetAuditingResponse(stopDate As Date, databaseName As String) As BrateNoCommon.POCO.AuditingResponse
-      Using context As New BratenoAuditingDataContext(_connectionString)
+    Public Function GetAuditingResponse(stopDate As Date, databaseName As String) As DocuProCommon.POCO.AuditingResponse
+      Using context As New DocuproAuditingDataContext(_connectionString)
         ' This uses the same filter as DeleteAuditRecords, so it returns the records a purge with
         ' the same arguments would remove.
         Dim auditingResult = (From auditRecordEntity In context.AuditRecordEntities
                               Where auditRecordEntity.UpdateDate < stopDate And auditRecordEntity.DatabaseName = databaseName
                               Select auditRecordEntity).ToList
-        Dim result As New BrateNoCommon.POCO.AuditingResponse With {.AuditRecords = auditingResult}
+        Dim result As New DocuProCommon.POCO.AuditingResponse With {.AuditRecords = auditingResult}
         Return result
       End Using
     End Function
@@ -63,9 +63,9 @@ Namespace DAL
     ''' Call to determine the actual start and end dates of audit data in a given
     ''' database based upon the recent purging of old audits.
     ''' </summary>
-    Public Function GetAuditRecordRangeFromDatabase() As BrateNoCommon.POCO.AuditResultsRange
-      Dim result As New BrateNoCommon.POCO.AuditResultsRange
-      Using context As New BratenoAuditingDataContext(_connectionString)
+    Public Function GetAuditRecordRangeFromDatabase() As DocuProCommon.POCO.AuditResultsRange
+      Dim result As New DocuProCommon.POCO.AuditResultsRange
+      Using context As New DocuproAuditingDataContext(_connectionString)
         ' Min and Max run only when at least one record exists; on an empty table the range keeps
         ' the default values of AuditResultsRange.
         If context.AuditRecordEntities.Any Then
@@ -84,7 +84,7 @@ Namespace DAL
       Dim insertType As Integer = 1
       Dim updateType As Integer = 2
       Dim deleteType As Integer = 3
-      Using context As New BratenoAuditingDataContext(_connectionString)
+      Using context As New DocuproAuditingDataContext(_connectionString)
         ' Both ends of the range are inclusive, so an EndDate at midnight leaves out records from
         ' later that day.
         Dim iquery = (From ae In context.AuditRecordEntities
@@ -130,50 +130,50 @@ Namespace DAL
     End Function
 
     <ExcludeFromCodeCoverage(ExcludeFromCodeCoverageReasons.DatabaseCalls)>
-    Public Function GetDatabasesForDropdown() As List(Of BrateNoCommon.POCO.Lookups.StringValueComboBoxItem)
-      Using context = New BratenoAuditingDataContext(_connectionString)
+    Public Function GetDatabasesForDropdown() As List(Of DocuProCommon.POCO.Lookups.StringValueComboBoxItem)
+      Using context = New DocuproAuditingDataContext(_connectionString)
         Dim iquery = (From ae In context.AuditRecordEntities Select ae)
         ' DistinctBy comes from MoreLINQ and works on IEnumerable, so the rows are loaded and then
         ' deduplicated and sorted in memory, keeping the first record for each name.
         Dim items = (From result In iquery.DistinctBy(Function(result) result.DatabaseName) Order By result.DatabaseName
-                     Select New BrateNoCommon.POCO.Lookups.StringValueComboBoxItem With {.DisplayText = result.DatabaseName, .Value = result.DatabaseName}).ToList
+                     Select New DocuProCommon.POCO.Lookups.StringValueComboBoxItem With {.DisplayText = result.DatabaseName, .Value = result.DatabaseName}).ToList
         Return items
       End Using
     End Function
 
     <ExcludeFromCodeCoverage(ExcludeFromCodeCoverageReasons.DatabaseCalls)>
-    Public Function GetFieldsForDropdown(databaseName As String) As List(Of BrateNoCommon.POCO.Lookups.StringValueComboBoxItem)
-      Using context = New BratenoAuditingDataContext(_connectionString)
+    Public Function GetFieldsForDropdown(databaseName As String) As List(Of DocuProCommon.POCO.Lookups.StringValueComboBoxItem)
+      Using context = New DocuproAuditingDataContext(_connectionString)
         ' The database filter is part of the query, so only that database's rows reach DistinctBy.
         Dim iquery = (From ae In context.AuditRecordEntities
                       Where ae.DatabaseName = databaseName
                       Select ae)
         Dim items = (From result In iquery.DistinctBy(Function(result) result.FieldName) Order By result.FieldName
-                     Select New BrateNoCommon.POCO.Lookups.StringValueComboBoxItem With {.DisplayText = result.FieldName, .Value = result.FieldName}).ToList
+                     Select New DocuProCommon.POCO.Lookups.StringValueComboBoxItem With {.DisplayText = result.FieldName, .Value = result.FieldName}).ToList
         Return items
       End Using
     End Function
 
     <ExcludeFromCodeCoverage(ExcludeFromCodeCoverageReasons.DatabaseCalls)>
-    Public Function GetTablesForDropdown(databaseName As String) As List(Of BrateNoCommon.POCO.Lookups.StringValueComboBoxItem)
-      Using context = New BratenoAuditingDataContext(_connectionString)
+    Public Function GetTablesForDropdown(databaseName As String) As List(Of DocuProCommon.POCO.Lookups.StringValueComboBoxItem)
+      Using context = New DocuproAuditingDataContext(_connectionString)
         Dim iquery = (From ae In context.AuditRecordEntities
                       Where ae.DatabaseName = databaseName
                       Select ae)
         Dim items = (From result In iquery.DistinctBy(Function(result) result.TableName) Order By result.TableName
-                     Select New BrateNoCommon.POCO.Lookups.StringValueComboBoxItem With {.DisplayText = result.TableName, .Value = result.TableName}).ToList
+                     Select New DocuProCommon.POCO.Lookups.StringValueComboBoxItem With {.DisplayText = result.TableName, .Value = result.TableName}).ToList
         Return items
       End Using
     End Function
 
     <ExcludeFromCodeCoverage(ExcludeFromCodeCoverageReasons.DatabaseCalls)>
-    Public Function GetUsersForDropdown(databaseName As String) As List(Of BrateNoCommon.POCO.Lookups.StringValueComboBoxItem)
-      Using context = New BratenoAuditingDataContext(_connectionString)
+    Public Function GetUsersForDropdown(databaseName As String) As List(Of DocuProCommon.POCO.Lookups.StringValueComboBoxItem)
+      Using context = New DocuproAuditingDataContext(_connectionString)
         Dim iquery = (From ae In context.AuditRecordEntities
                     Where ae.DatabaseName = databaseName
                     Select ae)
         Dim items = (From result In iquery.DistinctBy(Function(result) result.UserName) Order By result.UserName
-                   Select New BrateNoCommon.POCO.Lookups.StringValueComboBoxItem With {.DisplayText = result.UserName, .Value = result.UserName}).ToList
+                   Select New DocuProCommon.POCO.Lookups.StringValueComboBoxItem With {.DisplayText = result.UserName, .Value = result.UserName}).ToList
         Return items
       End Using
     End Function

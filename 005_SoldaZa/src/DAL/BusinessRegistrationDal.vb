@@ -1,7 +1,7 @@
 Imports System.Diagnostics.CodeAnalysis
 Imports SoldaZa.Data
-Imports BrateNoCommon.Enums
-Imports BrateNoCommon.Entities
+Imports DocuProCommon.Enums
+Imports DocuProCommon.Entities
 Namespace DAL
 
     Public Class BusinessRegistrationDal
@@ -25,7 +25,7 @@ Namespace DAL
         ''' </summary>
         Public Function GetBusinessRegistrationIdByDocumentId(ByVal documentId As Integer) As Integer
             ' Each call opens and disposes its own context, so nothing is cached between calls.
-            Using context = New BrateNoDataContext(_connectionString)
+            Using context = New DocuProDataContext(_connectionString)
                 ' Returns 0 when no registration has this DocumentID. SingleOrDefault throws
                 ' InvalidOperationException if more than one does, so a document must map to at
                 ' most one registration.

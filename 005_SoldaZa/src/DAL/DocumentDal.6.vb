@@ -1,11 +1,11 @@
-Imports BrateNo.Common.Utilities
-Imports BrateNoCommon
-Imports BrateNoCommon.Core.Attributes
-Imports BrateNoCommon.Entities
-Imports BrateNoCommon.Enums
-Imports BrateNoCommon.POCO
+Imports DocuPro.Common.Utilities
+Imports DocuProCommon
+Imports DocuProCommon.Core.Attributes
+Imports DocuProCommon.Entities
+Imports DocuProCommon.Enums
+Imports DocuProCommon.POCO
 Imports SoldaZa.Data
-Imports BrateNoSecUtil.Utilities
+Imports DocuProSecUtil.Utilities
 
 Namespace DAL
     Partial Public Class DocumentDal
@@ -16,7 +16,7 @@ Namespace DAL
         ''' </summary>
         Function GetDocumentIdByNumber(documentNumber As String) As Long
 
-            Using context As BrateNoDataContext = New BrateNoDataContext(_connectionString)
+            Using context As DocuProDataContext = New DocuProDataContext(_connectionString)
                 ' FirstOrDefault returns 0 when no document has this number. With duplicates, the
                 ' query has no ordering, so which id comes back is not defined.
                 Return (From documentEntity As DocumentEntity In context.DocumentEntities
@@ -31,7 +31,7 @@ Namespace DAL
         ''' </summary>
         Function GetDocumentIdByNumberAndDepartment(documentNumber As String, departmentID As Integer) As Long
 
-            Using context As BrateNoDataContext = New BrateNoDataContext(_connectionString)
+            Using context As DocuProDataContext = New DocuProDataContext(_connectionString)
                 ' Documents whose department is null never match.
                 Return (From documentEntity As DocumentEntity In context.DocumentEntities
                         Where documentEntity.DocumentNumber = documentNumber And documentEntity.DepartmentId = departmentID
@@ -47,7 +47,7 @@ Namespace DAL
         <ExcludeFromCodeCoverage(ExcludeFromCodeCoverageReasons.ExtensiveMocking)>
         Function GetDocumentEntity(documentId As Integer, includeDocInstruments As Boolean) As DocumentEntity
 
-            Using context As BrateNoDataContext = New BrateNoDataContext(_connectionString)
+            Using context As DocuProDataContext = New DocuProDataContext(_connectionString)
                 Dim query = (From documentEntity In context.DocumentEntities
                              Where documentEntity.DocumentId = documentId
                              Select documentEntity)
@@ -68,7 +68,7 @@ Namespace DAL
         <ExcludeFromCodeCoverage(ExcludeFromCodeCoverageReasons.ExtensiveMocking)>
         Function GetDocumentEntityByNumber(documentNumber As String, departmentFilter As Integer?, includeDocInstruments As Boolean) As DocumentEntity
 
-            Using context As BrateNoDataContext = New BrateNoDataContext(_connectionString)
+            Using context As DocuProDataContext = New DocuProDataContext(_connectionString)
                 Dim query = (From documentEntity In context.DocumentEntities
                              Where documentEntity.DocumentNumber = documentNumber
                              Select documentEntity)
@@ -98,7 +98,7 @@ Namespace DAL
         ''' <param name="packageID">primary database identifier</param>
         ''' <param name="documentSequence">order within package</param>
         Function GetDocumentIDForEPackageAndSequence(packageID As Long, documentSequence As Integer) As Long
-            Using myContext As BrateNoDataContext = New BrateNoDataContext(_connectionString)
+            Using myContext As DocuProDataContext = New DocuProDataContext(_connectionString)
 
                 ' Returns 0 when no row matches and throws if the pair is not unique.
                 Return (From eDocEntity As EPackageDocumentEntity In myContext.EPackageDocumentEntities
@@ -110,7 +110,7 @@ Namespace DAL
 
         Function GetDocumentIdNumberRecordDateForDepartment(departmentId As Integer) As List(Of DocumentIdNumberRecordDate)
 
-            Using context As BrateNoDataContext = New BrateNoDataContext(_connectionString)
+            Using context As DocuProDataContext = New DocuProDataContext(_connectionString)
 
                 ' ToList runs the query before the context is disposed. A department with no
                 ' documents gives an empty list.

@@ -1,18 +1,18 @@
-Imports BrateNoCommon
-Imports BrateNoCommon.Core.Attributes
-Imports BrateNoCommon.Criteria
-Imports BrateNoCommon.CustomExceptions
-Imports BrateNoCommon.Enums
-Imports BrateNoCommon.Interfaces.DataAccess
-Imports BrateNoCommon.POCO
+Imports DocuProCommon
+Imports DocuProCommon.Core.Attributes
+Imports DocuProCommon.Criteria
+Imports DocuProCommon.CustomExceptions
+Imports DocuProCommon.Enums
+Imports DocuProCommon.Interfaces.DataAccess
+Imports DocuProCommon.POCO
 Imports SoldaZa.DTO
 Imports SoldaZa.Enums
 Imports Microsoft.Practices.Prism
 Imports System.Data.SqlClient
-Imports BrateNoCommon.Utils
+Imports DocuProCommon.Utils
 Imports System.Data.Common
-Imports BrateNoCommon.Specifications
-Imports BrateNoCommon.Entities
+Imports DocuProCommon.Specifications
+Imports DocuProCommon.Entities
 Imports System.Data.Entity
 Imports MoreLinq
 Imports SoldaZa.Data
@@ -34,7 +34,7 @@ Namespace DAL
 			' ids.
 			Dim privateImageTypeIds = GetPrivateImageTypeIds()
 
-			Using dataContext = New SoldaZa.Data.BrateNoDataContext(_connectionString)
+			Using dataContext = New SoldaZa.Data.DocuProDataContext(_connectionString)
 				Dim remainingDocumentIds As List(Of Integer) = New List(Of Integer)()
 				Dim chunkSize = criteria.DocumentIds.Count()
 				Dim takeCount = 0
@@ -92,7 +92,7 @@ Namespace DAL
 		Public Function GetDocumentNotes(documentId As Integer) As String
 			Dim documentNote As String
 
-			Using dataContext = New SoldaZa.Data.BrateNoDataContext(_connectionString)
+			Using dataContext = New SoldaZa.Data.DocuProDataContext(_connectionString)
 				documentNote = (From documentEntity In dataContext.DocumentEntities
 								Where documentEntity.DocumentId = documentId
 								Select documentEntity.Notes).SingleOrDefault()
@@ -112,7 +112,7 @@ Namespace DAL
 		Public Function GetDocumentNumberForDocumentID(documentId As Integer) As String
 			Dim documentNumber As String
 
-			Using dataContext = New SoldaZa.Data.BrateNoDataContext(_connectionString)
+			Using dataContext = New SoldaZa.Data.DocuProDataContext(_connectionString)
 				documentNumber = (From documentEntity In dataContext.DocumentEntities
 								  Where documentEntity.DocumentId = documentId
 								  Select number = documentEntity.DocumentNumber).SingleOrDefault()
@@ -131,7 +131,7 @@ Namespace DAL
 		Public Function GetPrimaryDocumentInstrumentEntity(documentId As Integer, includeInstrumentEntity As Boolean) As DocumentInstrumentEntity
 			Dim primaryDocumentInstrument As DocumentInstrumentEntity
 
-			Using dataContext = New SoldaZa.Data.BrateNoDataContext(_connectionString)
+			Using dataContext = New SoldaZa.Data.DocuProDataContext(_connectionString)
 				Dim query = (From die In dataContext.DocumentInstrumentEntities
 							Where die.DocumentId = documentId AndAlso die.IsPrimary
 							Select die)

@@ -1,17 +1,17 @@
-Imports BrateNo.Security
-Imports BrateNoCommon.Comparisons
-Imports BrateNoCommon.Core.Attributes
-Imports BrateNoCommon.Criteria
-Imports BrateNoCommon.Entities
-Imports BrateNoCommon.Enums
-Imports BrateNoCommon.POCO
+Imports DocuPro.Security
+Imports DocuProCommon.Comparisons
+Imports DocuProCommon.Core.Attributes
+Imports DocuProCommon.Criteria
+Imports DocuProCommon.Entities
+Imports DocuProCommon.Enums
+Imports DocuProCommon.POCO
 Imports BrateNoEntityFrameworkExtensions
 Imports SoldaZa.Data
 Imports MoreLinq
 Imports EntityFramework.BulkInsert.Extensions
 Imports System.Data.Entity
 Imports System.Data.SqlClient
-Imports BrateNoCommon
+Imports DocuProCommon
 
 Namespace DAL
 
@@ -25,7 +25,7 @@ Namespace DAL
 
             Dim previousDocument As DocumentEntity
 
-            Using context As New BrateNoDataContext(_connectionString)
+            Using context As New DocuProDataContext(_connectionString)
                 Dim whereQuery = From document In context.DocumentEntities
                                  Where document.DocumentNumberPadded < currentDocumentNumber
                                  Order By document.DocumentNumberPadded Descending
@@ -59,7 +59,7 @@ Namespace DAL
 
             Dim result As List(Of Integer)
 
-            Using context As New BrateNoDataContext(_connectionString)
+            Using context As New DocuProDataContext(_connectionString)
                 Dim imageTypeIdsQuery = From imageType In context.ImageTypeEntities
                                         Where imageType.IsPrivate
                                         Select imageType.ImageTypeId
@@ -75,7 +75,7 @@ Namespace DAL
             Dim result As List(Of Integer)
 
             'Not specifying a department, just getting ids for extra
-            Using context As New BrateNoDataContext(_connectionString)
+            Using context As New DocuProDataContext(_connectionString)
                 Dim imageTypeIdsQuery = From imageType In context.ImageTypeEntities
                                         Where imageType.Name.ToUpper().Equals("EXTRA")
                                         Select imageType.ImageTypeId

@@ -1,11 +1,11 @@
 Imports System.Data.Entity
 Imports System.Text.RegularExpressions
-Imports BrateNo.Enums
-Imports BrateNoCommon.Core.Attributes
-Imports BrateNoCommon.DocumentAPI.Document
-Imports BrateNoCommon.DocumentAPI.Payload
-Imports BrateNoCommon.Entities
-Imports BrateNoCommon.Enums
+Imports DocuPro.Enums
+Imports DocuProCommon.Core.Attributes
+Imports DocuProCommon.DocumentAPI.Document
+Imports DocuProCommon.DocumentAPI.Payload
+Imports DocuProCommon.Entities
+Imports DocuProCommon.Enums
 Imports SoldaZa.Data
 Imports SoldaZa.DAL
 
@@ -69,7 +69,7 @@ Namespace DAL
         End Function
 
         Private Sub _LoadDocumentAPIDocumentInstrumentFields(documentId As Integer, ByRef dataFields As List(Of documentSetDocumentField))
-            Using entities = New BrateNoDataContext(_connectionString)
+            Using entities = New DocuProDataContext(_connectionString)
                 ' The join drops document instruments with no matching instrument row, and only
                 ' the first primary match is used.
                 Dim match = (From di In entities.DocumentInstrumentEntities Join i In entities.InstrumentEntities On di.InstrumentId Equals i.InstrumentId
@@ -85,7 +85,7 @@ Namespace DAL
         End Sub
 
         Private Sub _LoadDocumentAPIPartyFields(documentId As Integer, ByRef dataFields As List(Of documentSetDocumentField))
-            Using entities = New BrateNoDataContext(_connectionString)
+            Using entities = New DocuProDataContext(_connectionString)
                 ' This query is deferred, so each loop below runs its own filtered query, and both
                 ' keep the SortOrder ordering.
                 Dim sq = entities.PartyEntities.Where(Function(p) p.DocumentId = documentId).OrderBy(Function(p) p.SortOrder)

@@ -1,8 +1,8 @@
 Imports SoldaZa.Data
 Imports System.Data.SqlClient
-Imports BrateNoCommon.Core.Attributes
-Imports BrateNoCommon.Enums
-Imports BrateNoCommon.Entities
+Imports DocuProCommon.Core.Attributes
+Imports DocuProCommon.Enums
+Imports DocuProCommon.Entities
 Namespace DAL
 
     ''' <summary>
@@ -29,7 +29,7 @@ Namespace DAL
         ''' <param name="newLog">New Error Log</param>
         <ExcludeFromCodeCoverage(ExcludeFromCodeCoverageReasons.DatabaseInsert)>
         Public Sub AddErrorLog(ByRef newLog As ErrorLogEntity)
-            Using context = New BrateNoDataContext(_connectionString)
+            Using context = New DocuProDataContext(_connectionString)
                 ' The entity is tracked only by this short-lived context. It is inserted when
                 ' SaveChanges runs, and the context is disposed right after.
                 context.ErrorLogEntities.Add(newLog)
@@ -43,7 +43,7 @@ Namespace DAL
         ''' <param name="errorLogId">Error Log Id</param>
         <ExcludeFromCodeCoverage(ExcludeFromCodeCoverageReasons.DatabaseUpdate)>
         Public Sub LogEmail(ByVal errorLogId As Integer)
-            Using context = New BrateNoDataContext(_connectionString)
+            Using context = New DocuProDataContext(_connectionString)
                 ' An unknown errorLogId leaves errors as Nothing. Nothing is then written and no
                 ' error is raised, so callers cannot tell a missing record from a marked one.
                 Dim errors = (From errors_ In context.ErrorLogEntities

@@ -1,7 +1,7 @@
 Imports SoldaZa.Data
-Imports BrateNoCommon.Core.Attributes
-Imports BrateNoCommon.Entities
-Imports BrateNoCommon.Enums
+Imports DocuProCommon.Core.Attributes
+Imports DocuProCommon.Entities
+Imports DocuProCommon.Enums
 
 Namespace DAL
 Public Class EventLogReceiptDetailsDal
@@ -24,7 +24,7 @@ Public Class EventLogReceiptDetailsDal
 
         ' Each call opens its own context, so the entity is tracked only here. A failed
         ' SaveChanges throws to the caller.
-        Using context As BrateNoDataContext = New BrateNoDataContext(_connectionString)
+        Using context As DocuProDataContext = New DocuProDataContext(_connectionString)
             context.EventLogReceiptDetailsEntities.Add(eventLog)
             context.SaveChanges()
         End Using

@@ -1,11 +1,11 @@
 Imports SoldaZa.Data
 Imports Microsoft.Practices.Prism
 Imports Microsoft.Practices.Prism.Events
-Imports BrateNoCommon.Entities
-Imports BrateNoCommon.Enums
-Imports BrateNoCommon.Core.Attributes
-Imports BrateNoCommon.Core.EventAggregation
-Imports BrateNoCommon.POCO
+Imports DocuProCommon.Entities
+Imports DocuProCommon.Enums
+Imports DocuProCommon.Core.Attributes
+Imports DocuProCommon.Core.EventAggregation
+Imports DocuProCommon.POCO
 
 Namespace DAL
 ''' <summary>

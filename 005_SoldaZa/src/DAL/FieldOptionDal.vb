@@ -1,7 +1,7 @@
 Imports SoldaZa.Data
-Imports BrateNoCommon.Core.Attributes
-Imports BrateNoCommon.Enums
-Imports BrateNoCommon.POCO
+Imports DocuProCommon.Core.Attributes
+Imports DocuProCommon.Enums
+Imports DocuProCommon.POCO
 
 Namespace DAL
 Public Class FieldOptionDal
@@ -19,7 +19,7 @@ Public Class FieldOptionDal
     End Sub
 
     Public Function GetFieldOptions(formID As Integer) As List(Of FieldOption)
-        Using context As BrateNoDataContext = New BrateNoDataContext(_connectionString)
+        Using context As DocuProDataContext = New DocuProDataContext(_connectionString)
             ' ToList runs the query before the context is disposed. A form with no options yields
             ' an empty list.
             Return (
@@ -40,7 +40,7 @@ Public Class FieldOptionDal
 
     <ExcludeFromCodeCoverage(ExcludeFromCodeCoverageReasons.Database)>
     Public Sub SaveFieldOptions(options As List(Of FieldOption))
-        Using context As BrateNoDataContext = New BrateNoDataContext(_connectionString)
+        Using context As DocuProDataContext = New DocuProDataContext(_connectionString)
             ' Each matched row is saved on its own, so rows saved before a failing item stay
             ' changed.
             For Each item In options

@@ -1,20 +1,20 @@
 Imports System.Transactions
-Imports BrateNo.Common.Helpers
-Imports BrateNo.Security.Permission
-Imports BrateNoCommon
-Imports BrateNoCommon.Criteria
-Imports BrateNoCommon.Criteria.Pricing.ReceiptCriteria
-Imports BrateNoCommon.Criteria.Review
-Imports BrateNoCommon.Criteria.Transaction
-Imports BrateNoCommon.Entities
-Imports BrateNoCommon.POCO
-Imports BrateNoCommon.POCO.Lookups
-Imports BrateNoCommon.DTO.Pricing
-Imports BrateNoCommon.POCO.Pricing.Receipts
+Imports DocuPro.Common.Helpers
+Imports DocuPro.Security.Permission
+Imports DocuProCommon
+Imports DocuProCommon.Criteria
+Imports DocuProCommon.Criteria.Pricing.ReceiptCriteria
+Imports DocuProCommon.Criteria.Review
+Imports DocuProCommon.Criteria.Transaction
+Imports DocuProCommon.Entities
+Imports DocuProCommon.POCO
+Imports DocuProCommon.POCO.Lookups
+Imports DocuProCommon.DTO.Pricing
+Imports DocuProCommon.POCO.Pricing.Receipts
 Imports SoldaZa.Data
-Imports BrateNoCommon.POCO.Common
-Imports BrateNoCommon.Core.Attributes
-Imports BrateNoCommon.Enums
+Imports DocuProCommon.POCO.Common
+Imports DocuProCommon.Core.Attributes
+Imports DocuProCommon.Enums
 
 Namespace DAL
 Partial Public Class ReceiptDal
@@ -26,7 +26,7 @@ Partial Public Class ReceiptDal
     ''' </summary>
     <ExcludeFromCodeCoverage(ExcludeFromCodeCoverageReasons.NoLogic)>
     Public Function GetPaymentTypesForSelection(criteria As PaymentTypeCriteria) As List(Of StandardComboBoxItem)
-        Using context = New BrateNoDataContext(_connectionString)
+        Using context = New DocuProDataContext(_connectionString)
 
             ' A null OnAccount or IsRefund counts as False, so the refund filter drops it and the
             ' on-account filter keeps it.
@@ -48,7 +48,7 @@ Partial Public Class ReceiptDal
 
     <ExcludeFromCodeCoverage(ExcludeFromCodeCoverageReasons.NoLogic)>
     Public Function GetPaymentTypeIdByName(paymentType As String) As Integer?
-        Using context = New BrateNoDataContext(_connectionString)
+        Using context = New DocuProDataContext(_connectionString)
 
             ' Throws if more than one payment type has this name.
             Dim adjustmentTypeId = (From adjustmentTypeEntity In context.PaymentTypeEntities Where adjustmentTypeEntity.Name = paymentType Select adjustmentTypeEntity.PaymentTypeID).SingleOrDefault()
@@ -61,7 +61,7 @@ Partial Public Class ReceiptDal
 
 
     Public Function GetReceiptItemFees(documentId As Integer) As Decimal
-        Using context = New BrateNoDataContext(_connectionString)
+        Using context = New DocuProDataContext(_connectionString)
             ' Expects exactly one receipt item for the document, with a charge total set. No row
             ' or a null total makes .Value throw, and a second row makes SingleOrDefault throw.
             Return (From receiptItemEntity In context.ReceiptItemEntities Where receiptItemEntity.DocumentId = documentId Select receiptItemEntity.ChargeTotal).SingleOrDefault().Value
@@ -76,7 +76,7 @@ Partial Public Class ReceiptDal
     ''' <remarks>This method retrieves a list of fee items to be viewed as receipt line items.</remarks>
     <ExcludeFromCodeCoverage(ExcludeFromCodeCoverageReasons.NoLogic)>
     Public Function GetFeeItemsToBeViewedAsReceiptLineItems(receiptId As Integer) As List(Of FeeItemAsReceiptItem)
-        Using context = New BrateNoDataContext(_connectionString)
+        Using context = New DocuProDataContext(_connectionString)
 
             ' A null Void counts as not voided. Null and zero amounts are left out, and negative
             ' amounts show as positive fees, e.g. -25.00 becomes 25.00.

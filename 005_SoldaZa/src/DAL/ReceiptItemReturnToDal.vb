@@ -1,7 +1,7 @@
-Imports BrateNoCommon.Enums
+Imports DocuProCommon.Enums
 Imports SoldaZa.Data
-Imports BrateNoCommon.Core.Attributes
-Imports BrateNoCommon.Entities
+Imports DocuProCommon.Core.Attributes
+Imports DocuProCommon.Entities
 
 Namespace DAL
 
@@ -23,7 +23,7 @@ Public Class ReceiptItemReturnToDal
 
     <ExcludeFromCodeCoverage(ExcludeFromCodeCoverageReasons.MissingUnitTest)>
     Public Function AddReceiptItemReturnTo(returnEntity As ReceiptItemReturnToEntity) As Integer
-        Using context As New BrateNoDataContext(_connectionString)
+        Using context As New DocuProDataContext(_connectionString)
             context.ReceiptItemReturnToEntities.Add(returnEntity)
             context.SaveChanges()
         End Using
@@ -33,7 +33,7 @@ Public Class ReceiptItemReturnToDal
     End Function
 
     Public Function GetByReceiptItemId(receiptItemId As Integer) As ReceiptItemReturnToEntity
-        Using _context As New BrateNoDataContext(_connectionString)
+        Using _context As New DocuProDataContext(_connectionString)
             ' Returns Nothing when no row matches. With several matches, one is returned in no set
             ' order.
             Return _context.ReceiptItemReturnToEntities.Where(Function(items) items.ReceiptItemID = receiptItemId).FirstOrDefault()
@@ -42,7 +42,7 @@ Public Class ReceiptItemReturnToDal
 
     <ExcludeFromCodeCoverage(ExcludeFromCodeCoverageReasons.DeletesData)>
     Public Sub DeleteReceiptItemReturnTo(receiptItemId As Integer)
-        Using context As New BrateNoDataContext(_connectionString)
+        Using context As New DocuProDataContext(_connectionString)
 
             ' Deletes at most one matching row. A missing row is not an error.
             Dim returnToRemove = context.ReceiptItemReturnToEntities.Where(Function(items) items.ReceiptItemID = receiptItemId).FirstOrDefault()
@@ -57,7 +57,7 @@ Public Class ReceiptItemReturnToDal
 
     <ExcludeFromCodeCoverage(ExcludeFromCodeCoverageReasons.UpdatesData)>
     Public Sub UpdateReceiptItemReturnTo(returnEntity As ReceiptItemReturnToEntity)
-        Using context As New BrateNoDataContext(_connectionString)
+        Using context As New DocuProDataContext(_connectionString)
             ' Matches on the return-to key, not the receipt item. If no row has that key, nothing
             ' is saved and no error is raised.
             Dim returnEntityToUpdate = context.ReceiptItemReturnToEntities.FirstOrDefault(Function(items) items.ReceiptItemReturnToID = returnEntity.ReceiptItemReturnToID)

@@ -1,5 +1,5 @@
 Imports System.Data.Entity
-Imports BrateNoCommon.Entities.iDocCounty
+Imports DocuProCommon.Entities.iDocCounty
 
 Namespace DAL
 ''' <summary>
@@ -14,17 +14,17 @@ Public Class iDocCountyDal
     ''' </summary>
     Private ReadOnly _connectionString As String
 
-    <BrateNoCommon.Core.Attributes.ExcludeFromCodeCoverage>
+    <DocuProCommon.Core.Attributes.ExcludeFromCodeCoverage>
     Public Sub New()
         _connectionString = My.Settings.PrimaryConnectionString
     End Sub
 
-    <BrateNoCommon.Core.Attributes.ExcludeFromCodeCoverage>
+    <DocuProCommon.Core.Attributes.ExcludeFromCodeCoverage>
     Public Sub New(connectionString As String)
         _connectionString = connectionString
     End Sub
 
-    <BrateNoCommon.Core.Attributes.ExcludeFromCodeCoverage(BrateNoCommon.Enums.ExcludeFromCodeCoverageReasons.Database)>
+    <DocuProCommon.Core.Attributes.ExcludeFromCodeCoverage(DocuProCommon.Enums.ExcludeFromCodeCoverageReasons.Database)>
     Public Function ExcludeDocumentFromPublicViewing(ByVal documentId As Integer) As String
         ' Empty string on success. On failure, the exception text is returned after rollback
         ' instead of being thrown.
@@ -48,20 +48,20 @@ Public Class iDocCountyDal
         Return errorMessage
     End Function
 
-    Public Function GetDocument(ByVal documentId As Integer) As BrateNoCommon.Entities.iDocCounty.DocumentEntity
+    Public Function GetDocument(ByVal documentId As Integer) As DocuProCommon.Entities.iDocCounty.DocumentEntity
         Using Context As Data.iDocCountyDataContext = New Data.iDocCountyDataContext(_connectionString)
             ' Nothing when no row matches. SingleOrDefault throws if more than one row has this
             ' id.
-            Dim iDocDocument As BrateNoCommon.Entities.iDocCounty.DocumentEntity = (From de In Context.DocumentEntities Where de.DocumentId = documentId Select de).SingleOrDefault
+            Dim iDocDocument As DocuProCommon.Entities.iDocCounty.DocumentEntity = (From de In Context.DocumentEntities Where de.DocumentId = documentId Select de).SingleOrDefault
             Return iDocDocument
         End Using
     End Function
 
-    Public Function GetDocument(ByVal documentNumber As String, ByVal departmentName As String) As BrateNoCommon.Entities.iDocCounty.DocumentEntity
+    Public Function GetDocument(ByVal documentNumber As String, ByVal departmentName As String) As DocuProCommon.Entities.iDocCounty.DocumentEntity
         Using Context As Data.iDocCountyDataContext = New Data.iDocCountyDataContext(_connectionString)
             ' Throws if the same number appears twice in one department. Nothing when none
             ' matches.
-            Dim iDocDocument As BrateNoCommon.Entities.iDocCounty.DocumentEntity = (From de In Context.DocumentEntities
+            Dim iDocDocument As DocuProCommon.Entities.iDocCounty.DocumentEntity = (From de In Context.DocumentEntities
                                                                              Where de.DocumentNumber = documentNumber _
                                                                                And de.Department = departmentName
                                                                              Select de).SingleOrDefault
@@ -69,8 +69,8 @@ Public Class iDocCountyDal
         End Using
     End Function
 
-    Public Function GetDocumentsForDocumentAlerts(ByVal lastModifiedDate As Date) As List(Of BrateNoCommon.Entities.iDocCounty.DocumentEntity)
-        Dim iDocDocuments As List(Of BrateNoCommon.Entities.iDocCounty.DocumentEntity) = New List(Of BrateNoCommon.Entities.iDocCounty.DocumentEntity)
+    Public Function GetDocumentsForDocumentAlerts(ByVal lastModifiedDate As Date) As List(Of DocuProCommon.Entities.iDocCounty.DocumentEntity)
+        Dim iDocDocuments As List(Of DocuProCommon.Entities.iDocCounty.DocumentEntity) = New List(Of DocuProCommon.Entities.iDocCounty.DocumentEntity)
         Using Context As Data.iDocCountyDataContext = New Data.iDocCountyDataContext(_connectionString)
             ' Parties and AssessorNumbers are loaded eagerly because the context is disposed
             ' before the caller reads them. Rows with no LastModifiedDate are never returned, and
@@ -81,9 +81,9 @@ Public Class iDocCountyDal
         Return iDocDocuments
     End Function
 
-    Public Function GetDocumentByDocumentProID(ByVal documentProDocumentId As Integer) As BrateNoCommon.Entities.iDocCounty.DocumentEntity
+    Public Function GetDocumentByDocumentProID(ByVal documentProDocumentId As Integer) As DocuProCommon.Entities.iDocCounty.DocumentEntity
         Using Context As Data.iDocCountyDataContext = New Data.iDocCountyDataContext(_connectionString)
-            Dim iDocDocument As BrateNoCommon.Entities.iDocCounty.DocumentEntity = (From de In Context.DocumentEntities Where de.DocumentProDocumentId = documentProDocumentId Select de).SingleOrDefault
+            Dim iDocDocument As DocuProCommon.Entities.iDocCounty.DocumentEntity = (From de In Context.DocumentEntities Where de.DocumentProDocumentId = documentProDocumentId Select de).SingleOrDefault
             Return iDocDocument
         End Using
     End Function
@@ -126,9 +126,9 @@ Public Class iDocCountyDal
         Return iDocImages
     End Function
 
-    Public Function GetHistoricalIndexListing(ByVal parentId As Integer?, ByVal name As String) As BrateNoCommon.Entities.iDocCounty.HistoricalIndexEntity
+    Public Function GetHistoricalIndexListing(ByVal parentId As Integer?, ByVal name As String) As DocuProCommon.Entities.iDocCounty.HistoricalIndexEntity
         Using Context As Data.iDocCountyDataContext = New Data.iDocCountyDataContext(_connectionString)
-            Dim iDochic As BrateNoCommon.Entities.iDocCounty.HistoricalIndexEntity = (From hie In Context.HistoricalIndexEntities
+            Dim iDochic As DocuProCommon.Entities.iDocCounty.HistoricalIndexEntity = (From hie In Context.HistoricalIndexEntities
                                                                                Where hie.ParentId = parentId _
                                                                                  And hie.Name = name
                                                                                Select hie).SingleOrDefault
@@ -182,10 +182,10 @@ Public Class iDocCountyDal
         End Using
     End Function
 
-    Public Function GetImage(ByVal iDocDocumentId As Integer, relativePath As String, ByVal filename As String, ByVal pageNumber As Integer) As BrateNoCommon.Entities.iDocCounty.ImageEntity
+    Public Function GetImage(ByVal iDocDocumentId As Integer, relativePath As String, ByVal filename As String, ByVal pageNumber As Integer) As DocuProCommon.Entities.iDocCounty.ImageEntity
         Using Context As Data.iDocCountyDataContext = New Data.iDocCountyDataContext(_connectionString)
             ' All four values must match exactly. Nothing when no image does.
-            Dim iDocImage As BrateNoCommon.Entities.iDocCounty.ImageEntity =
+            Dim iDocImage As DocuProCommon.Entities.iDocCounty.ImageEntity =
                 (From ie In Context.ImageEntities
                  Where ie.DocId = iDocDocumentId _
                      And ie.RelativePath = relativePath _
@@ -196,11 +196,11 @@ Public Class iDocCountyDal
         End Using
     End Function
 
-    Public Function GetHistoricalIndexImage(ByVal historicalIndexId As Integer, relativePath As String, ByVal filename As String) As BrateNoCommon.Entities.iDocCounty.HistoricalIndexImageEntity
+    Public Function GetHistoricalIndexImage(ByVal historicalIndexId As Integer, relativePath As String, ByVal filename As String) As DocuProCommon.Entities.iDocCounty.HistoricalIndexImageEntity
         Using Context As Data.iDocCountyDataContext = New Data.iDocCountyDataContext(_connectionString)
             ' Page number is not part of the match, so several pages of one file under the same
             ' listing make SingleOrDefault throw.
-            Dim iDocImage As BrateNoCommon.Entities.iDocCounty.HistoricalIndexImageEntity =
+            Dim iDocImage As DocuProCommon.Entities.iDocCounty.HistoricalIndexImageEntity =
                 (From ie In Context.HistoricalIndexImageEntities
                  Where ie.HistoricalIndexId = historicalIndexId _
                      And ie.RelativePath = relativePath _
@@ -213,7 +213,7 @@ Public Class iDocCountyDal
     Public Function GetLastAlertDate() As Date?
         Dim alertDate As Date? = Nothing
         Using Context As Data.iDocCountyDataContext = New Data.iDocCountyDataContext(_connectionString)
-            Dim optionEntity As BrateNoCommon.Entities.iDocCounty.OptionEntity =
+            Dim optionEntity As DocuProCommon.Entities.iDocCounty.OptionEntity =
                 (From oe In Context.OptionEntities Where oe.OptionKey = "last_document_alert" Select oe).SingleOrDefault
             ' IsDate is checked first so a missing, blank or unparseable value yields Nothing
             ' instead of an exception from CType. Both parse with the current culture.
@@ -224,8 +224,8 @@ Public Class iDocCountyDal
         Return alertDate
     End Function
 
-    <BrateNoCommon.Core.Attributes.ExcludeFromCodeCoverage(BrateNoCommon.Enums.ExcludeFromCodeCoverageReasons.IDocCounty_NeedTesting)>
-    Public Sub InsertDocument(ByVal iDocDocument As BrateNoCommon.Entities.iDocCounty.DocumentEntity)
+    <DocuProCommon.Core.Attributes.ExcludeFromCodeCoverage(DocuProCommon.Enums.ExcludeFromCodeCoverageReasons.IDocCounty_NeedTesting)>
+    Public Sub InsertDocument(ByVal iDocDocument As DocuProCommon.Entities.iDocCounty.DocumentEntity)
         Using Context As Data.iDocCountyDataContext = New Data.iDocCountyDataContext(_connectionString)
             ' Stamped on insert so a new document is picked up by GetDocumentsForDocumentAlerts
             ' after the last alert date.
@@ -237,7 +237,7 @@ Public Class iDocCountyDal
         End Using
     End Sub
 
-    <BrateNoCommon.Core.Attributes.ExcludeFromCodeCoverage(BrateNoCommon.Enums.ExcludeFromCodeCoverageReasons.IDocCounty_NeedTesting)>
+    <DocuProCommon.Core.Attributes.ExcludeFromCodeCoverage(DocuProCommon.Enums.ExcludeFromCodeCoverageReasons.IDocCounty_NeedTesting)>
     Public Sub InsertHistoricalIndexListing(ByVal iDocHiListing As HistoricalIndexEntity)
         Using Context As Data.iDocCountyDataContext = New Data.iDocCountyDataContext(_connectionString)
             Context.HistoricalIndexEntities.Add(iDocHiListing)
@@ -245,23 +245,23 @@ Public Class iDocCountyDal
         End Using
     End Sub
 
-    <BrateNoCommon.Core.Attributes.ExcludeFromCodeCoverage(BrateNoCommon.Enums.ExcludeFromCodeCoverageReasons.IDocCounty_NeedTesting)>
-    Public Sub InsertImage(ByVal iDocImage As BrateNoCommon.Entities.iDocCounty.ImageEntity)
+    <DocuProCommon.Core.Attributes.ExcludeFromCodeCoverage(DocuProCommon.Enums.ExcludeFromCodeCoverageReasons.IDocCounty_NeedTesting)>
+    Public Sub InsertImage(ByVal iDocImage As DocuProCommon.Entities.iDocCounty.ImageEntity)
         Using Context As Data.iDocCountyDataContext = New Data.iDocCountyDataContext(_connectionString)
             Context.ImageEntities.Add(iDocImage)
             Context.SaveChanges()
         End Using
     End Sub
 
-    <BrateNoCommon.Core.Attributes.ExcludeFromCodeCoverage(BrateNoCommon.Enums.ExcludeFromCodeCoverageReasons.IDocCounty_NeedTesting)>
-    Public Sub InsertHistoricalIndexImage(ByVal historicalIndexImageEntity As BrateNoCommon.Entities.iDocCounty.HistoricalIndexImageEntity)
+    <DocuProCommon.Core.Attributes.ExcludeFromCodeCoverage(DocuProCommon.Enums.ExcludeFromCodeCoverageReasons.IDocCounty_NeedTesting)>
+    Public Sub InsertHistoricalIndexImage(ByVal historicalIndexImageEntity As DocuProCommon.Entities.iDocCounty.HistoricalIndexImageEntity)
         Using Context As Data.iDocCountyDataContext = New Data.iDocCountyDataContext(_connectionString)
             Context.HistoricalIndexImageEntities.Add(historicalIndexImageEntity)
             Context.SaveChanges()
         End Using
     End Sub
 
-    <BrateNoCommon.Core.Attributes.ExcludeFromCodeCoverage(BrateNoCommon.Enums.ExcludeFromCodeCoverageReasons.LackOfResources)>
+    <DocuProCommon.Core.Attributes.ExcludeFromCodeCoverage(DocuProCommon.Enums.ExcludeFromCodeCoverageReasons.LackOfResources)>
     Public Function RemoveDocumentAndRelatedRecords(ByVal iDocDocumentID As Integer) As String
         Dim errorMessage As String = String.Empty
         Using Context As Data.iDocCountyDataContext = New Data.iDocCountyDataContext(_connectionString)
@@ -286,7 +286,7 @@ Public Class iDocCountyDal
         Return errorMessage
     End Function
 
-    <BrateNoCommon.Core.Attributes.ExcludeFromCodeCoverage(BrateNoCommon.Enums.ExcludeFromCodeCoverageReasons.LackOfResources)>
+    <DocuProCommon.Core.Attributes.ExcludeFromCodeCoverage(DocuProCommon.Enums.ExcludeFromCodeCoverageReasons.LackOfResources)>
     Public Sub RemoveImageRecord(ByVal imageId As Integer)
         Using Context As Data.iDocCountyDataContext = New Data.iDocCountyDataContext(_connectionString)
             ' Runs as a single statement outside any explicit transaction. The SaveChanges that
@@ -296,7 +296,7 @@ Public Class iDocCountyDal
         End Using
     End Sub
 
-    <BrateNoCommon.Core.Attributes.ExcludeFromCodeCoverage(BrateNoCommon.Enums.ExcludeFromCodeCoverageReasons.LackOfResources)>
+    <DocuProCommon.Core.Attributes.ExcludeFromCodeCoverage(DocuProCommon.Enums.ExcludeFromCodeCoverageReasons.LackOfResources)>
     Public Sub RemoveHistoricalIndexImageRecord(ByVal historicalIndexImageId As Integer)
         Using Context As Data.iDocCountyDataContext = New Data.iDocCountyDataContext(_connectionString)
             Context.Database.ExecuteSqlCommand("DELETE FROM HistoricalIndexImages WHERE HistoricalIndexImageID = @ImageId", New SqlClient.SqlParameter("@ImageId", historicalIndexImageId))
@@ -304,10 +304,10 @@ Public Class iDocCountyDal
         End Using
     End Sub
 
-    <BrateNoCommon.Core.Attributes.ExcludeFromCodeCoverage(BrateNoCommon.Enums.ExcludeFromCodeCoverageReasons.Database)>
+    <DocuProCommon.Core.Attributes.ExcludeFromCodeCoverage(DocuProCommon.Enums.ExcludeFromCodeCoverageReasons.Database)>
     Public Sub SetOption(ByVal optionKey As String, ByVal optionValue As String)
         Using Context As Data.iDocCountyDataContext = New Data.iDocCountyDataContext(_connectionString)
-            Dim tOption As BrateNoCommon.Entities.iDocCounty.OptionEntity = (From oe In Context.OptionEntities Where oe.OptionKey = optionKey Select oe).SingleOrDefault()
+            Dim tOption As DocuProCommon.Entities.iDocCounty.OptionEntity = (From oe In Context.OptionEntities Where oe.OptionKey = optionKey Select oe).SingleOrDefault()
             ' Only an existing key is updated. An unknown key is ignored and no row is created.
             If tOption IsNot Nothing Then
                 tOption.OptionValue = optionValue
@@ -320,7 +320,7 @@ Public Class iDocCountyDal
         End Using
     End Sub
 
-    <BrateNoCommon.Core.Attributes.ExcludeFromCodeCoverage(BrateNoCommon.Enums.ExcludeFromCodeCoverageReasons.Database)>
+    <DocuProCommon.Core.Attributes.ExcludeFromCodeCoverage(DocuProCommon.Enums.ExcludeFromCodeCoverageReasons.Database)>
     Public Function UpdateDocument(ByVal iDocDocument As DocumentEntity) As String
         Dim errorMessage As String = String.Empty
         Using Context As Data.iDocCountyDataContext = New Data.iDocCountyDataContext(_connectionString)
@@ -357,7 +357,7 @@ Public Class iDocCountyDal
         Return errorMessage
     End Function
 
-    <BrateNoCommon.Core.Attributes.ExcludeFromCodeCoverage(BrateNoCommon.Enums.ExcludeFromCodeCoverageReasons.Database)>
+    <DocuProCommon.Core.Attributes.ExcludeFromCodeCoverage(DocuProCommon.Enums.ExcludeFromCodeCoverageReasons.Database)>
     Public Sub UpdateHistoricalListing(ByVal historicalIndexEntity As HistoricalIndexEntity)
         Using Context As Data.iDocCountyDataContext = New Data.iDocCountyDataContext(_connectionString)
             ' Attach plus Modified writes every column from the passed listing. It must carry its
@@ -368,7 +368,7 @@ Public Class iDocCountyDal
         End Using
     End Sub
 
-    <BrateNoCommon.Core.Attributes.ExcludeFromCodeCoverage(BrateNoCommon.Enums.ExcludeFromCodeCoverageReasons.Database)>
+    <DocuProCommon.Core.Attributes.ExcludeFromCodeCoverage(DocuProCommon.Enums.ExcludeFromCodeCoverageReasons.Database)>
     Public Sub UpdateHistoricalIndexImage(ByVal historicalIndexImageEntity As HistoricalIndexImageEntity)
         Using Context As Data.iDocCountyDataContext = New Data.iDocCountyDataContext(_connectionString)
             ' Same whole-row overwrite as UpdateHistoricalListing. Unset properties replace stored
@@ -379,8 +379,8 @@ Public Class iDocCountyDal
         End Using
     End Sub
 
-    <BrateNoCommon.Core.Attributes.ExcludeFromCodeCoverage(BrateNoCommon.Enums.ExcludeFromCodeCoverageReasons.Database)>
-    Public Sub UpdateImage(ByVal existingImage As BrateNoCommon.Entities.iDocCounty.ImageEntity)
+    <DocuProCommon.Core.Attributes.ExcludeFromCodeCoverage(DocuProCommon.Enums.ExcludeFromCodeCoverageReasons.Database)>
+    Public Sub UpdateImage(ByVal existingImage As DocuProCommon.Entities.iDocCounty.ImageEntity)
         Using Context As Data.iDocCountyDataContext = New Data.iDocCountyDataContext(_connectionString)
             ' Same whole-row overwrite. The passed image must carry its ImageId and all current
             ' values.
@@ -390,7 +390,7 @@ Public Class iDocCountyDal
         End Using
     End Sub
 
-    <BrateNoCommon.Core.Attributes.ExcludeFromCodeCoverage(BrateNoCommon.Enums.ExcludeFromCodeCoverageReasons.PrivateHelper)>
+    <DocuProCommon.Core.Attributes.ExcludeFromCodeCoverage(DocuProCommon.Enums.ExcludeFromCodeCoverageReasons.PrivateHelper)>
     Private Sub _PrepareDocumentChildrenForInsert(dbContext As Data.iDocCountyDataContext, ByVal iDocDocument As DocumentEntity)
         ' Each child is pointed at the document's key and marked Added. If any of these
         ' collections is Nothing, For Each throws and UpdateDocument rolls back.
@@ -430,7 +430,7 @@ Public Class iDocCountyDal
         Next
     End Sub
 
-    <BrateNoCommon.Core.Attributes.ExcludeFromCodeCoverage(BrateNoCommon.Enums.ExcludeFromCodeCoverageReasons.PrivateHelper)>
+    <DocuProCommon.Core.Attributes.ExcludeFromCodeCoverage(DocuProCommon.Enums.ExcludeFromCodeCoverageReasons.PrivateHelper)>
     Private Sub _RemoveDocumentChildren(dbContext As Data.iDocCountyDataContext, ByVal iDocDocumentID As Integer, ByVal removeImages As Boolean)
         dbContext.Database.ExecuteSqlCommand("DELETE FROM AssessorNumbers WHERE DocID = @DocId", New SqlClient.SqlParameter("@DocId", iDocDocumentID))
         dbContext.Database.ExecuteSqlCommand("DELETE FROM Collateral WHERE DocID = @DocId", New SqlClient.SqlParameter("@DocId", iDocDocumentID))

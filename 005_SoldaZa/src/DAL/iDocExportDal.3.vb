@@ -1,7 +1,7 @@
 Imports System.Data.Entity
-Imports BrateNoCommon.Core.Attributes
-Imports BrateNoCommon.Enums
-Imports BrateNoCommon.iDocSync
+Imports DocuProCommon.Core.Attributes
+Imports DocuProCommon.Enums
+Imports DocuProCommon.iDocSync
 Imports SoldaZa.Data
 Imports MoreLinq
 
@@ -11,7 +11,7 @@ Namespace DAL
         <ExcludeFromCodeCoverage(ExcludeFromCodeCoverageReasons.PassThrough)>
         Public Function GetClassesForDocuments(documentIds As List(Of Integer)) As List(Of DocumentClass)
             Dim classes As New List(Of DocumentClass)
-            Using ctx As New BrateNoDataContext(_connectionString)
+            Using ctx As New DocuProDataContext(_connectionString)
                 Dim itemCount = documentIds.Count
                 Dim currentNumber = 0
                 Dim limiter As New List(Of Integer)
@@ -44,7 +44,7 @@ Namespace DAL
             ' Rows are anonymous objects, so DocumentId and Amount are read late-bound below.
             Dim transactions = New List(Of Object)
 
-            Using ctx As New BrateNoDataContext(_connectionString)
+            Using ctx As New DocuProDataContext(_connectionString)
                 Dim limiter As New List(Of Integer)
                 Dim itemCount = documentIds.Count
                 Dim currentCount = 0

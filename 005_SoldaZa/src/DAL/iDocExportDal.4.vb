@@ -1,10 +1,10 @@
 Imports MoreLinq
 Imports System.Data.Entity
-Imports BrateNoCommon
-Imports BrateNoCommon.Core.Attributes
-Imports BrateNoCommon.Entities
-Imports BrateNoCommon.Enums
-Imports BrateNoCommon.iDocSync
+Imports DocuProCommon
+Imports DocuProCommon.Core.Attributes
+Imports DocuProCommon.Entities
+Imports DocuProCommon.Enums
+Imports DocuProCommon.iDocSync
 Imports SoldaZa.Data
 
 Namespace DAL
@@ -14,7 +14,7 @@ Partial Public Class iDocExportDal
     Private Function _GetImagesForDocuments(ByVal documentIds As List(Of Integer)) As List(Of DocumentImage)
         Dim result As New List(Of DocumentImage)
 
-        Using dbContext As BrateNoDataContext = New BrateNoDataContext(_connectionString)
+        Using dbContext As DocuProDataContext = New DocuProDataContext(_connectionString)
             Dim ids = New List(Of Integer)
             Dim maxFoundIdCount = documentIds.Count
             Dim documentIdsIndex = 0

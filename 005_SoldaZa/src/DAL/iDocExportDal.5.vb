@@ -1,10 +1,10 @@
 Imports System.Data.Entity
 Imports System.Text.RegularExpressions
-Imports BrateNo.Common.Fields
-Imports BrateNoCommon.Core.Attributes
-Imports BrateNoCommon.Enums
-Imports BrateNoCommon.iDocSync
-Imports BrateNoCommon.Utilities
+Imports DocuPro.Common.Fields
+Imports DocuProCommon.Core.Attributes
+Imports DocuProCommon.Enums
+Imports DocuProCommon.iDocSync
+Imports DocuProCommon.Utilities
 Imports SoldaZa.My.Resources
 Imports Microsoft.Practices.Prism.Logging
 Imports MoreLinq

@@ -32,7 +32,7 @@ Namespace DAL
 
         <ExcludeFromCodeCoverage(ExcludeFromCodeCoverageReasons.AreDatabaseCalls)>
         Public Function AddIDocSyncNotification(ByVal notification As IDocSyncNotificationEntity) As Long
-            Using context = New PriteVikDataContext()
+            Using context = New ApexProductsDataContext()
                 context.IDocSyncNotificationEntities.Add(notification)
                 context.SaveChanges()
             End Using
@@ -41,7 +41,7 @@ Namespace DAL
         End Function
 
         Public Function DoesCustomerHaveiDocSyncHistory(customerId As Integer) As Boolean
-            Using context = New PriteVikDataContext()
+            Using context = New ApexProductsDataContext()
                 ' An empty match gives False.
                 Return context.IDocSyncNotificationEntities.Where(Function(ne) ne.CustomerId = customerId).Select(Function(ne) ne.Id).Any()
             End Using
@@ -129,7 +129,7 @@ Namespace DAL
 
         <ExcludeFromCodeCoverage(ExcludeFromCodeCoverageReasons.AreDatabaseUpdates)>
         Public Sub UpdateIDocSyncNotification(ByVal notification As IDocSyncNotificationEntity)
-            Using context = New PriteVikDataContext()
+            Using context = New ApexProductsDataContext()
 
                 ' SingleOrDefault throws if more than one row shares the Id.
                 Dim existing = context.IDocSyncNotificationEntities.Where(Function(ne) ne.Id = notification.Id).Select(Function(ne) ne).SingleOrDefault()

@@ -1,10 +1,10 @@
 Imports System.Configuration
 Imports System.Data.Entity
 Imports System.Linq.Expressions
-Imports BrateNoCommon
-Imports BrateNoCommon.Core.Attributes
-Imports BrateNoCommon.Entities.iDocMaster
-Imports BrateNoCommon.Enums
+Imports DocuProCommon
+Imports DocuProCommon.Core.Attributes
+Imports DocuProCommon.Entities.iDocMaster
+Imports DocuProCommon.Enums
 
 Namespace DAL
     ''' <summary>

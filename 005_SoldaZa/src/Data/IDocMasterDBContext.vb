@@ -1,7 +1,7 @@
 Imports System.Data.Entity
 Imports SoldaZa.Data.Mapping.iDocMaster
-Imports BrateNoCommon.Entities
-Imports BrateNoCommon.Entities.iDocMaster
+Imports DocuProCommon.Entities
+Imports DocuProCommon.Entities.iDocMaster
 Imports System.Configuration
 Namespace Data
 

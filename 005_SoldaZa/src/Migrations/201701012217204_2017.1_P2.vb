@@ -1,6 +1,6 @@
 Imports System.Data.Entity.Migrations
 Imports System.Data.Entity.Migrations.Infrastructure
-Imports BrateNoCommon.POCO
+Imports DocuProCommon.POCO
 
 Namespace Migrations
     <System.CodeDom.Compiler.GeneratedCode("EntityFramework.Migrations", "6.1.3-40302")>

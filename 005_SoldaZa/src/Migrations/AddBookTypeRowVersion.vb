@@ -35,11 +35,11 @@ Public NotInheritable Class AddBookTypeRowVersion
     End Property
 
 
-    Public ReadOnly Property UpdateDescriptions() As List(Of BrateNoCommon.POCO.DBUpdate) Implements IDBUpdate.UpdateDescriptions
+    Public ReadOnly Property UpdateDescriptions() As List(Of DocuProCommon.POCO.DBUpdate) Implements IDBUpdate.UpdateDescriptions
         Get
-            Dim updates As New List(Of BrateNoCommon.POCO.DBUpdate)
+            Dim updates As New List(Of DocuProCommon.POCO.DBUpdate)
 
-            updates.Add(New BrateNoCommon.POCO.DBUpdate("Added RowVersion to BookTypes for concurrency checks", RELEASE_VERSION))
+            updates.Add(New DocuProCommon.POCO.DBUpdate("Added RowVersion to BookTypes for concurrency checks", RELEASE_VERSION))
 
             Return updates
         End Get

@@ -30,11 +30,11 @@ Public NotInheritable Class AddErrorLogExceptionColumns
     End Property
 
 
-    Public ReadOnly Property UpdateDescriptions() As List(Of BrateNoCommon.POCO.DBUpdate) Implements IDBUpdate.UpdateDescriptions
+    Public ReadOnly Property UpdateDescriptions() As List(Of DocuProCommon.POCO.DBUpdate) Implements IDBUpdate.UpdateDescriptions
         Get
-            Dim updates As New List(Of BrateNoCommon.POCO.DBUpdate)
+            Dim updates As New List(Of DocuProCommon.POCO.DBUpdate)
 
-            updates.Add(New BrateNoCommon.POCO.DBUpdate("Updated error logs to include exception type and message", RELEASE_VERSION))
+            updates.Add(New DocuProCommon.POCO.DBUpdate("Updated error logs to include exception type and message", RELEASE_VERSION))
 
             Return updates
         End Get

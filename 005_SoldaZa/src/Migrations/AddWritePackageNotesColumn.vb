@@ -2,7 +2,7 @@ Imports System.CodeDom.Compiler
 Imports System.Data.Entity
 Imports System.Data.Entity.Migrations
 Imports System.Data.Entity.Migrations.Infrastructure
-Imports BrateNoCommon.POCO
+Imports DocuProCommon.POCO
 
 Namespace Migrations
     <GeneratedCode("EntityFramework.Migrations", "6.2.0-61023")>

@@ -1,18 +1,18 @@
 Imports System.Data.Entity
 Imports System.Data.Entity.Migrations
-Imports BrateNoCommon
-Imports BrateNoCommon.Entities
-Imports BrateNoCommon.Enums
-Imports BrateNoCommon.Core
-Imports BrateNoSecUtil
+Imports DocuProCommon
+Imports DocuProCommon.Entities
+Imports DocuProCommon.Enums
+Imports DocuProCommon.Core
+Imports DocuProSecUtil
 Imports System.Text
 Imports SoldaZa.Data
-Imports BrateNoCommon.Criteria
+Imports DocuProCommon.Criteria
 Imports System.Security.Cryptography
 Imports SoldaZa.DAL
-Imports BrateNoCommon.Access
-Imports BrateNoCommon.AppExceptions
-Imports BrateNoCommon.POCO
+Imports DocuProCommon.Access
+Imports DocuProCommon.AppExceptions
+Imports DocuProCommon.POCO
 Imports MoreLinq
 
 Namespace Migrations
@@ -21,7 +21,7 @@ Namespace Migrations
 ''' an empty-table check or an option flag, or is an upsert, so repeated runs leave the same data.
 ''' </summary>
 Public NotInheritable Class Configuration
-    Inherits DbMigrationsConfiguration(Of BrateNoDataContext)
+    Inherits DbMigrationsConfiguration(Of DocuProDataContext)
 
     ''' <summary>
     ''' This key pairs _EncryptString with _DecryptString for export profile passwords. Changing it
@@ -36,7 +36,7 @@ Public NotInheritable Class Configuration
         AutomaticMigrationDataLossAllowed = False
     End Sub
 
-    Protected Overrides Sub Seed(context As BrateNoDataContext)
+    Protected Overrides Sub Seed(context As DocuProDataContext)
 
         Dim optionsDal As New OptionsDal(context.Database.Connection.ConnectionString)
         Dim customerDal As New CustomerDal(context.Database.Connection.ConnectionString)
@@ -528,7 +528,7 @@ Public NotInheritable Class Configuration
     ''' <summary>
     ''' Adds the one default workflow task option, only when that table is empty.
     ''' </summary>
-    Private Sub _Do2019352Seeding(context As BrateNoDataContext)
+    Private Sub _Do2019352Seeding(context As DocuProDataContext)
         If Not context.WorkflowTaskOptionEntities.Any Then
             Dim wfto As New WorkflowTaskOptionEntity
             wfto.OptionName = "Automatically Display Submitter Notes"
@@ -568,7 +568,7 @@ Public NotInheritable Class Configuration
     ''' database. It must run and save before _InsertDefaultSources, which looks up these rows by
     ''' name to get their ids.
     ''' </summary>
-    Private Sub _InsertDefaultReturnMethods(context As BrateNoDataContext)
+    Private Sub _InsertDefaultReturnMethods(context As DocuProDataContext)
 
         Dim newRm As New ReturnMethodEntity
         newRm.ReturnMethodName = "MAIL"
@@ -609,7 +609,7 @@ Public NotInheritable Class Configuration
         context.SaveChanges()
     End Sub
 
-    Private Sub _InsertDefaultSources(context As BrateNoDataContext)
+    Private Sub _InsertDefaultSources(context As DocuProDataContext)
 
         Dim newSource As New SourceEntity
         newSource.SourceName = "MAIL"
@@ -635,7 +635,7 @@ Public NotInheritable Class Configuration
     ''' The names here are in mixed case, while the rows were inserted in upper case. They match
     ''' only under a case-insensitive database collation; otherwise each lookup gives 0.
     ''' </summary>
-    Private Sub _InsertDefaultSourceReturnMethods(context As BrateNoDataContext)
+    Private Sub _InsertDefaultSourceReturnMethods(context As DocuProDataContext)
 
         'Mail swm matches
         Dim newSrm As New SourceReturnMethodsEntity
@@ -935,7 +935,7 @@ Public NotInheritable Class Configuration
     ''' Only customers with PrintReturnLabels = 0 are moved to In Person and In Office Retrieval. If
     ''' a subquery finds no name, it yields NULL for that column.
     ''' </summary>
-    Private Sub _UpdateCustomerSourceAndReturnMethods(context As BrateNoDataContext)
+    Private Sub _UpdateCustomerSourceAndReturnMethods(context As DocuProDataContext)
         context.Database.ExecuteSqlCommand("UPDATE dbo.Customers SET SourceTypeID = (SELECT SourceId FROM Sources WHERE SourceName = 'In Person'), ReturnMethodID = (SELECT ReturnMethodID FROM ReturnMethods WHERE ReturnMethodName = 'In Office Retrieval') WHERE PrintReturnLabels = 0")
     End Sub
 

@@ -32,11 +32,11 @@ Public NotInheritable Class DisableAutoRollForZeroPageBooks
     End Property
 
 
-    Public ReadOnly Property UpdateDescriptions() As List(Of BrateNoCommon.POCO.DBUpdate) Implements IDBUpdate.UpdateDescriptions
+    Public ReadOnly Property UpdateDescriptions() As List(Of DocuProCommon.POCO.DBUpdate) Implements IDBUpdate.UpdateDescriptions
         Get
-            Dim updates As New List(Of BrateNoCommon.POCO.DBUpdate)
+            Dim updates As New List(Of DocuProCommon.POCO.DBUpdate)
 
-            updates.Add(New BrateNoCommon.POCO.DBUpdate("Database update to make sure all books that have a max pages of 0 are set to have autoroll disabled", RELEASE_VERSION))
+            updates.Add(New DocuProCommon.POCO.DBUpdate("Database update to make sure all books that have a max pages of 0 are set to have autoroll disabled", RELEASE_VERSION))
 
             Return updates
         End Get

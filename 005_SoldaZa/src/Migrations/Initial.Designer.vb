@@ -1,7 +1,7 @@
 Imports System.CodeDom.Compiler
 Imports System.Data.Entity.Migrations.Infrastructure
 Imports System.Resources
-Imports BrateNoCommon.Interfaces
+Imports DocuProCommon.Interfaces
 
 Namespace Migrations
   <GeneratedCode("EntityFramework.Migrations", "6.1.3-40302")>
@@ -30,9 +30,9 @@ Namespace Migrations
       End Get
     End Property
 
-    Public ReadOnly Property UpdateDescriptions As List(Of BrateNoCommon.POCO.DBUpdate) Implements IDBUpdate.UpdateDescriptions
+    Public ReadOnly Property UpdateDescriptions As List(Of DocuProCommon.POCO.DBUpdate) Implements IDBUpdate.UpdateDescriptions
       Get
-        Dim updates As List(Of BrateNoCommon.POCO.DBUpdate) = New List(Of BrateNoCommon.POCO.DBUpdate)
+        Dim updates As List(Of DocuProCommon.POCO.DBUpdate) = New List(Of DocuProCommon.POCO.DBUpdate)
 
         Return updates
       End Get

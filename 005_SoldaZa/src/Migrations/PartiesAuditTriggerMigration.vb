@@ -2,7 +2,7 @@ Imports System.CodeDom.Compiler
 Imports System.Data.Entity.Migrations
 Imports System.Data.Entity.Migrations.Infrastructure
 Imports System.Resources
-Imports BrateNoCommon.POCO
+Imports DocuProCommon.POCO
 
 Namespace Migrations
     <GeneratedCode("EntityFramework.Migrations", "6.4.0")>

@@ -33,11 +33,11 @@ Public NotInheritable Class TitleLienNotesLengthTo256
         End Get
     End Property
 
-    Public ReadOnly Property UpdateDescriptions() As List(Of BrateNoCommon.POCO.DBUpdate) Implements IDBUpdate.UpdateDescriptions
+    Public ReadOnly Property UpdateDescriptions() As List(Of DocuProCommon.POCO.DBUpdate) Implements IDBUpdate.UpdateDescriptions
         Get
-            Dim updates As New List(Of BrateNoCommon.POCO.DBUpdate)
+            Dim updates As New List(Of DocuProCommon.POCO.DBUpdate)
 
-            updates.Add(New BrateNoCommon.POCO.DBUpdate("Updated length of title lien notes length to 256.", RELEASE_VERSION))
+            updates.Add(New DocuProCommon.POCO.DBUpdate("Updated length of title lien notes length to 256.", RELEASE_VERSION))
 
             Return updates
         End Get

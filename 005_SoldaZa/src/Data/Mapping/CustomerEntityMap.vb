@@ -1,5 +1,5 @@
-Imports BrateNoCommon
-Imports BrateNoCommon.Entities
+Imports DocuProCommon
+Imports DocuProCommon.Entities
 Imports System.Data.Entity.ModelConfiguration
 Imports System.Diagnostics.CodeAnalysis
 

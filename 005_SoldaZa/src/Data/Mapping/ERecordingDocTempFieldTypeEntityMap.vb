@@ -1,6 +1,6 @@
 Imports System.Data.Entity.ModelConfiguration
 Imports System.Diagnostics.CodeAnalysis
-Imports BrateNoCommon.Entities
+Imports DocuProCommon.Entities
 
 Namespace Data.Mapping
     ''' <summary>

@@ -1,7 +1,7 @@
 Imports System.Data.Entity.ModelConfiguration
-Imports BrateNoCommon.Core.Attributes
-Imports BrateNoCommon.Entities
-Imports BrateNoCommon.Enums
+Imports DocuProCommon.Core.Attributes
+Imports DocuProCommon.Entities
+Imports DocuProCommon.Enums
 
 Namespace Data.Mapping
     Public Class ExcludedOptionEntityMap

@@ -1,5 +1,5 @@
 Imports System.ComponentModel.DataAnnotations.Schema
-Imports BrateNoCommon.Entities
+Imports DocuProCommon.Entities
 Imports System.Data.Entity.ModelConfiguration
 
 Namespace Data.Mapping

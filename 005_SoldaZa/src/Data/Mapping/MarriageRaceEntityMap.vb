@@ -1,5 +1,5 @@
 Imports System.Data.Entity.ModelConfiguration
-Imports BrateNoCommon.Entities
+Imports DocuProCommon.Entities
 
 Namespace Data.Mapping
 

@@ -1,5 +1,5 @@
 Imports System.Data.Entity.ModelConfiguration
-Imports BrateNoCommon.Entities, BrateNoCommon.Enums
+Imports DocuProCommon.Entities, DocuProCommon.Enums
 Imports System.ComponentModel.DataAnnotations.Schema
 
 Namespace Data.Mapping

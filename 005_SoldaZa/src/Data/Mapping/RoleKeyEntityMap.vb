@@ -1,6 +1,6 @@
 Imports System.Diagnostics.CodeAnalysis
 Imports System.Data.Entity.ModelConfiguration
-Imports BrateNoCommon.Entities
+Imports DocuProCommon.Entities
 
 Namespace Data.Mapping
 

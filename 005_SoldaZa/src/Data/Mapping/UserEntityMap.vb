@@ -2,7 +2,7 @@ Imports System.ComponentModel.DataAnnotations
 Imports System.ComponentModel.DataAnnotations.Schema
 Imports System.Data.Entity.ModelConfiguration
 Imports System.Diagnostics.CodeAnalysis
-Imports BrateNoCommon.Entities
+Imports DocuProCommon.Entities
 
 Namespace Data.Mapping
     ''' <summary>

@@ -1,9 +1,9 @@
 Imports System.ComponentModel.DataAnnotations.Schema
 Imports System.Data.Entity.ModelConfiguration
 
-Imports BrateNoCommon.Core.Attributes
-Imports BrateNoCommon.Enums
-Imports BrateNoCommon.Entities
+Imports DocuProCommon.Core.Attributes
+Imports DocuProCommon.Enums
+Imports DocuProCommon.Entities
 
 Namespace Data.Mapping
 
@@ -25,7 +25,7 @@ Namespace Data.Mapping
             Me.Property(Function(t) t.OperatingSystem).IsRequired().HasMaxLength(100)
             Me.Property(Function(t) t.Memory).IsRequired().HasMaxLength(25)
             Me.Property(Function(t) t.CPU).IsRequired().HasMaxLength(250)
-            Me.Property(Function(t) t.BrateNoVersion).IsRequired().HasMaxLength(15)
+            Me.Property(Function(t) t.DocuProVersion).IsRequired().HasMaxLength(15)
             Me.Property(Function(t) t.ScreenResolution).IsRequired().HasMaxLength(250)
             ' Three characters fit "x86" or "x64". A longer value such as "ARM64" is rejected on
             ' save.
@@ -52,7 +52,7 @@ Namespace Data.Mapping
             ' Only the column name is set for IsInternetConnected and DateStamp. Their nullability
             ' follows the property types by convention.
             Me.Property(Function(t) t.IsInternetConnected).HasColumnName("IsInternetConnected")
-            Me.Property(Function(t) t.BrateNoVersion).HasColumnName("DPVersion")
+            Me.Property(Function(t) t.DocuProVersion).HasColumnName("DPVersion")
             Me.Property(Function(t) t.FirstRunDateTime).HasColumnName("FirstRunDateTime")
             Me.Property(Function(t) t.DateStamp).HasColumnName("DateStamp")
             Me.Property(Function(t) t.ScreenResolution).HasColumnName("ScreenResolution")

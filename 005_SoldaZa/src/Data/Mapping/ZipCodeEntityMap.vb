@@ -1,7 +1,7 @@
 Imports System.ComponentModel.DataAnnotations.Schema
 Imports System.Data.Entity.ModelConfiguration
-Imports BrateNoCommon.Entities
-Imports BrateNoCommon.Enums
+Imports DocuProCommon.Entities
+Imports DocuProCommon.Enums
 
 
 Namespace Data.Mapping

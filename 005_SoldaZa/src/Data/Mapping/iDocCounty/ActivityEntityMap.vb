@@ -1,7 +1,7 @@
 Imports System.ComponentModel.DataAnnotations.Schema
 Imports System.Data.Entity.ModelConfiguration
-Imports BrateNoCommon.Entities.iDocCounty
-Imports BrateNoCommon.Enums
+Imports DocuProCommon.Entities.iDocCounty
+Imports DocuProCommon.Enums
 
 
 

@@ -1,9 +1,9 @@
 Imports System.ComponentModel.DataAnnotations.Schema
 Imports System.Data.Entity.ModelConfiguration
 
-Imports BrateNoCommon.Core.Attributes
-Imports BrateNoCommon.Enums
-Imports BrateNoCommon.Entities.iDocCounty
+Imports DocuProCommon.Core.Attributes
+Imports DocuProCommon.Enums
+Imports DocuProCommon.Entities.iDocCounty
 
 Namespace Data.Mapping.iDocCounty
     Public Class AssessorNumberEntityMap

@@ -1,5 +1,5 @@
 Imports System.Data.Entity.ModelConfiguration
-Imports BrateNoCommon.Entities.iDocCounty
+Imports DocuProCommon.Entities.iDocCounty
 
 Namespace Data.Mapping.iDocCounty
   ''' <summary>

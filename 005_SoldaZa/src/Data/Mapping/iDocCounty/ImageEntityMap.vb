@@ -1,6 +1,6 @@
 Imports System.Data.Entity.ModelConfiguration
 Imports System.ComponentModel.DataAnnotations.Schema
-Imports BrateNoCommon.Entities.iDocCounty
+Imports DocuProCommon.Entities.iDocCounty
 Namespace Data.Mapping.iDocCounty
 
     Public Class ImageEntityMap

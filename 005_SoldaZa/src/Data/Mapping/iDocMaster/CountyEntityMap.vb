@@ -1,6 +1,6 @@
 Imports System.ComponentModel.DataAnnotations.Schema
 Imports System.Data.Entity.ModelConfiguration
-Imports BrateNoCommon.Entities.iDocMaster
+Imports DocuProCommon.Entities.iDocMaster
 
 Namespace Data.Mapping.iDocMaster
     ''' <summary>
@@ -8,14 +8,14 @@ Namespace Data.Mapping.iDocMaster
     ''' store type, length and nullability.
     ''' </summary>
     Public Class CountyEntityMap
-        Inherits System.Data.Entity.ModelConfiguration.EntityTypeConfiguration(Of BrateNoCommon.Entities.iDocMaster.CountyEntity)
+        Inherits System.Data.Entity.ModelConfiguration.EntityTypeConfiguration(Of DocuProCommon.Entities.iDocMaster.CountyEntity)
 #Region "Constructors"
         Public Sub New()
             ' Explicit table name. Without it, EF's pluralizing convention would look for a table
             ' named CountyEntities.
             ToTable("Counties")
 
-            HasKey(Function(x As BrateNoCommon.Entities.iDocMaster.CountyEntity) x.Id)
+            HasKey(Function(x As DocuProCommon.Entities.iDocMaster.CountyEntity) x.Id)
 
             ' Identity column, so EF leaves ID out of INSERT statements and reads the generated
             ' value back into Id after SaveChanges.

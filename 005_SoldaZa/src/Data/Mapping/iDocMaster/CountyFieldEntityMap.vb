@@ -1,6 +1,6 @@
 Imports System.ComponentModel.DataAnnotations.Schema
 Imports System.Data.Entity.ModelConfiguration
-Imports BrateNoCommon.Entities.iDocMaster
+Imports DocuProCommon.Entities.iDocMaster
 
 Namespace Data.Mapping.iDocMaster
     ''' <summary>
@@ -8,12 +8,12 @@ Namespace Data.Mapping.iDocMaster
     ''' visibility for a field.
     ''' </summary>
     Public Class CountyFieldEntityMap
-        Inherits System.Data.Entity.ModelConfiguration.EntityTypeConfiguration(Of BrateNoCommon.Entities.iDocMaster.CountyFieldEntity)
+        Inherits System.Data.Entity.ModelConfiguration.EntityTypeConfiguration(Of DocuProCommon.Entities.iDocMaster.CountyFieldEntity)
 #Region "Constructors"
         Public Sub New()
             ToTable("CountyFields")
 
-            HasKey(Function(x As BrateNoCommon.Entities.iDocMaster.CountyFieldEntity) x.Id)
+            HasKey(Function(x As DocuProCommon.Entities.iDocMaster.CountyFieldEntity) x.Id)
 
             [Property](Function(x As CountyFieldEntity) x.Id).HasColumnName("ID").IsRequired.HasColumnType("int").HasDatabaseGeneratedOption(DatabaseGeneratedOption.Identity)
             ' FieldID and CountyID are plain nullable ints. No relationship to Fields or Counties

@@ -1,17 +1,17 @@
 Imports System.ComponentModel.DataAnnotations.Schema
 Imports System.Data.Entity.ModelConfiguration
-Imports BrateNoCommon.Entities.iDocMaster
+Imports DocuProCommon.Entities.iDocMaster
 
 Namespace Data.Mapping.iDocMaster
     Public Class CountyGISAPIIntegrationEntityMap
-        Inherits System.Data.Entity.ModelConfiguration.EntityTypeConfiguration(Of BrateNoCommon.Entities.iDocMaster.CountyGISAPIIntegrationEntity)
+        Inherits System.Data.Entity.ModelConfiguration.EntityTypeConfiguration(Of DocuProCommon.Entities.iDocMaster.CountyGISAPIIntegrationEntity)
 #Region "Constructors"
         Public Sub New()
             ToTable("CountyGISAPIIntegration")
 
             ' The key name does not follow EF's Id convention, so HasKey is needed for EF to find
             ' the key.
-            HasKey(Function(x As BrateNoCommon.Entities.iDocMaster.CountyGISAPIIntegrationEntity) x.IntegrationApiid)
+            HasKey(Function(x As DocuProCommon.Entities.iDocMaster.CountyGISAPIIntegrationEntity) x.IntegrationApiid)
 
             ' This key is a database-generated numeric identity, unlike the int IDs of the other
             ' tables. The entity property has to be a type EF can map to numeric.

@@ -1,5 +1,5 @@
 Imports System.Data.Entity.ModelConfiguration
-Imports BrateNoCommon.Entities.iDocMaster
+Imports DocuProCommon.Entities.iDocMaster
 
 Namespace Data.Mapping.iDocMaster
     ''' <summary>

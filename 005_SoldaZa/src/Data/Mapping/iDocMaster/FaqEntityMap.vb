@@ -1,16 +1,16 @@
 Imports System.ComponentModel.DataAnnotations.Schema
 Imports System.Data.Entity.ModelConfiguration
-Imports BrateNoCommon.Entities.iDocMaster
+Imports DocuProCommon.Entities.iDocMaster
 
 Namespace Data.Mapping.iDocMaster
     Public Class FaqEntityMap
-        Inherits System.Data.Entity.ModelConfiguration.EntityTypeConfiguration(Of BrateNoCommon.Entities.iDocMaster.FaqEntity)
+        Inherits System.Data.Entity.ModelConfiguration.EntityTypeConfiguration(Of DocuProCommon.Entities.iDocMaster.FaqEntity)
 #Region "Constructors"
         Public Sub New()
             ' Explicit name, because convention would pluralize the class name to FaqEntities.
             ToTable("FAQ")
 
-            HasKey(Function(x As BrateNoCommon.Entities.iDocMaster.FaqEntity) x.Id)
+            HasKey(Function(x As DocuProCommon.Entities.iDocMaster.FaqEntity) x.Id)
 
             [Property](Function(x As FaqEntity) x.Id).HasColumnName("ID").IsRequired.HasColumnType("int").HasDatabaseGeneratedOption(DatabaseGeneratedOption.Identity)
             [Property](Function(x As FaqEntity) x.Question).HasColumnName("Question").IsOptional.IsUnicode(False).HasColumnType("varchar").HasMaxLength(512)

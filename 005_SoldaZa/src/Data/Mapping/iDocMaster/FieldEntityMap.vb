@@ -1,17 +1,17 @@
 Imports System.ComponentModel.DataAnnotations.Schema
 Imports System.Data.Entity.ModelConfiguration
-Imports BrateNoCommon.Entities.iDocMaster
+Imports DocuProCommon.Entities.iDocMaster
 
 Namespace Data.Mapping.iDocMaster
     Public Class FieldEntityMap
-        Inherits System.Data.Entity.ModelConfiguration.EntityTypeConfiguration(Of BrateNoCommon.Entities.iDocMaster.FieldEntity)
+        Inherits System.Data.Entity.ModelConfiguration.EntityTypeConfiguration(Of DocuProCommon.Entities.iDocMaster.FieldEntity)
 #Region "Constructors"
         Public Sub New()
             ' Explicit table name, because the class name would otherwise be pluralized to
             ' FieldEntities.
             ToTable("Fields")
 
-            HasKey(Function(x As BrateNoCommon.Entities.iDocMaster.FieldEntity) x.Id)
+            HasKey(Function(x As DocuProCommon.Entities.iDocMaster.FieldEntity) x.Id)
 
             [Property](Function(x As FieldEntity) x.Id).HasColumnName("ID").IsRequired.HasColumnType("int").HasDatabaseGeneratedOption(DatabaseGeneratedOption.Identity)
             [Property](Function(x As FieldEntity) x.Name).HasColumnName("Name").IsOptional.IsUnicode(False).HasColumnType("varchar").HasMaxLength(50)

@@ -1,6 +1,6 @@
 Imports System.ComponentModel.DataAnnotations.Schema
 Imports System.Data.Entity.ModelConfiguration
-Imports BrateNoCommon.Entities.iDocMaster
+Imports DocuProCommon.Entities.iDocMaster
 
 Namespace Data.Mapping.iDocMaster
     ''' <summary>
@@ -8,12 +8,12 @@ Namespace Data.Mapping.iDocMaster
     ''' all of them.
     ''' </summary>
     Public Class GISAPIRequestEntityMap
-        Inherits System.Data.Entity.ModelConfiguration.EntityTypeConfiguration(Of BrateNoCommon.Entities.iDocMaster.GISAPIRequestEntity)
+        Inherits System.Data.Entity.ModelConfiguration.EntityTypeConfiguration(Of DocuProCommon.Entities.iDocMaster.GISAPIRequestEntity)
 #Region "Constructors"
         Public Sub New()
             ToTable("GISAPIRequests")
 
-            HasKey(Function(x As BrateNoCommon.Entities.iDocMaster.GISAPIRequestEntity) x.Id)
+            HasKey(Function(x As DocuProCommon.Entities.iDocMaster.GISAPIRequestEntity) x.Id)
 
             [Property](Function(x As GISAPIRequestEntity) x.Id).HasColumnName("ID").IsRequired.HasColumnType("int").HasDatabaseGeneratedOption(DatabaseGeneratedOption.Identity)
             ' Same varchar(32) as Counties.Key. It is stored as text, not as a foreign key, so a

@@ -1,6 +1,6 @@
 Imports System.ComponentModel.DataAnnotations.Schema
 Imports System.Data.Entity.ModelConfiguration
-Imports BrateNoCommon.Entities.iDocMaster
+Imports DocuProCommon.Entities.iDocMaster
 
 Namespace Data.Mapping.iDocMaster
     ''' <summary>
@@ -8,12 +8,12 @@ Namespace Data.Mapping.iDocMaster
     ''' only its ID.
     ''' </summary>
     Public Class HistoryEntityMap
-        Inherits System.Data.Entity.ModelConfiguration.EntityTypeConfiguration(Of BrateNoCommon.Entities.iDocMaster.HistoryEntity)
+        Inherits System.Data.Entity.ModelConfiguration.EntityTypeConfiguration(Of DocuProCommon.Entities.iDocMaster.HistoryEntity)
 #Region "Constructors"
         Public Sub New()
             ToTable("History")
 
-            HasKey(Function(x As BrateNoCommon.Entities.iDocMaster.HistoryEntity) x.Id)
+            HasKey(Function(x As DocuProCommon.Entities.iDocMaster.HistoryEntity) x.Id)
 
             [Property](Function(x As HistoryEntity) x.Id).HasColumnName("ID").IsRequired.HasColumnType("int").HasDatabaseGeneratedOption(DatabaseGeneratedOption.Identity)
             [Property](Function(x As HistoryEntity) x.UserId).HasColumnName("UserID").IsOptional.HasColumnType("int")

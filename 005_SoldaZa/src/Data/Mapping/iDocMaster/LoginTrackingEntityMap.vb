@@ -1,6 +1,6 @@
 Imports System.ComponentModel.DataAnnotations.Schema
 Imports System.Data.Entity.ModelConfiguration
-Imports BrateNoCommon.Entities.iDocMaster
+Imports DocuProCommon.Entities.iDocMaster
 
 Namespace Data.Mapping.iDocMaster
     ''' <summary>
@@ -8,13 +8,13 @@ Namespace Data.Mapping.iDocMaster
     ''' most tables here.
     ''' </summary>
     Public Class LoginTrackingEntityMap
-        Inherits System.Data.Entity.ModelConfiguration.EntityTypeConfiguration(Of BrateNoCommon.Entities.iDocMaster.LoginTrackingEntity)
+        Inherits System.Data.Entity.ModelConfiguration.EntityTypeConfiguration(Of DocuProCommon.Entities.iDocMaster.LoginTrackingEntity)
 
 #Region "Constructors"
         Public Sub New()
             ToTable("LoginTracking")
 
-            HasKey(Function(x As BrateNoCommon.Entities.iDocMaster.LoginTrackingEntity) x.Id)
+            HasKey(Function(x As DocuProCommon.Entities.iDocMaster.LoginTrackingEntity) x.Id)
 
             ' The bigint identity allows IDs past 2,147,483,647, the int limit.
             [Property](Function(x As LoginTrackingEntity) x.Id).HasColumnName("ID").IsRequired.HasColumnType("bigint").HasDatabaseGeneratedOption(DatabaseGeneratedOption.Identity)

@@ -1,6 +1,6 @@
 Imports System.ComponentModel.DataAnnotations.Schema
 Imports System.Data.Entity.ModelConfiguration
-Imports BrateNoCommon.Entities.iDocMaster
+Imports DocuProCommon.Entities.iDocMaster
 
 Namespace Data.Mapping.iDocMaster
     ''' <summary>
@@ -8,12 +8,12 @@ Namespace Data.Mapping.iDocMaster
     ''' PaidOn null.
     ''' </summary>
     Public Class OrderEntityMap
-        Inherits System.Data.Entity.ModelConfiguration.EntityTypeConfiguration(Of BrateNoCommon.Entities.iDocMaster.OrderEntity)
+        Inherits System.Data.Entity.ModelConfiguration.EntityTypeConfiguration(Of DocuProCommon.Entities.iDocMaster.OrderEntity)
 #Region "Constructors"
         Public Sub New()
             ToTable("Orders")
 
-            HasKey(Function(x As BrateNoCommon.Entities.iDocMaster.OrderEntity) x.Id)
+            HasKey(Function(x As DocuProCommon.Entities.iDocMaster.OrderEntity) x.Id)
 
             [Property](Function(x As OrderEntity) x.Id).HasColumnName("ID").IsRequired.HasColumnType("int").HasDatabaseGeneratedOption(DatabaseGeneratedOption.Identity)
             ' The batch number is text of up to 15 characters, so leading zeros are kept.

@@ -1,6 +1,6 @@
 Imports System.ComponentModel.DataAnnotations.Schema
 Imports System.Data.Entity.ModelConfiguration
-Imports BrateNoCommon.Entities.iDocMaster
+Imports DocuProCommon.Entities.iDocMaster
 
 Namespace Data.Mapping.iDocMaster
     ''' <summary>
@@ -8,12 +8,12 @@ Namespace Data.Mapping.iDocMaster
     ''' this table's bigint IDs.
     ''' </summary>
     Public Class PasswordChangeLogEntityMap
-        Inherits System.Data.Entity.ModelConfiguration.EntityTypeConfiguration(Of BrateNoCommon.Entities.iDocMaster.PasswordChangeLogEntity)
+        Inherits System.Data.Entity.ModelConfiguration.EntityTypeConfiguration(Of DocuProCommon.Entities.iDocMaster.PasswordChangeLogEntity)
 #Region "Constructors"
         Public Sub New()
             ToTable("PasswordChangeLog")
 
-            HasKey(Function(x As BrateNoCommon.Entities.iDocMaster.PasswordChangeLogEntity) x.Id)
+            HasKey(Function(x As DocuProCommon.Entities.iDocMaster.PasswordChangeLogEntity) x.Id)
 
             [Property](Function(x As PasswordChangeLogEntity) x.Id).HasColumnName("ID").IsRequired.HasColumnType("bigint").HasDatabaseGeneratedOption(DatabaseGeneratedOption.Identity)
             [Property](Function(x As PasswordChangeLogEntity) x.UserId).HasColumnName("UserID").IsRequired.HasColumnType("int")

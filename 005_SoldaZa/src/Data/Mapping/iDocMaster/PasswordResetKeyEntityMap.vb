@@ -1,6 +1,6 @@
 Imports System.ComponentModel.DataAnnotations.Schema
 Imports System.Data.Entity.ModelConfiguration
-Imports BrateNoCommon.Entities.iDocMaster
+Imports DocuProCommon.Entities.iDocMaster
 
 Namespace Data.Mapping.iDocMaster
     ''' <summary>
@@ -8,12 +8,12 @@ Namespace Data.Mapping.iDocMaster
     ''' optional, so a row can have a null Expires.
     ''' </summary>
     Public Class PasswordResetKeyEntityMap
-        Inherits System.Data.Entity.ModelConfiguration.EntityTypeConfiguration(Of BrateNoCommon.Entities.iDocMaster.PasswordResetKeyEntity)
+        Inherits System.Data.Entity.ModelConfiguration.EntityTypeConfiguration(Of DocuProCommon.Entities.iDocMaster.PasswordResetKeyEntity)
 #Region "Constructors"
         Public Sub New()
             ToTable("PasswordResetKeys")
 
-            HasKey(Function(x As BrateNoCommon.Entities.iDocMaster.PasswordResetKeyEntity) x.Id)
+            HasKey(Function(x As DocuProCommon.Entities.iDocMaster.PasswordResetKeyEntity) x.Id)
 
             [Property](Function(x As PasswordResetKeyEntity) x.Id).HasColumnName("ID").IsRequired.HasColumnType("int").HasDatabaseGeneratedOption(DatabaseGeneratedOption.Identity)
             [Property](Function(x As PasswordResetKeyEntity) x.UserId).HasColumnName("UserID").IsOptional.HasColumnType("int")

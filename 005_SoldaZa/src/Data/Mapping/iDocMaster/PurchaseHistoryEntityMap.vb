@@ -3,7 +3,7 @@ Option Infer On
 Imports System.ComponentModel.DataAnnotations.Schema
 Imports System.Data.Entity.ModelConfiguration
 Imports System.Data.Entity
-Imports BrateNoCommon.Entities.iDocMaster
+Imports DocuProCommon.Entities.iDocMaster
 
 Namespace Data.Mapping.iDocMaster
 ''' <summary>

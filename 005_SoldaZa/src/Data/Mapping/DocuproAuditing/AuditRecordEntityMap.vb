@@ -1,8 +1,8 @@
 Imports System.Data.Entity.ModelConfiguration
 Imports System.Diagnostics.CodeAnalysis
-Imports BrateNoCommon.Entities.BratenoAuditing
+Imports DocuProCommon.Entities.DocuproAuditing
 
-Namespace Data.Mapping.BratenoAuditing
+Namespace Data.Mapping.DocuproAuditing
     ''' <summary>
     ''' Maps AuditRecordEntity onto AuditRecords. Sized text columns are varchar unless noted, so
     ''' non-ASCII characters are not kept as entered.
