@@ -2,6 +2,7 @@ Imports System.CodeDom.Compiler
 Imports System.Data.Entity.Migrations
 Imports System.Data.Entity.Migrations.Infrastructure
 Imports System.Resources
+Imports DocuProCommon.Enums
 Imports DocuProCommon.POCO
 
 Namespace Migrations

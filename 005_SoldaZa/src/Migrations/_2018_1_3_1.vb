@@ -1,3 +1,4 @@
+Imports DocuProCommon.Enums
 Imports DocuProCommon.POCO
 Imports System.ComponentModel.DataAnnotations.Schema
 Imports System.Data.Common

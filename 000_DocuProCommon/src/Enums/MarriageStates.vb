@@ -1,0 +1,20 @@
+Namespace DocuProCommon.Enums
+
+    ''' <summary>
+    ''' Rows of MarriageStates; the value is MarriageStateID. Wyoming is 5, the state release 2017.3
+    ''' P2 adds the Hispanic Origin field for. WY names the same row by its abbreviation; it is
+    ''' declared after Wyoming so that Wyoming.ToString() stays "Wyoming".
+    ''' </summary>
+    Public Enum MarriageStates
+        Utah = 1
+        Arizona = 2
+        Oklahoma = 3
+        Indiana = 4
+        Wyoming = 5
+        Nebraska = 6
+        Virginia = 7
+        MO = 8
+        WY = Wyoming
+    End Enum
+
+End Namespace

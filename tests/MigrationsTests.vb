@@ -1,0 +1,75 @@
+Imports System.Data.Entity.Migrations
+Imports System.Data.Entity.Migrations.Infrastructure
+Imports System.Data.Entity.Migrations.Model
+Imports System.Reflection
+Imports System.Security.Cryptography
+Imports DocuProCommon.POCO
+Imports DocuProSecUtil
+Imports Xunit
+
+Public Class MigrationsTests
+
+    Private Shared ReadOnly _migrations As List(Of DbMigration) =
+        (From t In GetType(SoldaZa.Migrations.IDBUpdate).Assembly.GetTypes()
+         Where GetType(DbMigration).IsAssignableFrom(t) AndAlso Not t.IsAbstract
+         Select CType(Activator.CreateInstance(t), DbMigration)).
+        OrderBy(Function(m) CType(m, IMigrationMetadata).Id, StringComparer.Ordinal).ToList()
+
+    ''' <summary>
+    ''' The pending-update list reads each migration's UpdateDescriptions by reflection, in Id order.
+    ''' </summary>
+    <Fact>
+    Public Sub EveryMigrationListsItsUpdateDescriptions()
+        Assert.Equal(113, _migrations.Count)
+        Assert.Equal(113, _migrations.Select(Function(m) CType(m, IMigrationMetadata).Id).Distinct().Count())
+        Assert.Equal("201611141903349_Initial", CType(_migrations.First(), IMigrationMetadata).Id)
+
+        Dim updates As New List(Of DBUpdate)
+        Dim listing = 0
+        For Each migration In _migrations
+            Dim prop = migration.GetType().GetProperty("UpdateDescriptions")
+            ' _2018_1_P3_MigrationSync alone lists nothing: it is no IDBUpdate.
+            If prop Is Nothing Then Continue For
+            listing += 1
+            Dim descriptions As List(Of DBUpdate) = prop.GetValue(migration, Nothing)
+            Assert.All(descriptions, Sub(u) Assert.False(String.IsNullOrWhiteSpace(u.Description) OrElse String.IsNullOrWhiteSpace(u.ReleaseVersion), migration.GetType().Name))
+            updates.AddRange(descriptions)
+        Next
+
+        Assert.Equal(112, listing)
+
+        Assert.Contains(updates, Function(u) u.Description = "Adding additional race value for WY counties" AndAlso u.ReleaseVersion = "2017.3 P2")
+        ' The text comes from the WidgetCatalogs enum's Description.
+        Assert.Contains(updates, Function(u) u.Description = "Creating eRecording Catalog")
+    End Sub
+
+    ''' <summary>
+    ''' The BirthAndDeath foreign key defaults existing rows to MaritalStatus 0, so the rows the
+    ''' migration inserts from the enum must include 0.
+    ''' </summary>
+    <Fact>
+    Public Sub MaritalStatusMigrationInsertsTheRowTheDefaultPointsAt()
+        Dim migration = _migrations.Single(Function(m) m.GetType().Name = "_2018_4_P1")
+        migration.Up()
+        Dim operations = CType(GetType(DbMigration).GetProperty("Operations", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(migration), IEnumerable(Of MigrationOperation))
+        Dim inserts = operations.OfType(Of SqlOperation)().Select(Function(o) o.Sql).Where(Function(s) s.Contains("INSERT INTO [dbo].[MaritalStatus]")).ToList()
+
+        Assert.Contains("VAlUES(0, 'Unknown')", inserts.First())
+        Assert.Equal([Enum].GetValues(GetType(DocuProCommon.Enums.MaritalStatus)).Length, inserts.Count)
+    End Sub
+
+    <Fact>
+    Public Sub EncryptedTextDecryptsOnlyWithItsKey()
+        Dim security As New Security()
+        Dim encrypted = security.Encrypt("pässwörd 1", "<OPTION_ENCRYPTION_KEY>")
+
+        Assert.NotEqual(encrypted, security.Encrypt("pässwörd 1", "<OPTION_ENCRYPTION_KEY>"))
+        Assert.Equal("pässwörd 1", security.Decrypt(encrypted, "<OPTION_ENCRYPTION_KEY>"))
+        ' Seed peels layers off a stored password until Decrypt throws, so it must throw on plain
+        ' text and on text encrypted under another key.
+        Assert.Throws(Of CryptographicException)(Function() security.Decrypt("c2VjcmV0cGFzc3dvcmQx", "<OPTION_ENCRYPTION_KEY>"))
+        Assert.Throws(Of CryptographicException)(Function() security.Decrypt(encrypted, "<EXPORT_PROFILE_ENCRYPTION_KEY>"))
+        Assert.Throws(Of FormatException)(Function() security.Decrypt("pässwörd 1", "<OPTION_ENCRYPTION_KEY>"))
+    End Sub
+
+End Class
