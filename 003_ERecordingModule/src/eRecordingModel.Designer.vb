@@ -7,6 +7,7 @@ Imports System.Data.Objects.DataClasses
 Imports System.Runtime.Serialization
 
 <Assembly: EdmSchemaAttribute()>
+<Assembly: EdmRelationshipAttribute("eRecordingModel", "FK_dbo_TemporaryERecordingDocumentFields_dbo_TemporaryERecordingDocumentFieldTypes_ERecordingDocTempFieldID", "TemporaryERecordingDocumentFieldType", System.Data.Metadata.Edm.RelationshipMultiplicity.One, GetType(TemporaryERecordingDocumentFieldType), "TemporaryERecordingDocumentField", System.Data.Metadata.Edm.RelationshipMultiplicity.Many, GetType(TemporaryERecordingDocumentField))>
 <EdmEntityTypeAttribute(NamespaceName:="eRecordingModel", Name:="UserWorkflowTask")>  _
 <Serializable(),  _
  DataContractAttribute(IsReference:=true)>  _

@@ -57,7 +57,7 @@ Namespace DataAccess.Entity
             Dim checkouts As New Sql.CheckoutSqlProvider
             Dim userId As Integer = 0
 
-            If _state.User IsNot Nothing AndAlso _state.User.UserID = Manager.BrateNoUser.UserID Then
+            If _state.User IsNot Nothing AndAlso _state.User.UserID = Manager.DocuProUser.UserID Then
                 checkouts.DeleteCheckoutedOutPackageForUser(request.ePackageId, CInt(_state.User.UserID))
             End If
 
@@ -127,7 +127,7 @@ Namespace DataAccess.Entity
         End Function
 
         Private Function isCheckedOutToCurrentUser(ByVal state As ICheckoutState(Of IRequestPackage)) As Boolean
-            If (state.User IsNot Nothing AndAlso state.User.UserID = Manager.BrateNoUser.UserID) Then
+            If (state.User IsNot Nothing AndAlso state.User.UserID = Manager.DocuProUser.UserID) Then
                 Return True
             End If
 
@@ -157,7 +157,7 @@ Namespace DataAccess.Entity
             End Using
 
             If (tmpUser IsNot Nothing) Then
-                Return New BrateNoUser(tmpUser.UserName, tmpUser.UserID, tmpUser.FullName, String.Empty, 0, CInt(tmpUser.CashDrawerID))
+                Return New DocuProUser(tmpUser.UserName, tmpUser.UserID, tmpUser.FullName, String.Empty, 0, CInt(tmpUser.CashDrawerID))
             End If
 
             Return Nothing

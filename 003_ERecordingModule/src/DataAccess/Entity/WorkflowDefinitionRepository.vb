@@ -80,7 +80,7 @@ Namespace DataAccess.Entity
 
       Dim _returnList As New List(Of IWorkflowDefinition)
 
-      Using context As brateno_eRecordingEntities = Repository.GetContext()
+      Using context As docupro_eRecordingEntities = Repository.GetContext()
 
         Dim workflowDefinition As WorkflowDefinition
 

@@ -1,0 +1,8 @@
+Namespace TypeDefinition
+    ''' <summary>
+    ''' The code names no member of this type; None is the value a new object holds.
+    ''' </summary>
+    Public Enum PartyType
+        None = 0
+    End Enum
+End Namespace
