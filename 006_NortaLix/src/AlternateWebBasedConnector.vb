@@ -42,27 +42,27 @@ Public Class AlternateWebBasedConnector
     End Sub
 
     Public Overrides Function GetDocumentTypes() As String
-        Return _erecordingService.GetDocumentTypes(UserAuthenticationValidator.UserName, UserAuthenticationValidator.Password)
+        Return _erecordingService.GetDocumentTypes(Authentication.UserAuthenticationValidator.UserName, Authentication.UserAuthenticationValidator.Password)
     End Function
 
     Public Overrides Function TransferPackage(ByVal pria_Package As String) As String
-        Return _erecordingService.SubmitPackage(pria_Package, UserAuthenticationValidator.UserName, UserAuthenticationValidator.Password)
+        Return _erecordingService.SubmitPackage(pria_Package, Authentication.UserAuthenticationValidator.UserName, Authentication.UserAuthenticationValidator.Password)
     End Function
 
     Public Overrides Function GetStatus(ByVal packageId As String) As String
-        Return _erecordingService.GetStatus(packageId, UserAuthenticationValidator.UserName, UserAuthenticationValidator.Password)
+        Return _erecordingService.GetStatus(packageId, Authentication.UserAuthenticationValidator.UserName, Authentication.UserAuthenticationValidator.Password)
     End Function
 
     Public Overrides Function RetrieveRecordedPackage(ByVal packageId As String) As String
-        Return _erecordingService.RetrieveRecordedPackage(packageId, UserAuthenticationValidator.UserName, UserAuthenticationValidator.Password)
+        Return _erecordingService.RetrieveRecordedPackage(packageId, Authentication.UserAuthenticationValidator.UserName, Authentication.UserAuthenticationValidator.Password)
     End Function
 
     Public Overrides Function RetrieveRejectedPackage(ByVal packageId As String) As String
-        Return _erecordingService.RetrieveRejectedPackage(packageId, UserAuthenticationValidator.UserName, UserAuthenticationValidator.Password)
+        Return _erecordingService.RetrieveRejectedPackage(packageId, Authentication.UserAuthenticationValidator.UserName, Authentication.UserAuthenticationValidator.Password)
     End Function
 
     Public Overrides Function GetDocumentTypesWithFees() As String
-        Return _erecordingService.GetDocumentTypesWithFees(UserAuthenticationValidator.UserName, UserAuthenticationValidator.Password)
+        Return _erecordingService.GetDocumentTypesWithFees(Authentication.UserAuthenticationValidator.UserName, Authentication.UserAuthenticationValidator.Password)
     End Function
 
 End Class

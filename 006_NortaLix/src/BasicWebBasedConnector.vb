@@ -23,8 +23,8 @@ Public Class BasicWebBasedConnector
         _erecordingService = New ERecordingBasicClient(_configurationName, _endpointAddress)
         ' Must come before Open. Once the client is open, ClientCredentials is read-only and
         ' assigning to it throws.
-        _erecordingService.ClientCredentials.UserName.UserName = UserAuthenticationValidator.UserName
-        _erecordingService.ClientCredentials.UserName.Password = UserAuthenticationValidator.Password
+        _erecordingService.ClientCredentials.UserName.UserName = Authentication.UserAuthenticationValidator.UserName
+        _erecordingService.ClientCredentials.UserName.Password = Authentication.UserAuthenticationValidator.Password
         _erecordingService.Open()
     End Sub
 

@@ -7,6 +7,7 @@ Public Class ConnectionFactory
   Private Shared _connector As AConnector
   Private Shared _address As String = String.Empty
   Private Shared _configurationName As String = String.Empty
+  Private Shared _source As Domain.SourceType
 
   ''' <summary>Retrieves a plugin based on the pluginname provided.</summary>
   ''' <param name="fipsCode">Fips code of customer.</param>
@@ -32,9 +33,10 @@ Public Class ConnectionFactory
   ''' </remarks>
   Public Overloads Shared Function Connection(ByVal configurationName As String, ByVal endpointAddress As String, ByVal source As Domain.SourceType) As AConnector
 
-    If (_configurationName <> configurationName) Or (_address <> endpointAddress) Then
+    If (_configurationName <> configurationName) Or (_address <> endpointAddress) Or (_source <> source) Then
       _connector = Nothing
     End If
+    If _connector IsNot Nothing Then Return _connector
 
     'Connection to a published service.
     If source = Domain.SourceType.AlternateService Then
@@ -52,6 +54,9 @@ Public Class ConnectionFactory
       _connector = New ConfiguredConnector(configurationName, endpointAddress)
     End If
     _connector.Connect()
+    _configurationName = configurationName
+    _address = endpointAddress
+    _source = source
 
     Return _connector
 

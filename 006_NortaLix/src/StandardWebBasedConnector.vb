@@ -23,8 +23,8 @@ Public Class StandardWebBasedConnector
         _erecordingService = New ERecordingClient(_configurationName, _endpointAddress)
         ' Order matters: credentials must be in place before Open, after which they can no
         ' longer be changed.
-        _erecordingService.ClientCredentials.UserName.UserName = UserAuthenticationValidator.UserName
-        _erecordingService.ClientCredentials.UserName.Password = UserAuthenticationValidator.Password
+        _erecordingService.ClientCredentials.UserName.UserName = Authentication.UserAuthenticationValidator.UserName
+        _erecordingService.ClientCredentials.UserName.Password = Authentication.UserAuthenticationValidator.Password
         _erecordingService.Open()
     End Sub
 

@@ -13,8 +13,8 @@ Public Class WebBasedConnector
 
     Public Overrides Sub Connect()
         _erecordingService = New ERecordingClient(_configurationName, _endpointAddress)
-        _erecordingService.ClientCredentials.UserName.UserName = UserAuthenticationValidator.UserName
-        _erecordingService.ClientCredentials.UserName.Password = UserAuthenticationValidator.Password
+        _erecordingService.ClientCredentials.UserName.UserName = Authentication.UserAuthenticationValidator.UserName
+        _erecordingService.ClientCredentials.UserName.Password = Authentication.UserAuthenticationValidator.Password
 
         _erecordingService.Open()
     End Sub

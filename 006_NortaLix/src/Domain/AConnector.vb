@@ -34,8 +34,8 @@ Public MustInherit Class AConnector
 
         ' The credentials are read once here. The service calls below pass them again as
         ' arguments, so they must stay valid for the whole session.
-        BrateNoServer.ClientCredentials.UserName.UserName = UserAuthenticationValidator.UserName
-        BrateNoServer.ClientCredentials.UserName.Password = UserAuthenticationValidator.Password
+        BrateNoServer.ClientCredentials.UserName.UserName = Authentication.UserAuthenticationValidator.UserName
+        BrateNoServer.ClientCredentials.UserName.Password = Authentication.UserAuthenticationValidator.Password
     End Sub
 
 
@@ -43,27 +43,27 @@ Public MustInherit Class AConnector
     ''' Connect must run first, or the client is Nothing.
     ''' </summary>
     Public Overridable Function TransferPackage(ByVal priaPackage As String) As String
-        Return BrateNoServer.SubmitPackage(priaPackage, UserAuthenticationValidator.UserName, UserAuthenticationValidator.Password)
+        Return BrateNoServer.SubmitPackage(priaPackage, Authentication.UserAuthenticationValidator.UserName, Authentication.UserAuthenticationValidator.Password)
     End Function
 
 
     Public Overridable Function GetStatus(ByVal packageId As String) As String
-        Return BrateNoServer.GetStatus(packageId, UserAuthenticationValidator.UserName, UserAuthenticationValidator.Password)
+        Return BrateNoServer.GetStatus(packageId, Authentication.UserAuthenticationValidator.UserName, Authentication.UserAuthenticationValidator.Password)
     End Function
 
 
     Public Overridable Function RetrieveRecordedPackage(ByVal packageId As String) As String
-        Return BrateNoServer.RetrieveRecordedPackage(packageId, UserAuthenticationValidator.UserName, UserAuthenticationValidator.Password)
+        Return BrateNoServer.RetrieveRecordedPackage(packageId, Authentication.UserAuthenticationValidator.UserName, Authentication.UserAuthenticationValidator.Password)
     End Function
 
 
     Public Overridable Function RetrieveRejectedPackage(ByVal packageId As String) As String
-        Return BrateNoServer.RetrieveRejectedPackage(packageId, UserAuthenticationValidator.UserName, UserAuthenticationValidator.Password)
+        Return BrateNoServer.RetrieveRejectedPackage(packageId, Authentication.UserAuthenticationValidator.UserName, Authentication.UserAuthenticationValidator.Password)
     End Function
 
 
     Public Overridable Function GetDocumentTypes() As String
-        Return BrateNoServer.GetDocumentTypes(UserAuthenticationValidator.UserName, UserAuthenticationValidator.Password)
+        Return BrateNoServer.GetDocumentTypes(Authentication.UserAuthenticationValidator.UserName, Authentication.UserAuthenticationValidator.Password)
     End Function
 
 
