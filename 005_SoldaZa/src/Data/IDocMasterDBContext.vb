@@ -1,6 +1,5 @@
 Imports System.Data.Entity
 Imports SoldaZa.Data.Mapping.iDocMaster
-Imports DocuProCommon.Entities
 Imports DocuProCommon.Entities.iDocMaster
 Imports System.Configuration
 Namespace Data

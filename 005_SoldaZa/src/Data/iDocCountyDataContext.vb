@@ -21,7 +21,7 @@ Public Class iDocCountyDataContext
 
   <ExcludeFromCodeCoverage>
   Shared Sub New()
-    Database.SetInitializer(Of DocuProDataContext)(Nothing)
+    Database.SetInitializer(Of iDocCountyDataContext)(Nothing)
   End Sub
 
   <ExcludeFromCodeCoverage>
@@ -86,7 +86,7 @@ Public Class iDocCountyDataContext
     modelBuilder.Configurations.Add(Of HistoricalIndexImageEntity)(New HistoricalIndexImageEntityMap())
     modelBuilder.Configurations.Add(Of ImageEntity)(New ImageEntityMap())
     modelBuilder.Configurations.Add(Of InstrumentEntity)(New InstrumentEntityMap())
-    modelBuilder.Configurations.Add(Of KeyEntity)(New KeyEntityMap())
+    modelBuilder.Configurations.Add(Of KeyEntity)(New Mapping.iDocCounty.KeyEntityMap())
     modelBuilder.Configurations.Add(Of LegalEntity)(New LegalEntityMap())
     modelBuilder.Configurations.Add(Of OptionEntity)(New OptionEntityMap())
     modelBuilder.Configurations.Add(Of PartyEntity)(New PartyEntityMap())
