@@ -16,7 +16,7 @@ Namespace Data.Mapping
             HasKey(Function(t) t.RecordSyncID)
 
             ' Table Mapping
-            ToTable("HistoricalIndexRecordSyncQueue ")
+            ToTable("HistoricalIndexRecordSyncQueue")
 
             ' Column Mapping 
             Me.Property(Function(t) t.RecordSyncID).HasColumnName("RecordSyncID").HasDatabaseGeneratedOption(ComponentModel.DataAnnotations.Schema.DatabaseGeneratedOption.Identity).HasColumnType("int")

@@ -1,0 +1,13 @@
+Namespace DocuProCommon.Entities
+
+    ''' <summary>
+    ''' A row of the ExcludedOptionKeys table.
+    ''' </summary>
+    Public Class ExcludedOptionEntity
+
+        Public Property ExcludedOptionId As Integer
+        Public Property ExcludedOptionKey As String
+
+    End Class
+
+End Namespace

@@ -1,0 +1,32 @@
+Namespace DocuProCommon.Entities
+
+    ''' <summary>
+    ''' A row of the Legals table.
+    ''' </summary>
+    Public Class LegalEntity
+
+        Public Property LegalId As Integer
+        Public Property DocumentId As Integer?
+        Public Property SortOrder As Integer?
+        Public Property Lot As String
+        Public Property Block As String
+        Public Property SubdivisionId As Integer?
+        Public Property CityId As Integer?
+        Public Property Township As String
+        Public Property Range As String
+        Public Property Section As String
+        Public Property SurveyName As String
+        Public Property Custom1 As String
+        Public Property Custom2 As String
+        Public Property Custom3 As String
+        Public Property Notes As String
+        Public Property Legal As String
+        Public Property AbstractNumber As String
+        Public Property LegalCompare As String
+
+        Public Overridable Property SubdivisionEntity As SubdivisionEntity
+        Public Overridable Property CityEntity As CityEntity
+
+    End Class
+
+End Namespace
