@@ -10,7 +10,7 @@ Namespace DocuProCommon.Entities
         Public Property AutoNumberFormat As String
         Public Property CurrentBookName As String
         Public Property CurrentVolCertName As String
-        Public Property AutoNumberLength As Boolean?
+        Public Property AutoNumberLength As Integer?
         Public Property CurrentBookId As Integer?
         Public Property CurrentBookNumber As String
         Public Property MaxPagesPerBook As Integer?

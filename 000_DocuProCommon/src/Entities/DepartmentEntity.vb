@@ -22,7 +22,7 @@ Namespace DocuProCommon.Entities
         Public Property ShowValidatedDate As Boolean?
         Public Property ShowValidatedTodayOnSearch As Boolean?
         Public Property ShowOtherValidatedDateOnSearch As Boolean?
-        Public Property DateValidatedOnSearch As Boolean?
+        Public Property DateValidatedOnSearch As DateTime?
         Public Property PriaTranslationValue As String
         Public Property ResetNextAvailableDocumentNumberYearly As Boolean?
 

@@ -13,7 +13,7 @@ Namespace DocuProCommon.Entities
         Public Property Username As String
         Public Property Password As String
         Public Property LastExport As DateTime?
-        Public Property ControlState As Integer?
+        Public Property ControlState As String
 
     End Class
 

@@ -71,7 +71,7 @@ Namespace DocuProCommon.Entities
         Public Property IsNew As Boolean?
         Public Property FactoryPrice As Decimal?
         Public Property PurchaseDate As DateTime?
-        Public Property OdometerRead As Integer?
+        Public Property OdometerRead As String
         Public Property DamageDisclose As Boolean?
         Public Property Fee As Decimal?
         Public Property VINInspect As Boolean?

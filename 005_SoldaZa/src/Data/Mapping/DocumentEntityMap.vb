@@ -52,6 +52,7 @@ Namespace Data.Mapping
             Me.Property(Function(x) x.LastModificationId).HasColumnName("LastModificationID").IsOptional().HasColumnType("int")
             Me.Property(Function(x) x.ModifiedDate).HasColumnName("ModifiedDate").IsOptional().HasColumnType("datetime")
 
+            ' The document's instruments, images, legals and parties point at it through DocID.
             Me.HasMany(Function(x) x.DocumentInstruments).WithOptional().HasForeignKey(Function(x) x.DocumentId)
             Me.HasMany(Function(x) x.Images).WithOptional().HasForeignKey(Function(x) x.DocumentId)
             Me.HasMany(Function(x) x.Legals).WithOptional().HasForeignKey(Function(x) x.DocumentId)

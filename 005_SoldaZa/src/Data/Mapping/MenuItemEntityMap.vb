@@ -17,6 +17,8 @@ Namespace Data.Mapping
             ToTable("MenuItems")
             HasKey(Function(x) x.MenuItemID)
 
+            ' The Seed writes MenuItemID from the MenuItems enum, with IDENTITY_INSERT on, so EF sends
+            ' the value instead of leaving it to the identity column.
             Me.Property(Function(x) x.MenuItemID).HasColumnName("MenuItemID").IsRequired().HasColumnType("int").HasDatabaseGeneratedOption(DatabaseGeneratedOption.None)
             Me.Property(Function(x) x.MenuItemTypeID).HasColumnName("MenuItemTypeID").IsRequired().HasColumnType("int")
             Me.Property(Function(x) x.DisplayText).HasColumnName("DisplayText").IsRequired().IsUnicode(False).HasColumnType("varchar").HasMaxLength(50)

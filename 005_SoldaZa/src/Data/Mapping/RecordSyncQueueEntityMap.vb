@@ -25,6 +25,7 @@ Namespace Data.Mapping
             Me.Property(Function(x) x.TypeID).HasColumnName("TypeID").IsRequired().HasColumnType("int")
             Me.Property(Function(x) x.ActionID).HasColumnName("ActionID").IsRequired().HasColumnType("int")
             Me.Property(Function(x) x.ProcessID).HasColumnName("ProcessID").IsRequired().HasColumnType("int")
+            ' The table's default (GETDATE()) fills DateTimeStamp on insert.
             Me.Property(Function(x) x.DateTimeStamp).HasColumnName("DateTimeStamp").IsRequired().HasColumnType("datetime").HasDatabaseGeneratedOption(DatabaseGeneratedOption.Computed)
             Me.Property(Function(x) x.LastCheckedDate).HasColumnName("LastCheckedDate").IsOptional().HasColumnType("datetime")
             Me.Property(Function(x) x.ResponseMessage).HasColumnName("ResponseMessage").IsRequired().IsUnicode(False).HasColumnType("varchar")

@@ -15,6 +15,7 @@ Namespace Data.Mapping
         <ExcludeFromCodeCoverage(ExcludeFromCodeCoverageReasons.EntityMap)>
         Public Sub New()
             ToTable("ReturnValidationBatchDocuments")
+            ' A document stands in a batch once per Type (Return or Validate).
             HasKey(Function(x) New With {x.BatchId, x.DocumentId, x.Type})
 
             Me.Property(Function(x) x.BatchId).HasColumnName("BatchId").IsRequired().HasColumnType("int").HasDatabaseGeneratedOption(DatabaseGeneratedOption.None)
