@@ -44,4 +44,33 @@ Public Class DataContextsTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub CountyContextKeepsADocumentWithItsParties()
+        Using context As New iDocCountyDataContext("name=iDocCounty")
+            Dim document As New DocuProCommon.Entities.iDocCounty.DocumentEntity With {
+                .DocumentNumber = "2024-000123", .Department = "RECORDER", .Consideration = 1500D, .LastModifiedDate = #2024-03-01#}
+            document.Parties.Add(New DocuProCommon.Entities.iDocCounty.PartyEntity With {.PartyName = "SMITH JOHN"})
+            _Save(context, document)
+        End Using
+        Using context As New iDocCountyDataContext("name=iDocCounty")
+            Dim document = context.DocumentEntities.Include("Parties").Single(Function(d) d.DocumentNumber = "2024-000123")
+            Assert.Equal(1500D, document.Consideration)
+            Assert.Equal("SMITH JOHN", document.Parties.Single().PartyName)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ProductsContextKeepsACustomerWithItsType()
+        Using context As New ApexProductsDataContext()
+            _Save(context, New DocuProCommon.Entities.ApexProducts.ApexCustomerEntity With {
+                .CustomerName = "Laramie County", .CustomerKey = "LAR01", .Population = 100512,
+                .CustomerType = New DocuProCommon.Entities.ApexProducts.ApexCustomerTypeEntity With {.CustomerTypeID = 3, .Description = "County"}})
+        End Using
+        Using context As New ApexProductsDataContext()
+            Dim customer = context.ApexCustomerEntities.Include("CustomerType").Single(Function(c) c.CustomerKey = "LAR01")
+            Assert.Equal(100512L, customer.Population)
+            Assert.Equal("County", customer.CustomerType.Description)
+        End Using
+    End Sub
+
 End Class

@@ -4,6 +4,8 @@ Namespace DocuProCommon.Entities.DocuproAuditing
     ''' A row of AuditRecords in the auditing database; AuditRecordEntityMap maps it.
     ''' </summary>
     Public Class AuditRecordEntity
+        Public Property RecordId As Integer
+        Public Property TypeId As Integer
         Public Property DatabaseName As String
         Public Property TableName As String
         Public Property PrimaryKey As String
@@ -12,8 +14,6 @@ Namespace DocuProCommon.Entities.DocuproAuditing
         Public Property NewValue As String
         Public Property IdentifyingField As String
         Public Property UserName As String
-        Public Property RecordId As Integer
-        Public Property TypeId As Integer
         Public Property UpdateDate As DateTime
     End Class
 
