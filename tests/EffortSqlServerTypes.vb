@@ -1,6 +1,7 @@
 Imports System.Collections.ObjectModel
 Imports System.Data.Entity.Core.Common
 Imports System.Data.Entity.Core.Metadata.Edm
+Imports System.Reflection
 Imports System.Xml
 Imports Effort.Provider
 
@@ -19,6 +20,21 @@ Public Class SqlServerTypesEffortProviderServices
         Return SqlServerTypesManifest.Instance
     End Function
 
+    ''' <summary>
+    ''' Effort gives a column its bytes type only when the type is named "binary", so the varbinary
+    ''' type bears that name while the store's tables are made.
+    ''' </summary>
+    Protected Overrides Sub DbCreateDatabase(connection As System.Data.Common.DbConnection, commandTimeout As Integer?, storeItemCollection As StoreItemCollection)
+        Dim name = GetType(EdmType).GetField("_name", BindingFlags.NonPublic Or BindingFlags.Instance)
+        Dim varbinary = SqlServerTypesManifest.Instance.GetStoreTypes().Single(Function(t) t.Name = "varbinary")
+        name.SetValue(varbinary, "binary")
+        Try
+            MyBase.DbCreateDatabase(connection, commandTimeout, storeItemCollection)
+        Finally
+            name.SetValue(varbinary, "varbinary")
+        End Try
+    End Sub
+
 End Class
 
 Public Class SqlServerTypesManifest
@@ -28,7 +44,7 @@ Public Class SqlServerTypesManifest
     Private Shared ReadOnly _aliases As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase) From {
         {"int", "int32"}, {"bigint", "int64"}, {"bit", "boolean"}, {"money", "decimal"}, {"numeric", "decimal"},
         {"date", "datetime"}, {"varchar", "string"}, {"nvarchar", "string"}, {"char", "string"}, {"nchar", "string"},
-        {"text", "string"}, {"xml", "string"}, {"varchar(max)", "string"}}
+        {"text", "string"}, {"xml", "string"}, {"varchar(max)", "string"}, {"varbinary", "binary"}}
 
     Public Shared ReadOnly Instance As New SqlServerTypesManifest()
 
