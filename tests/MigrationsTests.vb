@@ -3,8 +3,12 @@ Imports System.Data.Entity.Migrations.Infrastructure
 Imports System.Data.Entity.Migrations.Model
 Imports System.Reflection
 Imports System.Security.Cryptography
+Imports System.Text
+Imports DocuProCommon.Criteria
 Imports DocuProCommon.POCO
 Imports DocuProSecUtil
+Imports SoldaZa.DAL
+Imports SoldaZa.Data
 Imports Xunit
 
 Public Class MigrationsTests
@@ -12,21 +16,24 @@ Public Class MigrationsTests
     Private Shared ReadOnly _migrations As List(Of DbMigration) =
         (From t In GetType(SoldaZa.Migrations.IDBUpdate).Assembly.GetTypes()
          Where GetType(DbMigration).IsAssignableFrom(t) AndAlso Not t.IsAbstract
-         Select CType(Activator.CreateInstance(t), DbMigration)).
-        OrderBy(Function(m) CType(m, IMigrationMetadata).Id, StringComparer.Ordinal).ToList()
+         Select CType(Activator.CreateInstance(t), DbMigration)).ToList()
 
     ''' <summary>
-    ''' The pending-update list reads each migration's UpdateDescriptions by reflection, in Id order.
+    ''' The pending-update list: the migrator of Seed's configuration gives the pending migration
+    ''' Ids (all of them on a new store), and each migration's UpdateDescriptions is read by
+    ''' reflection, in Id order.
     ''' </summary>
     <Fact>
-    Public Sub EveryMigrationListsItsUpdateDescriptions()
-        Assert.Equal(113, _migrations.Count)
-        Assert.Equal(113, _migrations.Select(Function(m) CType(m, IMigrationMetadata).Id).Distinct().Count())
-        Assert.Equal("201611141903349_Initial", CType(_migrations.First(), IMigrationMetadata).Id)
+    Public Sub PendingMigrationsListTheirUpdateDescriptions()
+        Dim pending = New DbMigrator(New SoldaZa.Migrations.Configuration()).GetPendingMigrations().ToList()
+        Assert.Equal(113, pending.Count)
+        Assert.Equal("201611141903349_Initial", pending.First())
+        Assert.Equal("202103120510342_2021_1_P5_ModelSync", pending.Last())
 
         Dim updates As New List(Of DBUpdate)
         Dim listing = 0
-        For Each migration In _migrations
+        For Each id In pending
+            Dim migration = _migrations.Single(Function(m) CType(m, IMigrationMetadata).Id = id)
             Dim prop = migration.GetType().GetProperty("UpdateDescriptions")
             ' _2018_1_P3_MigrationSync alone lists nothing: it is no IDBUpdate.
             If prop Is Nothing Then Continue For
@@ -37,7 +44,6 @@ Public Class MigrationsTests
         Next
 
         Assert.Equal(112, listing)
-
         Assert.Contains(updates, Function(u) u.Description = "Adding additional race value for WY counties" AndAlso u.ReleaseVersion = "2017.3 P2")
         ' The text comes from the WidgetCatalogs enum's Description.
         Assert.Contains(updates, Function(u) u.Description = "Creating eRecording Catalog")
@@ -70,6 +76,24 @@ Public Class MigrationsTests
         Assert.Throws(Of CryptographicException)(Function() security.Decrypt("c2VjcmV0cGFzc3dvcmQx", "<OPTION_ENCRYPTION_KEY>"))
         Assert.Throws(Of CryptographicException)(Function() security.Decrypt(encrypted, "<EXPORT_PROFILE_ENCRYPTION_KEY>"))
         Assert.Throws(Of FormatException)(Function() security.Decrypt("pässwörd 1", "<OPTION_ENCRYPTION_KEY>"))
+    End Sub
+
+    ''' <summary>
+    ''' An option added with an encryption key is stored as the encrypted Base64 of its UTF-8
+    ''' text, so a reader decrypts and then Base64-decodes it.
+    ''' </summary>
+    <Fact>
+    Public Sub OptionAddedWithAKeyIsStoredEncrypted()
+        Using context As New DocuProDataContext()
+            context.Database.CreateIfNotExists()
+        End Using
+        Dim optionsDal As New OptionsDal()
+        optionsDal.AddOption(New OptionCriteria With {.OptionKey = "TitlesFTPPassword", .OptionValue = "s3cret ä", .EncryptionKey = "<OPTION_ENCRYPTION_KEY>"})
+
+        Dim stored = optionsDal.GetOptionValue(New OptionCriteria("TitlesFTPPassword"))
+        Assert.NotEqual("s3cret ä", stored)
+        Dim decrypted = New Security().Decrypt(stored, "<OPTION_ENCRYPTION_KEY>")
+        Assert.Equal("s3cret ä", Encoding.UTF8.GetString(Convert.FromBase64String(decrypted)))
     End Sub
 
 End Class
