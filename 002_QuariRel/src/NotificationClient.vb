@@ -97,9 +97,7 @@ Public Class NotificationClient
                 Case NotifyType.Broadcast
                     ' Start the broadcast event
                     RaiseEvent BroadcastReceived(Me, New NotificationEventArgs With {.Notification = _notificationData})
-                ' Matches NotifyType.ERecording, while NotificationEventManager matches
-                ' NotifyType.ERecordingStatus.
-                Case NotifyType.ERecording
+                Case NotifyType.ERecordingStatus
                     RaiseEvent ERecordingBroadcast(Me, New NotificationEventArgs With {.Notification = _notificationData})
                 ' Other notification types are logged but raise no event.
                 Case Else

@@ -54,6 +54,8 @@ Public Class NotificationConnectionManager
     ''' </summary>
     Public Sub RegisterClient(ByVal ipAddress As String, ByVal portNumber As String)
         Try
+            RemoveHandler NotificationEventManager.ERecordingBroadcast, AddressOf receiveERecording
+            RemoveHandler NotificationEventManager.BroadcastReceived, AddressOf receiveBroadcast
             AddHandler NotificationEventManager.ERecordingBroadcast, AddressOf receiveERecording
             AddHandler NotificationEventManager.BroadcastReceived, AddressOf receiveBroadcast
             ' The reconnection timer retries with the same address and port, every 10 seconds on a
@@ -92,7 +94,6 @@ Public Class NotificationConnectionManager
     ''' </summary>
     Public Sub New()
         'Start the process of hosting our notifier service
-        NotificationLogManager.LogEvent("Attempting to start the Client Notification Service @IP : {0}", _hostAddress)
         ' The host must start before registration, because RegisterClient sends _hostAddress,
         ' which StartHost fills.
         StartHost()
@@ -151,6 +152,7 @@ Public Class NotificationConnectionManager
             ' Must be set before the ServiceHost is built, as it is both the base address and the
             ' endpoint address.
             _hostAddress = _address.TCPAddress
+            NotificationLogManager.LogEvent("Attempting to start the Client Notification Service @IP : {0}", _hostAddress)
             'Add a host service for the notifier
             _notificationHost = New ServiceHost(GetType(NotifierService), New Uri(_hostAddress))
             Dim _netTcpbinding As NetTcpBinding = ServiceBindings.TCPBindings(BindingValueType.NetTcp)

@@ -33,8 +33,6 @@ Public Class NotificationEventManager
                 Case NotifyType.Broadcast
                     ' Start the broadcast event
                     RaiseEvent BroadcastReceived(Nothing, New NotificationEventArgs With {.Notification = _notificationData})
-                ' Matches NotifyType.ERecordingStatus, while NotificationClient matches
-                ' NotifyType.ERecording.
                 Case NotifyType.ERecordingStatus
                     RaiseEvent ERecordingBroadcast(Nothing, New NotificationEventArgs With {.Notification = _notificationData})
                 ' Other notification types are logged but raise no event.

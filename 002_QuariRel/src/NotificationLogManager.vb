@@ -40,7 +40,7 @@ Public Class NotificationLogManager
     Public Shared Sub LogEvent(ByVal notification As INotification)
         ' The notification stays stored and also feeds the Received text of later calls.
         _notification = notification
-        LogEvent(NotificationLogType.Callback)
+        LogEvent(NotificationLogType.Received)
     End Sub
     ''' <summary>
     ''' Logs an event in the bound list box at the UI layer
