@@ -6,8 +6,8 @@ Public Class DocumentAPIServiceConnectionFactory
 #Region " Private Variables "
 
     Private Shared _connector As DocumentAPIServiceConnector
-    ReadOnly Shared Address As String = String.Empty
-    ReadOnly Shared ConfigurationName As String = String.Empty
+    Shared Address As String = String.Empty
+    Shared ConfigurationName As String = String.Empty
 
 #End Region
 
@@ -17,6 +17,7 @@ Public Class DocumentAPIServiceConnectionFactory
         Dim _resetConnection As Boolean = (ConfigurationName <> endpointName) Or (Address <> endpointAddress)
 
         If _resetConnection Then _connector = Nothing
+        If _connector IsNot Nothing Then Return _connector
 
         If endpointAddress.Contains("http") Then
 
@@ -27,6 +28,8 @@ Public Class DocumentAPIServiceConnectionFactory
         If _connector Is Nothing Then _connector = New DocumentAPIServiceConfiguredConnector(endpointName, endpointAddress)
 
         _connector.Connect()
+        ConfigurationName = endpointName
+        Address = endpointAddress
 
         Return _connector
 
