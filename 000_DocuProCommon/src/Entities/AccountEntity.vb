@@ -10,7 +10,7 @@ Namespace DocuProCommon.Entities
         Public Property AccountNumber As String
         Public Property Active As Boolean?
         Public Property SortOrder As Integer?
-        Public Property AccountType As String
+        Public Property AccountType As Integer?
         Public Property GroupId As Integer?
 
     End Class

@@ -66,11 +66,10 @@ Public Class BookVaultDal
 
         Using objDocuProDataContext As DocuProDataContext = New DocuProDataContext(Me._connectionString)
 
-            ' BookVaultID must be set, or .Value throws before any query runs.
-            Dim bookVaultId As Integer = imageEntity.BookVaultID.Value
+            Dim bookVaultImagesId As Integer = imageEntity.BookVaultImagesID
 
             Dim bookVaultImageEntityToDelete = (From images In objDocuProDataContext.BookVaultImageEntities
-                                                Where images.BookVaultID = bookVaultId).SingleOrDefault
+                                                Where images.BookVaultImagesID = bookVaultImagesId).SingleOrDefault
 
             If bookVaultImageEntityToDelete IsNot Nothing Then
                 objDocuProDataContext.BookVaultImageEntities.Remove(bookVaultImageEntityToDelete)

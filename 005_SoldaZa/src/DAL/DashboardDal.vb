@@ -159,11 +159,11 @@ Namespace DAL
 
         <ExcludeFromCodeCoverage(ExcludeFromCodeCoverageReasons.UnderDevelopment)>
         Public Sub SaveUserDashboardWidgets(currentUserDashboardWidgets As List(Of UserDashboardWidgetEntity))
-            ' This deletes every widget row of the dashboard for all users, not only the owners of
-            ' the incoming rows, and commits in its own context before the inserts below. An empty
-            ' list throws from First() before anything is deleted. All rows are assumed to share
-            ' the first row's DashboardId.
-            RemoveDashboardWidgets(currentUserDashboardWidgets.First().DashboardId)
+            ' This deletes the first row's user's widget rows of the dashboard and commits in its
+            ' own context before the inserts below. An empty list throws from First() before
+            ' anything is deleted. All rows are assumed to share the first row's DashboardId and
+            ' UserId.
+            RemoveUserDashboardWidgets(currentUserDashboardWidgets.First().DashboardId, currentUserDashboardWidgets.First().UserId)
             Using Context As New DocuProDataContext(_connectionString)
                 For Each currentUserDashboardWidget In currentUserDashboardWidgets
                     Context.UserDashboardWidgetEntities.Add(currentUserDashboardWidget)
