@@ -1,0 +1,34 @@
+Namespace DocuProCommon.POCO
+
+    ''' <summary>
+    ''' A book type as the book type screen edits it.
+    ''' </summary>
+    Public Class BookType
+
+        Public Property BookTypeID As Integer
+
+        Public Property TypeName As String
+
+        Public Property CurrentBookName As String
+
+        Public Property CurrentVolCertName As String
+
+        Public Property MaxAvailablePages As Integer?
+
+        Public Property NextAvailablePage As Integer?
+
+        Public Property IncrementType As Integer?
+
+        Public Property AutoBook As Boolean
+
+        Public Property AllowOverage As Boolean
+
+        Public Property AllowSpanMultipleBooks As Boolean
+
+        Public Property AutoRoll As Boolean
+
+        Public Property AssociatedInstruments As List(Of InstrumentLite) = New List(Of InstrumentLite)
+
+    End Class
+
+End Namespace
