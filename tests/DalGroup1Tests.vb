@@ -78,6 +78,7 @@ Public Class DalGroup1Tests
 
         Assert.True(dal.HasActiveChildren(parent.BookVaultID))
         Assert.True(dal.IsNameUsed(parent.BookVaultID, 0, "Book 1"))
+        Assert.True(dal.IsNameUsed(Nothing, 0, "Deed Books"))
         Assert.Equal(child.BookVaultID, dal.GetBookVaultEntities(New BookVaultCriteria With {.ParentIdFilter = parent.BookVaultID}).Single().BookVaultID)
         Dim images = dal.GetImagesByParent(New BookVaultCriteria With {.ParentIdFilter = parent.BookVaultID})
         Assert.Equal({"b1-1.tif", "b1-2.tif"}, images.Select(Function(i) i.FileName))
