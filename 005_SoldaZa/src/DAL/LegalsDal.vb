@@ -132,6 +132,26 @@ Public Class LegalsDal
 
     End Function
 
+    ''' <summary>
+    ''' Gets the legals of the documents in the criteria's id filter, from its minimum sort order on when one is given,
+    ''' ordered by document and sort order.
+    ''' </summary>
+    Public Function GetLegalsByDocumentId(ByVal criteria As LegalsCriteria) As List(Of LegalEntity)
+        Using dpc As New DocuProDataContext(_connectionString)
+            Dim documentIds = criteria.DocumentIdFilter
+            Dim legals = From l In dpc.LegalEntities
+                    Where l.DocumentId.HasValue AndAlso documentIds.Contains(l.DocumentId.Value)
+
+            If criteria.MinSortOrder.HasValue Then
+                Dim minSortOrder = criteria.MinSortOrder.Value
+                legals = From l In legals
+                        Where l.SortOrder >= minSortOrder
+            End If
+
+            Return legals.OrderBy(Function(l) l.DocumentId).ThenBy(Function(l) l.SortOrder).ToList()
+        End Using
+    End Function
+
     Public Function GetSubdivisionCount() As Integer
         Using dpc As New DocuProDataContext(_connectionString)
             Dim result = From se In dpc.SubdivisionEntities
