@@ -167,7 +167,7 @@ Public Class LegalsDal
                     Where l.SurveyName IsNot Nothing AndAlso l.SurveyName <> ""
                     Order By l.SurveyName
                     Select l.SurveyName
-            Return result.Distinct.ToList()
+            Return result.Distinct.OrderBy(Function(name) name).ToList()
         End Using
     End Function
 

@@ -1,0 +1,108 @@
+Imports DocuProCommon.Criteria
+Imports DocuProCommon.Entities
+Imports DocuProCommon.POCO
+Imports SoldaZa.DAL
+Imports SoldaZa.Data
+Imports Xunit
+
+''' <summary>
+''' The jobs of the fourth DAL group (legals, marriage licences, print queues, receipts) on an
+''' in-memory store of their own, through the DALs as the processors call them.
+''' </summary>
+Public Class DalGroup4Tests
+
+    Private Const ConnectionString As String = "Data Source=in-process;IsTransient=false;InstanceId=DalGroup4Tests"
+
+    Shared Sub New()
+        Using ctx As New DocuProDataContext(ConnectionString)
+            ctx.Database.CreateIfNotExists()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CitiesAndSubdivisions()
+        Dim dal As New LegalsDal(ConnectionString)
+        Dim city As New CityEditItem With {.Name = "ASPEN"}
+        dal.AddCity(city)
+        Assert.True(city.CityId > 0)
+        Assert.Equal(city.CityId, dal.GetCityId("ASPEN"))
+        Assert.Null(dal.GetCityId("NOWHERE"))
+        Assert.False(dal.IsCityNameUsed(city.CityId, "ASPEN"))
+        Assert.True(dal.IsCityNameUsed(0, "ASPEN"))
+        city.Name = "ASPEN PARK"
+        dal.UpdateCity(city)
+        Assert.Contains(dal.GetCityGridItems(), Function(c) c.CityId = city.CityId AndAlso c.Name = "ASPEN PARK")
+
+        Dim subdivision As New SubdivisionEditItem With {.Name = "HILLTOP", .Code = "HT", .CityId = city.CityId, .Township = "12"}
+        dal.AddSubdivision(subdivision)
+        Assert.True(subdivision.SubdivisionID > 0)
+        Assert.Equal(subdivision.SubdivisionID, dal.GetSubdivisionId("HILLTOP"))
+        Assert.True(dal.IsSubdivisionNameUsed(0, "HILLTOP", city.CityId))
+        Assert.False(dal.IsSubdivisionNameUsed(0, "HILLTOP", city.CityId + 1000))
+        Assert.True(dal.IsSubdivisionCodeUsed(0, "HT", Nothing))
+        subdivision.Code = "HT2"
+        dal.UpdateSubdivision(subdivision)
+        Assert.False(dal.IsSubdivisionCodeUsed(0, "HT", Nothing))
+        Dim withSubdivisions = dal.GetCityEntities(True).Single(Function(c) c.CityId = city.CityId)
+        Assert.Equal("HT2", withSubdivisions.Subdivisions.Single().Code)
+        Assert.True(dal.GetSubdivisionCount() >= 1)
+    End Sub
+
+    <Fact>
+    Public Sub Legals()
+        Dim dal As New LegalsDal(ConnectionString)
+        Dim city As New CityEditItem With {.Name = "LEGALS CITY"}
+        dal.AddCity(city)
+        Dim document As DocumentEntity
+        Using ctx As New DocuProDataContext(ConnectionString)
+            document = ctx.DocumentEntities.Add(New DocumentEntity With {.DocumentNumber = "L-1", .DocumentNumberPadded = "L-1", .ReturnToSelectionName = ""})
+            ctx.SaveChanges()
+        End Using
+        Dim docId = document.DocumentId
+        dal.AddLegalEntity(New LegalEntity With {.DocumentId = docId, .SortOrder = 0, .SurveyName = "ZETA SURVEY"})
+        dal.AddLegalEntities(New List(Of LegalEntity) From {
+            New LegalEntity With {.DocumentId = docId, .SortOrder = 2, .SurveyName = "ALPHA SURVEY", .CityId = city.CityId},
+            New LegalEntity With {.DocumentId = docId, .SortOrder = 1, .SurveyName = "MID SURVEY", .Township = "7", .Range = "9", .Section = "3"}})
+
+        Dim legals = dal.GetLegalsByDocumentId(New LegalsCriteria With {.DocumentIdFilter = New List(Of Integer) From {docId}, .MinSortOrder = 1})
+        Assert.Equal({1, 2}, legals.Select(Function(l) l.SortOrder.Value))
+        Assert.Equal(3, dal.GetLegalsByDocumentIdRange(docId, docId).Count)
+
+        Dim legal = legals.First()
+        legal.Notes = "CHANGED"
+        dal.UpdateLegal(legal)
+        Assert.Equal("CHANGED", dal.GetLegalsByDocumentIdRange(docId, 0).Single(Function(l) l.LegalId = legal.LegalId).Notes)
+
+        Dim names = dal.GetSurveyNamesForDropDown()
+        Assert.Equal(names.OrderBy(Function(n) n).ToList(), names)
+
+        Assert.True(dal.IsCityUsedOnDocuments(city.CityId))
+        Assert.Equal({docId}, dal.GetDocumentIdsUsingCity(city.CityId))
+        Assert.True(dal.IsTRSRecordUsedOnAnyLegals("7", "9", "3"))
+        Assert.Contains(dal.GetValidUniqueTRSRecords(), Function(t) t.LegalTownship = "7" AndAlso t.LegalRange = "9" AndAlso t.LegalSection = "3")
+    End Sub
+
+    <Fact>
+    Public Sub TownshipRangeSection()
+        Dim dal As New LegalsDal(ConnectionString)
+        Dim trs As New TownshipRangeSectionEntity With {.Township = "05", .Range = "21", .Section = "4", .SectionTemplateID = 2}
+        dal.AddTRSEntity(trs)
+        dal.AddTRSEntity(New TownshipRangeSectionEntity With {.Township = "5", .Range = "22", .Section = "5"})
+        Using ctx As New DocuProDataContext(ConnectionString)
+            ctx.GovernmentLotEntities.Add(New GovernmentLotEntity With {.Lot = "1", .TownshipRangeSectionID = trs.TownshipRangeSectionID})
+            ctx.SaveChanges()
+        End Using
+
+        Dim item = dal.GetTRSGridItems(New TRSCriteria With {.TownshipFilter = "05", .RangeFilter = "21"}).Single()
+        Assert.Equal(1, item.GovernmentLotCount)
+        Assert.Equal("2", item.SectionTemplateId)
+
+
+        trs.Section = "6"
+        dal.UpdateTRSEntity(trs)
+        Assert.Equal("6", dal.GetTRSGridItems(New TRSCriteria With {.TownshipFilter = "05"}).Single().Section)
+        dal.DeleteTRS(trs.TownshipRangeSectionID)
+        Assert.Empty(dal.GetTRSGridItems(New TRSCriteria With {.TownshipFilter = "05"}))
+    End Sub
+
+End Class
