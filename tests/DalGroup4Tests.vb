@@ -1,5 +1,6 @@
 Imports DocuProCommon.Criteria
 Imports DocuProCommon.Entities
+Imports DocuProCommon.Enums
 Imports DocuProCommon.POCO
 Imports SoldaZa.DAL
 Imports SoldaZa.Data
@@ -103,6 +104,62 @@ Public Class DalGroup4Tests
         Assert.Equal("6", dal.GetTRSGridItems(New TRSCriteria With {.TownshipFilter = "05"}).Single().Section)
         dal.DeleteTRS(trs.TownshipRangeSectionID)
         Assert.Empty(dal.GetTRSGridItems(New TRSCriteria With {.TownshipFilter = "05"}))
+    End Sub
+
+    <Fact>
+    Public Sub MarriageLicenceLookUps()
+        Dim dal As New MarriageLicenseDal(ConnectionString)
+        Dim license As MarriageLicenseEntity
+        Using ctx As New DocuProDataContext(ConnectionString)
+            ctx.MarriageGenderEntities.Add(New MarriageGenderEntity With {.DisplayText = "Female", .ExportValue = "F"})
+            license = ctx.MarriageLicenseEntities.Add(New MarriageLicenseEntity With {.LicenseNumber = "ML-1", .MasterControlNumber = "MC-1", .IssuedByTitle = "Clerk", .MarriageNotes = ""})
+            ctx.MarriageEndReasonEntities.Add(New MarriageEndReasonEntity With {.Reason = "Death"})
+            ctx.MarriageEndReasonEntities.Add(New MarriageEndReasonEntity With {.Reason = "Divorce"})
+            ctx.MarriageRaceEntities.Add(New MarriageRaceEntity With {.Race = "Other", .SortOrder = 2, .Active = True})
+            ctx.MarriageRaceEntities.Add(New MarriageRaceEntity With {.Race = "White", .SortOrder = 1, .Active = True, .ExportValue = 7})
+            ctx.MarriageRaceEntities.Add(New MarriageRaceEntity With {.Race = "Old", .SortOrder = 0})
+            ctx.MarriageStateEntities.Add(New MarriageStateEntity With {.StateAbbreviation = "UT"})
+            ctx.SaveChanges()
+        End Using
+
+        Assert.Equal("F", dal.GetGenderEntities().Single().ExportValue)
+        Assert.Equal("ML-1", dal.GetLicenseEntity(license.LicenseID).LicenseNumber)
+        Assert.True(dal.IsLicenseNumberUsed("ML-1", 0))
+        Assert.False(dal.IsLicenseNumberUsed("ML-1", license.LicenseID))
+        Assert.True(dal.IsMasterControlNumberUsed("MC-1"))
+        Assert.False(dal.IsMasterControlNumberUsed("MC-2"))
+
+        Dim divorce = dal.GetMarriageEndReasonEntity(New MarriageEndReasonCriteria With {.EndReasonDescription = "Divorce"})
+        Assert.Equal(divorce.ReasonID, dal.GetMarriageEndReasonEntity(New MarriageEndReasonCriteria With {.EndReasonId = divorce.ReasonID}).ReasonID)
+        Assert.Null(dal.GetMarriageEndReasonEntity(New MarriageEndReasonCriteria With {.EndReasonId = divorce.ReasonID, .EndReasonDescription = "Death"}))
+
+        Dim white = dal.GetMarriageRaceEntity(New MarriageRaceCriteria With {.RaceDescription = "White"})
+        Assert.Equal(7, dal.GetRaceExportValue(white.RaceID))
+        Assert.Equal({"White", "Other"}, dal.GetRaces(False, False).Select(Function(r) r.Race))
+        Assert.Equal({"White"}, dal.GetRaces(True, False).Select(Function(r) r.Race))
+        Assert.Equal(3, dal.GetRaces(False, True).Count)
+        Assert.Equal("UT", dal.GetMarriageStateEntity(New StateCriteria With {.StateAbbreviation = "UT"}).StateAbbreviation)
+    End Sub
+
+    <Fact>
+    Public Sub MarriageLicenceSettings()
+        Dim dal As New MarriageLicenseDal(ConnectionString)
+        Dim utah = CInt(MarriageStates.Utah)
+        Using ctx As New DocuProDataContext(ConnectionString)
+            ctx.MarriageFieldTypeEntities.Add(New MarriageFieldTypeEntity With {.Description = "dropdown"})
+            ctx.MarriageStateFieldEntities.Add(New MarriageStateFieldEntity With {.MarriageStateID = utah, .MarriageFieldID = 1, .FieldLabel = "Bride", .MarriageFieldTypeID = 2, .SortOrder = 1, .RequireProcess = True, .WarnProcess = False, .RequireRecord = False, .WarnRecord = False})
+            ctx.MarriageStateFieldEntities.Add(New MarriageStateFieldEntity With {.MarriageStateID = utah, .MarriageFieldID = 2, .FieldLabel = "Groom", .MarriageFieldTypeID = 1, .SortOrder = 2, .RequireProcess = False, .WarnProcess = True, .RequireRecord = False, .WarnRecord = False})
+            ctx.MarriageStateFieldEntities.Add(New MarriageStateFieldEntity With {.MarriageStateID = utah, .MarriageFieldID = 3, .FieldLabel = "Notes", .MarriageFieldTypeID = 1, .SortOrder = 1, .RequireProcess = False, .WarnProcess = False, .RequireRecord = False, .WarnRecord = False})
+            ctx.SaveChanges()
+        End Using
+
+        Assert.NotEmpty(dal.GetMarriageFieldTypes())
+        Assert.Equal({2, 1}, dal.GetMarriageFieldsForState(MarriageStates.Utah, FieldValidationContexts.Process).Select(Function(f) f.MarriageFieldID))
+        Assert.Empty(dal.GetMarriageFieldsForState(MarriageStates.Utah, FieldValidationContexts.Record))
+
+        dal.UpdateMarriageLicenseSettings(New List(Of MarriageStateFieldEntity) From {
+            New MarriageStateFieldEntity With {.MarriageStateID = utah, .MarriageFieldID = 3, .RequireRecord = True, .WarnRecord = False, .RequireProcess = False, .WarnProcess = False}})
+        Assert.Equal({3}, dal.GetMarriageFieldsForState(MarriageStates.Utah, FieldValidationContexts.Record).Select(Function(f) f.MarriageFieldID))
     End Sub
 
 End Class
