@@ -162,4 +162,50 @@ Public Class DalGroup4Tests
         Assert.Equal({3}, dal.GetMarriageFieldsForState(MarriageStates.Utah, FieldValidationContexts.Record).Select(Function(f) f.MarriageFieldID))
     End Sub
 
+    <Fact>
+    Public Sub PrintQueues()
+        Dim dal As New PrintQueueDal(ConnectionString)
+        Dim queue As New PrintQueueEntity With {.UserID = 41, .Workstation = "WS-PQ", .PrintQueueStatusID = PrintQueueStatusEnum.Open}
+        queue.PrintQueueItems.Add(New PrintQueueItemEntity With {.DocumentID = 9001, .Amount = 2.5D, .Description = "first"})
+        queue.PrintQueueItems.Add(New PrintQueueItemEntity With {.DocumentID = 9002, .Amount = 1.25D, .Description = "second"})
+        dal.AddPrintQueueEntity(queue)
+        dal.AddPrintQueueEntity(New PrintQueueEntity With {.UserID = 41, .Workstation = "WS-PQ", .PrintQueueStatusID = 2})
+
+        Dim open = dal.GetOpenPrintQueueEntity(41, "WS-PQ")
+        Assert.Equal(queue.PrintQueueID, open.PrintQueueID)
+        Assert.Equal(2, dal.GetPrintQueue(queue.PrintQueueID).PrintQueueItems.Count)
+        Assert.Equal(3.75D, dal.GetPrintQueueTotal(queue.PrintQueueID))
+        Assert.Equal(0D, dal.GetPrintQueueTotal(-1))
+        Dim queues = dal.GetPrintQueues(New PrintQueueCriteria With {.UserIdFilter = 41, .WorkstationFilter = "WS-PQ", .StatusFilter = PrintQueueStatusEnum.Open})
+        Assert.Equal({"first", "second"}, queues.Single().PrintQueueItems.Select(Function(i) i.Description).OrderBy(Function(d) d))
+        Assert.Equal(2, dal.GetPrintQueues(New PrintQueueCriteria With {.UserIdFilter = 41}).Count)
+
+        ' The entity update adds the new item, syncs the kept one and deletes the dropped one's row.
+        Dim kept = open.PrintQueueItems.Single(Function(i) i.DocumentID = 9002)
+        kept.Printed = True
+        open.PrintQueueItems.Remove(open.PrintQueueItems.Single(Function(i) i.DocumentID = 9001))
+        open.PrintQueueItems.Add(New PrintQueueItemEntity With {.DocumentID = 9003, .Amount = 4D})
+        open.Notes = "updated"
+        dal.UpdatePrintQueueEntity(open)
+        Assert.Empty(dal.GetPrintQueueItemsRelatedToDocument(9001))
+        Assert.True(dal.GetPrintQueueItemsRelatedToDocument(9002).Single().Printed)
+        Assert.Equal(5.25D, dal.GetPrintQueueTotal(queue.PrintQueueID))
+
+        ' The POCO update does the same.
+        Dim poco = dal.GetPrintQueues(New PrintQueueCriteria With {.StatusFilter = PrintQueueStatusEnum.Open, .UserIdFilter = 41}).Single()
+        Assert.Equal("updated", poco.Notes)
+        poco.PrintQueueItems = poco.PrintQueueItems.Where(Function(i) i.DocumentID <> 9003).ToList()
+        dal.UpdatePrintQueue(poco)
+        Assert.Empty(dal.GetPrintQueueItemsRelatedToDocument(9003))
+
+        Dim item = dal.GetPrintQueueItems(queue.PrintQueueID).Single()
+        item.Amount = 3D
+        dal.UpdatePrintQueueItemEntity(item)
+        Assert.Equal(3D, dal.GetPrintQueueTotal(queue.PrintQueueID))
+        dal.DeletePrintQueueItem(item)
+        Assert.Empty(dal.GetPrintQueueItems(queue.PrintQueueID))
+        dal.DeletePrintQueue(queue.PrintQueueID)
+        Assert.Null(dal.GetPrintQueue(queue.PrintQueueID))
+    End Sub
+
 End Class

@@ -107,6 +107,53 @@ Public Class PrintQueueDal
     End Function
 
 
+    ''' <summary>
+    ''' Gets the print queues that match the criteria's status, user and workstation (each filter
+    ''' optional), ordered by id, with their items.
+    ''' </summary>
+    Public Function GetPrintQueues(criteria As DocuProCommon.Criteria.PrintQueueCriteria) As List(Of PrintQueue)
+        Using ctx = New DocuProDataContext(_connectionString)
+            Dim printQueues = From printQueueEntity In ctx.PrintQueueEntities.Include(Function(result) result.PrintQueueItems)
+
+            If criteria.StatusFilter.HasValue Then
+                Dim statusId = CInt(criteria.StatusFilter.Value)
+                printQueues = printQueues.Where(Function(queue) queue.PrintQueueStatusID = statusId)
+            End If
+
+            If criteria.UserIdFilter.HasValue Then
+                Dim userId = criteria.UserIdFilter.Value
+                printQueues = printQueues.Where(Function(queue) queue.UserID = userId)
+            End If
+
+            If Not String.IsNullOrWhiteSpace(criteria.WorkstationFilter) Then
+                Dim workstation = criteria.WorkstationFilter
+                printQueues = printQueues.Where(Function(queue) queue.Workstation = workstation)
+            End If
+
+            Return printQueues.OrderBy(Function(queue) queue.PrintQueueID).ToList().Select(Function(queue) New PrintQueue With {
+                .PrintQueueID = queue.PrintQueueID,
+                .PrintQueueStatusID = queue.PrintQueueStatusID,
+                .UserID = queue.UserID,
+                .Workstation = queue.Workstation,
+                .ConfirmationName = queue.ConfirmationName,
+                .Notes = queue.Notes,
+                .ReceiptID = queue.ReceiptID,
+                .SubmittedByID = queue.SubmittedByID,
+                .SubmittedDate = queue.SubmittedDate,
+                .PrintQueueItems = queue.PrintQueueItems.Select(Function(item) New PrintQueueItem With {
+                    .PrintQueueItemID = item.PrintQueueItemID,
+                    .PrintQueueID = item.PrintQueueID,
+                    .DocumentID = item.DocumentID,
+                    .Description = item.Description,
+                    .Pages = item.Pages,
+                    .NumberOfPages = item.NumberOfPages,
+                    .Amount = item.Amount,
+                    .RequiresCertification = item.RequiresCertification,
+                    .DateStamp = item.DateStamp,
+                    .Printed = item.Printed}).ToList()}).ToList()
+        End Using
+    End Function
+
     Public Function GetPrintQueueItems(printQueueId As Long) As List(Of PrintQueueItemEntity)
         Using ctx = New DocuProDataContext(_connectionString)
             Dim printQueueItems = From printQueueItemEntity In ctx.PrintQueueItemEntities
@@ -169,6 +216,7 @@ Public Class PrintQueueDal
 
             For Each removeItem In itemEntitiesToRemove
                 RemoveItemFromPrintQueue(printQueueEntity, removeItem)
+                ctx.PrintQueueItemEntities.Remove(removeItem)
             Next
 
             For Each existingItem In existingEntitiesToUpdate
@@ -264,6 +312,7 @@ Public Class PrintQueueDal
 
             For Each removeItem In itemEntitiesToRemove
                 RemoveItemFromPrintQueue(printQueueEntity, removeItem)
+                ctx.PrintQueueItemEntities.Remove(removeItem)
             Next
 
             For Each existingItem In existingEntitiesToUpdate
