@@ -54,7 +54,7 @@ Partial Public Class ReceiptDal
             ' Receipts with an empty Type are left out, so the list holds only named types.
             Return (From receiptEntity In DataContext.ReceiptEntities
                     Where receiptEntity.Type <> String.Empty
-                    Order By receiptEntity.Type Select receiptEntity.Type).Distinct().ToList()
+                    Order By receiptEntity.Type Select receiptEntity.Type).Distinct().OrderBy(Function(type) type).ToList()
         End Using
     End Function
 

@@ -118,7 +118,7 @@ Namespace DAL
                             On methods.ReturnMethodID Equals sourceMethods.ReturnMethodID
                         Where sourceId <= 0 Or sourceMethods.SourceID = sourceId
                         Order By methods.ReturnMethodName
-                        Select methods).Distinct().ToList()
+                        Select methods).Distinct().OrderBy(Function(method) method.ReturnMethodName).ToList()
             End Using
         End Function
 

@@ -33,7 +33,7 @@ Partial Public Class ReceiptDal
         Using docuproContext As New DocuProDataContext(_connectionString)
             ' A transaction whose Void flag is null counts as not voided, the same as an explicit
             ' False. Only rows of the change transaction type are summed.
-            Return (From te In docuproContext.TransactionEntities Where te.ReceiptId = receiptId And (Not te.Void.HasValue OrElse Not te.Void.Value) And te.TransactionType = transactionType Select te.Amount).Sum(Function(item) item).Value
+            Return (From te In docuproContext.TransactionEntities Where te.ReceiptId = receiptId And (Not te.Void.HasValue OrElse Not te.Void.Value) And te.TransactionType = transactionType Select te.Amount).Sum(Function(item) item).GetValueOrDefault()
         End Using
     End Function
 
@@ -42,7 +42,7 @@ Partial Public Class ReceiptDal
         Using docuproContext = New DocuProDataContext(_connectionString)
             ' Only amounts above zero count as paid. Voided rows are skipped the same way as in
             ' GetChangeAmount.
-            Return (From te In docuproContext.TransactionEntities Where te.ReceiptId = receiptId And (Not te.Void.HasValue OrElse Not te.Void.Value) And te.Amount > 0 Select te.Amount).Sum(Function(item) item).Value
+            Return (From te In docuproContext.TransactionEntities Where te.ReceiptId = receiptId And (Not te.Void.HasValue OrElse Not te.Void.Value) And te.Amount > 0 Select te.Amount).Sum(Function(item) item).GetValueOrDefault()
         End Using
     End Function
 
