@@ -99,7 +99,7 @@ Namespace DocuProCommon.Entities
         Public Property Surrendered As Boolean?
         Public Property SurrenderDateTime As DateTime?
         Public Property LastModDateTime As DateTime?
-        Public Property VINValidationResponse As Integer
+        Public Property VINValidationResponse As DocuProCommon.Enums.VINTelligenceReturnCodes
         Public Property BrandCodeId As Integer?
 
         Public Overridable Property TitleBrandEntity As TitleBrandEntity

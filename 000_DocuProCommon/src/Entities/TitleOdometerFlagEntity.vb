@@ -4,11 +4,12 @@ Namespace DocuProCommon.Entities
     ''' A row of the TitleOdometerFlags table.
     ''' </summary>
     Public Class TitleOdometerFlagEntity
+        Implements DocuProCommon.Interfaces.ITitleLookup
 
-        Public Property Id As Integer
-        Public Property Code As String
+        Public Property Id As Integer Implements DocuProCommon.Interfaces.ITitleLookup.Id
+        Public Property Code As String Implements DocuProCommon.Interfaces.ITitleLookup.Code
         Public Property Name As String
-        Public Property Active As Boolean?
+        Public Property Active As Boolean? Implements DocuProCommon.Interfaces.ITitleLookup.Active
 
     End Class
 

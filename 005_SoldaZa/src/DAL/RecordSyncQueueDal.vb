@@ -49,7 +49,7 @@ Public Class RecordSyncQueueDal
 
   <ExcludeFromCodeCoverage(CodeCoverageForGeneralDataAccessMethods)>
   Public Sub DeleteQueueItem(queueRecord As RecordSyncQueueEntity)
-    Dim deleteRecord As New RecordSyncQueueEntity
+    Dim deleteRecord As RecordSyncQueueEntity
     Using entities As DocuProDataContext = New DocuProDataContext(_connectionString)
       ' Metadata items are the document's queue row with no ImageID; image items match on both
       ' DocumentID and ImageID.

@@ -75,6 +75,59 @@ Namespace DAL
 
         End Sub
 
+        ''' <summary>
+        ''' The documents that list any of the given documents as related, in batches of at most 1000
+        ''' ids: DocumentId is the listed document, RelatedDocumentId the one that lists it.
+        ''' </summary>
+        <ExcludeFromCodeCoverage(ExcludeFromCodeCoverageReasons.LoadData)>
+        Public Function GetRelatedFromDocumentsByDocumentId(documentIds As List(Of Integer)) As List(Of DocuProCommon.Export.RelatedFromDocument)
+            Dim results As New List(Of DocuProCommon.Export.RelatedFromDocument)
+
+            Using db As New DocuProDataContext(_connectionString)
+                Dim docIds As New List(Of Integer)(documentIds)
+                While docIds.Any
+                    Dim collectedIds As List(Of Integer) = docIds.Take(1000).ToList()
+                    docIds.RemoveRange(0, collectedIds.Count)
+
+                    results.AddRange((From rde In db.RelatedDocumentEntities
+                                      Where rde.RelatedDocumentId.HasValue AndAlso rde.DocumentId.HasValue AndAlso collectedIds.Contains(rde.RelatedDocumentId.Value)
+                                      Order By rde.RelatedDocumentId, rde.DocumentId
+                                      Select New DocuProCommon.Export.RelatedFromDocument With {
+                                          .DocumentId = rde.RelatedDocumentId.Value,
+                                          .RelatedDocumentId = rde.DocumentId.Value}).ToList())
+                End While
+            End Using
+
+            Return results
+        End Function
+
+        ''' <summary>
+        ''' The documents that the given documents list as related and that are in the system, in
+        ''' batches of at most 1000 ids: DocumentId is the listing document, RelatedDocumentId the
+        ''' listed one.
+        ''' </summary>
+        <ExcludeFromCodeCoverage(ExcludeFromCodeCoverageReasons.LoadData)>
+        Public Function GetRelatedToDocumentsByDocumentIdForExport(documentIds As List(Of Integer)) As List(Of DocuProCommon.Export.RelatedToDocument)
+            Dim results As New List(Of DocuProCommon.Export.RelatedToDocument)
+
+            Using db As New DocuProDataContext(_connectionString)
+                Dim docIds As New List(Of Integer)(documentIds)
+                While docIds.Any
+                    Dim collectedIds As List(Of Integer) = docIds.Take(1000).ToList()
+                    docIds.RemoveRange(0, collectedIds.Count)
+
+                    results.AddRange((From rde In db.RelatedDocumentEntities
+                                      Where rde.DocumentId.HasValue AndAlso rde.RelatedDocumentId.HasValue AndAlso collectedIds.Contains(rde.DocumentId.Value)
+                                      Order By rde.DocumentId, rde.SortOrder
+                                      Select New DocuProCommon.Export.RelatedToDocument With {
+                                          .DocumentId = rde.DocumentId.Value,
+                                          .RelatedDocumentId = rde.RelatedDocumentId.Value}).ToList())
+                End While
+            End Using
+
+            Return results
+        End Function
+
         <ExcludeFromCodeCoverage(ExcludeFromCodeCoverageReasons.Events)>
         Public Sub PopulateSVQRemovalsRelatedDocs(ByRef svqRemovalItems As List(Of SVQRemovalItem))
 

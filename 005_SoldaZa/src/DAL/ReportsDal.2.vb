@@ -85,7 +85,7 @@ Partial Public Class ReportsDal
 
     Private Function _FormatPT55Parcel(parcelNumbers As String) As PT55ParcelResult
         Dim result As New PT55ParcelResult
-        Dim parcelList As List(Of String) = parcelNumbers.Split(";").ToList
+        Dim parcelList As List(Of String) = parcelNumbers.Split(";"c).ToList
         ' Only strings over the limit are rebuilt; shorter ones keep their original separators
         ' untouched.
         If parcelNumbers.Length > parcel_field_max_chars Then

@@ -86,7 +86,7 @@ Partial Public Class ReportsDal
         ' Selection is by SortOrder against lineCount, not by which legals the loop actually
         ' placed.
         additionalLegals =
-            legals.Where(Function(le) le.SortOrder > lineCount).OrderBy(Function(le) le.SortOrder.Value).Select(Function(le) le).ToList
+            legals.Where(Function(le) le.SortOrder >= lineCount).OrderBy(Function(le) le.SortOrder.Value).Select(Function(le) le).ToList
 
         For Each legal As LegalEntity In additionalLegals
             Dim desc As String = _FormatLegalDescription(args, legal)

@@ -99,6 +99,83 @@ Namespace DAL
 
         End Function
 
+        ''' <summary>
+        ''' Every document, one row each, for the fee and reception report's id search.
+        ''' </summary>
+        <ExcludeFromCodeCoverage(ExcludeFromCodeCoverageReasons.EntityFramework)>
+        Private Function _BuildFeeAndReceptionReportBasicQuery(dbContext As DocuProDataContext) As IQueryable(Of FeeAndReceptionReportIntermediateItem)
+            Return From documents In dbContext.DocumentEntities
+                   Select New FeeAndReceptionReportIntermediateItem With {
+                       .DocumentId = documents.DocumentId,
+                       .DocumentNumber = documents.DocumentNumber,
+                       .RecordDateTime = documents.DateRecorded}
+        End Function
+
+        ''' <summary>
+        ''' One row per document and class, with the class id the criteria filter on.
+        ''' </summary>
+        <ExcludeFromCodeCoverage(ExcludeFromCodeCoverageReasons.EntityFramework)>
+        Private Function _BuildFeeAndReceptionReportFilterByDocumentClassQuery(dbContext As DocuProDataContext) As IQueryable(Of FeeAndReceptionReportIntermediateItem)
+            Return From documents In dbContext.DocumentEntities
+                   From docClasses In dbContext.DocumentClassEntities.Where(Function(dc) dc.DocumentId = documents.DocumentId)
+                   Select New FeeAndReceptionReportIntermediateItem With {
+                       .DocumentId = documents.DocumentId,
+                       .DocumentNumber = documents.DocumentNumber,
+                       .RecordDateTime = documents.DateRecorded,
+                       .ClassId = docClasses.ClassId}
+        End Function
+
+        ''' <summary>
+        ''' One row per document and instrument group of its primary instrument, with the group id the
+        ''' criteria filter on.
+        ''' </summary>
+        <ExcludeFromCodeCoverage(ExcludeFromCodeCoverageReasons.EntityFramework)>
+        Private Function _BuildFeeAndReceptionReportFilterByInstrumentGroupQuery(dbContext As DocuProDataContext) As IQueryable(Of FeeAndReceptionReportIntermediateItem)
+            Return From documents In dbContext.DocumentEntities
+                   From docInstruments In dbContext.DocumentInstrumentEntities.Where(Function(di) di.DocumentId = documents.DocumentId AndAlso di.IsPrimary)
+                   From instrumentGroups In dbContext.InstrumentGroupInstrumentEntities.Where(Function(igi) igi.InstrumentId = docInstruments.InstrumentId)
+                   Select New FeeAndReceptionReportIntermediateItem With {
+                       .DocumentId = documents.DocumentId,
+                       .DocumentNumber = documents.DocumentNumber,
+                       .RecordDateTime = documents.DateRecorded,
+                       .InstrumentGroupId = instrumentGroups.InstrumentGroupId}
+        End Function
+
+        ''' <summary>
+        ''' One row per document, class and instrument group of its primary instrument.
+        ''' </summary>
+        <ExcludeFromCodeCoverage(ExcludeFromCodeCoverageReasons.EntityFramework)>
+        Private Function _BuildFeeAndReceptionReportFilterByInstrumentGroupAndDocumentClassQuery(dbContext As DocuProDataContext) As IQueryable(Of FeeAndReceptionReportIntermediateItem)
+            Return From documents In dbContext.DocumentEntities
+                   From docClasses In dbContext.DocumentClassEntities.Where(Function(dc) dc.DocumentId = documents.DocumentId)
+                   From docInstruments In dbContext.DocumentInstrumentEntities.Where(Function(di) di.DocumentId = documents.DocumentId AndAlso di.IsPrimary)
+                   From instrumentGroups In dbContext.InstrumentGroupInstrumentEntities.Where(Function(igi) igi.InstrumentId = docInstruments.InstrumentId)
+                   Select New FeeAndReceptionReportIntermediateItem With {
+                       .DocumentId = documents.DocumentId,
+                       .DocumentNumber = documents.DocumentNumber,
+                       .RecordDateTime = documents.DateRecorded,
+                       .ClassId = docClasses.ClassId,
+                       .InstrumentGroupId = instrumentGroups.InstrumentGroupId}
+        End Function
+
+        ''' <summary>
+        ''' The report rows of the given documents with the book and page of their primary instrument,
+        ''' zero-padded to ten characters so that numbers sort in numeric order. A document without a
+        ''' primary instrument keeps one row with no book or page.
+        ''' </summary>
+        <ExcludeFromCodeCoverage(ExcludeFromCodeCoverageReasons.EntityFramework)>
+        Private Function _BuildMainFeeAndReceptionReportQuery(dbContext As DocuProDataContext, documentIds As List(Of Integer)) As IQueryable(Of FeeAndReceptionReportIntermediateItem)
+            Return From documents In dbContext.DocumentEntities
+                   Where documentIds.Contains(documents.DocumentId)
+                   From docInstruments In dbContext.DocumentInstrumentEntities.Where(Function(di) di.DocumentId = documents.DocumentId AndAlso di.IsPrimary).DefaultIfEmpty()
+                   Select New FeeAndReceptionReportIntermediateItem With {
+                       .DocumentId = documents.DocumentId,
+                       .DocumentNumber = documents.DocumentNumber,
+                       .RecordDateTime = documents.DateRecorded,
+                       .BookOrder = DbFunctions.Right("0000000000" & docInstruments.Book, 10),
+                       .PageOrder = DbFunctions.Right("0000000000" & docInstruments.Page, 10)}
+        End Function
+
         <ExcludeFromCodeCoverage(ExcludeFromCodeCoverageReasons.EntityFramework)>
         Private Function _GetBusinessRegistrationOtherOwnerEntities(ByVal businessRegistrationID As Integer) As IEnumerable(Of BusinessRegistrationOwnerEntity)
 

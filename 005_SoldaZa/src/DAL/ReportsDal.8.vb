@@ -40,17 +40,44 @@ Namespace DAL
                     curStartIndex += CollectedIds.Count
                     docIds.RemoveRange(0, CollectedIds.Count)
 
-                    ' DistinctBy runs in memory on the sorted query results, so each document
-                    ' keeps its legal with the lowest SortOrder. Duplicates are removed only
-                    ' within a batch, so an id repeated across batches yields two entries.
+                    ' Every legal of each document is kept, in SortOrder. An id repeated across
+                    ' batches yields its legals twice.
                     results.AddRange(_ctx.LegalEntities _
                                          .Where(Function(legalEntity) CollectedIds.Contains(legalEntity.DocumentId.Value)) _
                                          .OrderBy(Function(legalEntity) legalEntity.SortOrder.Value) _
                                          .Select(Function(legalEntity) legalEntity) _
                                          .Include(Function(legal) legal.SubdivisionEntity) _
                                          .Include(Function(legal) legal.CityEntity) _
-                                         .DistinctBy(Function(legalEntity) legalEntity.DocumentId.Value).ToList())
+                                         .ToList())
 
+                End While
+            End Using
+
+            Return results
+        End Function
+
+        ''' <summary>
+        ''' The parties of the given documents, in batches of at most 1000 ids, ordered by document,
+        ''' party type and sort order.
+        ''' </summary>
+        <ExcludeFromCodeCoverage(ExcludeFromCodeCoverageReasons.EntityFramework)>
+        Private Function _GetPartiesForDocuments(documentIds As List(Of Integer)) As List(Of PT55Party)
+            Dim results As New List(Of PT55Party)
+
+            Using _ctx = New DocuProDataContext(_connectionString)
+                Dim docIds As New List(Of Integer)(documentIds)
+                While docIds.Any
+                    Dim collectedIds As List(Of Integer) = docIds.Take(1000).ToList()
+                    docIds.RemoveRange(0, collectedIds.Count)
+
+                    results.AddRange((From partyEntity In _ctx.PartyEntities
+                                      Where collectedIds.Contains(partyEntity.DocumentId.Value)
+                                      Order By partyEntity.DocumentId, partyEntity.PartyType, partyEntity.SortOrder
+                                      Select New PT55Party With {
+                                          .DocumentID = partyEntity.DocumentId.Value,
+                                          .PartyName = partyEntity.PartyName,
+                                          .Type = partyEntity.PartyType,
+                                          .Sort = partyEntity.SortOrder}).ToList())
                 End While
             End Using
 

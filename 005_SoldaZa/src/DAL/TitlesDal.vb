@@ -161,7 +161,7 @@ Public Class TitlesDal
 					Where tbe.Active AndAlso tbe.Active = True
 					Select tbe
 
-			Return looks.ToList(Of TitleBrandEntity)
+			Return looks.ToList
 
 		End Using
 
@@ -216,7 +216,7 @@ Public Class TitlesDal
 	Public Function GetBrands() As List(Of TitleBrandEntity)
 		Using ctx As New DocuProDataContext(_connectionString)
 			Dim titleBrands As List(Of TitleBrandEntity) = ctx.TitleBrandEntities.ToList
-			Return titleBrands.ToList(Of TitleBrandEntity)
+			Return titleBrands.ToList
 		End Using
 
 	End Function
@@ -225,7 +225,7 @@ Public Class TitlesDal
 		Using ctx As New DocuProDataContext(_connectionString)
 			Dim table As DbSet = ctx.Set(lookupType)
 			Dim qry As IQueryable(Of ITitleLookup) = DirectCast(table.AsQueryable, IQueryable(Of ITitleLookup))
-			Return qry.ToList(Of ITitleLookup)
+			Return qry.ToList
 
 		End Using
 	End Function
@@ -379,7 +379,7 @@ Public Class TitlesDal
 	Public Function GetProtectedVINs() As List(Of ProtectedVinEntity)
 		Using ctx As New DocuProDataContext(_connectionString)
 			Dim titleVINs As List(Of ProtectedVinEntity) = ctx.ProtectedVinEntities.ToList
-			Return titleVINs.ToList(Of ProtectedVinEntity)
+			Return titleVINs.ToList
 		End Using
 
 	End Function

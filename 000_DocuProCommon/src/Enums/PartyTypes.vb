@@ -1,0 +1,11 @@
+Namespace DocuProCommon.Enums
+
+    ''' <summary>
+    ''' Parties.PartyType: 1 grantor, 2 grantee.
+    ''' </summary>
+    Public Enum PartyTypes
+        TYPE_GRANTOR = 1
+        TYPE_GRANTEE = 2
+    End Enum
+
+End Namespace
