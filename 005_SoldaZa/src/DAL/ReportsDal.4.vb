@@ -66,7 +66,7 @@ Namespace DAL
                 Return (From autoIndexing In context.AutoIndexFieldEntryEntities
                                   Where autoIndexing.DocumentID = documentId And autoIndexing.FieldName.StartsWith("legal")
                                   Order By autoIndexing.ItemID
-                                  Select autoIndexing.ItemID).Distinct().ToList()
+                                  Select autoIndexing.ItemID).Distinct().OrderBy(Function(itemId) itemId).ToList()
             End Using
         End Function
 

@@ -30,6 +30,9 @@ Partial Public Class ReportsDal
     <ExcludeFromCodeCoverage(ExcludeFromCodeCoverageReasons.HotFix)>
     Public Function GetReceiptReportPayments(receiptId As Integer, isPOA As Boolean) As List(Of DocuProCommon.Reports.DesignerObjects.ReceiptDesignerReceiptPayment)
         Dim receiptPayments As List(Of DocuProCommon.Reports.DesignerObjects.ReceiptDesignerReceiptPayment)
+        Dim paymentTransactionType As String = TransactionTypes.Payment.ToString
+        Dim depositPaymentType As String = PaymentTypes.Deposit.ToString
+        Dim debtorBalTransactionType As String = TransactionTypes.DebtorBal.ToString
 
         Using db = New DocuProDataContext(_connectionString)
             If isPOA Then
@@ -37,7 +40,7 @@ Partial Public Class ReportsDal
                 Dim paymentData = (
                     From te In db.TransactionEntities
                     Where te.ReceiptId = receiptId _
-          And te.TransactionType = TransactionTypes.Payment.ToString _
+          And te.TransactionType = paymentTransactionType _
           And (Not te.Void.HasValue OrElse Not te.Void.Value)
                     Select Pt = te.PaymentType, PAmt = If(te.Amount.HasValue, CDec(te.Amount.Value), 0D), PRef = te.PaymentReference
                     )
@@ -60,14 +63,14 @@ Partial Public Class ReportsDal
                     From te In db.TransactionEntities
                     Where te.ReceiptId = receiptId _
               And (Not te.Void.HasValue OrElse Not te.Void.Value) _
-              And te.PaymentType <> PaymentTypes.Deposit.ToString
+              And te.PaymentType <> depositPaymentType
                     Select Pt = te.PaymentType, PAmt = If(te.Amount.HasValue, CDec(te.Amount.Value), 0D), PRef = te.PaymentReference, TType = te.TransactionType
                     )
                 ' The third key is the payment type only for DebtorBal rows. Those rows then get
                 ' their own line, apart from other rows with the same type and reference.
                 Dim groupedPayments = (
                 From item In paymentData
-                Group item By pType = item.Pt, prNumber = item.PRef, tType = If(item.TType = TransactionTypes.DebtorBal.ToString, item.Pt, Nothing) Into g = Group
+                Group item By pType = item.Pt, prNumber = item.PRef, tType = If(item.TType = debtorBalTransactionType, item.Pt, Nothing) Into g = Group
                         ).ToList
                 receiptPayments = (From grouping In groupedPayments
                                    Let receiptPayment = New DocuProCommon.Reports.DesignerObjects.ReceiptDesignerReceiptPayment With {
