@@ -5,6 +5,7 @@ Namespace DocuProCommon.Enums
     ''' </summary>
     Public Enum ReceiptTypes
         Adjustment
+        Currency
     End Enum
 
 End Namespace

@@ -6,6 +6,10 @@ Namespace DocuProCommon.Enums
     ''' </summary>
     Public NotInheritable Class TransactionTypes
 
+        Public Const Payment As String = "Payment"
+
+        Public Const DebtorBal As String = "DebtorBal"
+
         Public Const TRANSACTION_CHANGE As String = "Change"
 
     End Class
