@@ -5,7 +5,7 @@ Imports System.Text
 Namespace DocuProSecUtil
 
     ''' <summary>
-    ''' Symmetric encryption of text under a pass-phrase. Encrypt gives
+    ''' Symmetric encryption of text under a pass-phrase, and a short text hash. Encrypt gives
     ''' Base64 of salt, IV, AES-256-CBC ciphertext of the UTF-8 text and an HMAC-SHA256 tag over
     ''' them; the AES and HMAC keys are derived from the pass-phrase and salt with PBKDF2. Decrypt
     ''' throws on any text that is not such a ciphertext under the same pass-phrase.
@@ -80,6 +80,15 @@ Namespace DocuProSecUtil
                 Dim start = _saltLength + _ivLength
                 Dim plain = decryptor.TransformFinalBlock(data, start, bodyLength - start)
                 Return Encoding.UTF8.GetString(plain)
+            End Using
+        End Function
+
+        ''' <summary>
+        ''' Base64 of the MD5 hash of the UTF-8 text: always 24 characters.
+        ''' </summary>
+        Public Function GetHash(text As String) As String
+            Using md5 As MD5 = MD5.Create()
+                Return Convert.ToBase64String(md5.ComputeHash(Encoding.UTF8.GetBytes(If(text, String.Empty))))
             End Using
         End Function
 

@@ -270,6 +270,20 @@ Namespace DAL
         End Function
 
         ''' <summary>
+        ''' Is the user authorized? True when one of the user's roles holds the security key.
+        ''' </summary>
+        ''' <param name="userId">The user's internal identifier.</param>
+        ''' <param name="securityKey">The security key for which authorization is being checked.</param>
+        Public Function IsUserAuthorized(ByVal userId As Integer, ByVal securityKey As String) As Boolean
+            Using context As New DocuProDataContext(_connectionString)
+                Return (From userRole In context.UserRoleEntities
+                        Join roleKey In context.RoleKeyEntities On userRole.RoleId Equals roleKey.RoleId
+                        Where userRole.UserId = userId And roleKey.KeyId = securityKey
+                        Select roleKey).Any
+            End Using
+        End Function
+
+        ''' <summary>
         ''' Removes from the database the specified user's email address.
         ''' </summary>
         ''' <param name="userId">The user's internal identifier.</param>

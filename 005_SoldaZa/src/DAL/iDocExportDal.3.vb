@@ -88,7 +88,7 @@ Namespace DAL
                 ' Unlike the title check, this replace is case-sensitive.
                 result = details.Replace("Flagged for iDoc Removal:", String.Empty)
             Else
-                Dim detailsSplit = details.Split(" ")
+                Dim detailsSplit = details.Split(" "c)
 
                 If detailsSplit.Length > 1 Then
                     result = detailsSplit(1)

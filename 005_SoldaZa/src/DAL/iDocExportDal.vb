@@ -5,6 +5,7 @@ Imports SoldaZa.Data
 Imports System.Data.Entity
 Imports DocuProCommon.Enums
 Imports DocuProCommon.Core.Attributes
+Imports MoreLinq
 
 Namespace DAL
     Partial Public Class iDocExportDal
@@ -98,6 +99,287 @@ Namespace DAL
             End Using
 
             Return newAndChangesIds
+        End Function
+
+        ''' <summary>
+        ''' The ids of the documents changed since the last sync whose primary instrument and department
+        ''' are exported to iDoc. Like the historical index ids, with no last sync date the window starts
+        ''' now, written back to the criteria.
+        ''' </summary>
+        Public Function GetNewAndChangedDocumentIdsForiDocExport(criteria As iDocExportCriteria) As List(Of Integer)
+            Dim newAndChangesIds As List(Of Integer)
+
+            Using connection = New DocuProDataContext(_connectionString)
+                Dim exportEndDate As Date
+
+                If criteria.LastSyncDateTime.HasValue Then
+                    exportEndDate = criteria.LastSyncDateTime.Value.AddYears(100)
+                Else
+                    criteria.LastSyncDateTime = Now()
+                    exportEndDate = Now.AddYears(100)
+                End If
+
+                Dim lastSyncDateTime = criteria.LastSyncDateTime.Value
+                newAndChangesIds = (From document In connection.DocumentEntities
+                                    Join documentInstrument In connection.DocumentInstrumentEntities On document.DocumentId Equals documentInstrument.DocumentId
+                                    Join instrument In connection.InstrumentEntities On documentInstrument.InstrumentId Equals instrument.InstrumentId
+                                    Join department In connection.DepartmentEntities On document.DepartmentId Equals department.DepartmentId
+                                    Where documentInstrument.IsPrimary AndAlso instrument.ExportToiDoc = True AndAlso department.ExportToiDoc = True AndAlso
+                                        document.LastModifiedDateTime > lastSyncDateTime AndAlso document.LastModifiedDateTime < exportEndDate
+                                    Order By document.DocumentId
+                                    Select document.DocumentId).Distinct().ToList()
+            End Using
+
+            Return newAndChangesIds
+        End Function
+
+        ''' <summary>
+        ''' The documents with all the details the iDoc export and sync send: base fields of the document
+        ''' and its primary instrument, then custom fields, parties, legals, related documents, assessor
+        ''' numbers, collateral, classes, fees and images, in the order in which each loader keeps what the
+        ''' ones before it attached.
+        ''' </summary>
+        Public Function GetDocumentsForiDocSync(documentIds As List(Of Integer), resourcePath As String) As List(Of Document)
+            Dim documents As New List(Of iDocEportTemporaryDocumentResult)
+
+            Using db = New DocuProDataContext(_connectionString)
+                Dim thousandDocumentsList As New List(Of Integer)
+                thousandDocumentsList.AddRange(documentIds)
+
+                While thousandDocumentsList.Any()
+                    Dim thousandDocuments = thousandDocumentsList.Take(1000).ToList()
+                    thousandDocumentsList.RemoveRange(0, thousandDocuments.Count)
+
+                    Dim query = From document In db.DocumentEntities
+                                Join documentInstrument In db.DocumentInstrumentEntities On document.DocumentId Equals documentInstrument.DocumentId
+                                Join instrument In db.InstrumentEntities On documentInstrument.InstrumentId Equals instrument.InstrumentId
+                                Group Join department In db.DepartmentEntities On document.DepartmentId Equals department.DepartmentId Into departments = Group
+                                From department In departments.DefaultIfEmpty()
+                                Group Join bookType In db.BookTypeEntities On instrument.BookTypeId Equals bookType.BookTypeId Into bookTypes = Group
+                                From bookType In bookTypes.DefaultIfEmpty()
+                                Group Join fieldGroup In db.CustomFieldGroupEntities On instrument.FieldGroupId Equals fieldGroup.FieldGroupID Into fieldGroups = Group
+                                From fieldGroup In fieldGroups.DefaultIfEmpty()
+                                Where thousandDocuments.Contains(document.DocumentId) AndAlso documentInstrument.IsPrimary
+                                Select New iDocEportTemporaryDocumentResult With {
+                                    .DocumentId = document.DocumentId,
+                                    .Number = document.DocumentNumber,
+                                    .RecordDateTime = document.DateRecorded,
+                                    .DocumentDate = document.DocumentDate,
+                                    .Pages = document.Pages,
+                                    .ReturnTo = document.ReturnTo,
+                                    .ReturnAddress1 = document.ReturnAddressLine1,
+                                    .ReturnAddress2 = document.ReturnAddressLine2,
+                                    .ReturnCity = document.ReturnCity,
+                                    .ReturnState = document.ReturnState,
+                                    .ReturnZip = document.ReturnZip,
+                                    .ReturnDate = document.DateReturned,
+                                    .ValidatedDate = document.ValidatedDate,
+                                    .Notes = document.Notes,
+                                    .Description = document.UCCDescription,
+                                    .FileNumber = document.FileNumber,
+                                    .ReleasedBy = document.ReleasedBy,
+                                    .InstrumentId = instrument.InstrumentId,
+                                    .InstrumentName = instrument.Name,
+                                    .IsInstrumentRestricted = instrument.Restricted,
+                                    .Book = documentInstrument.Book,
+                                    .Page = documentInstrument.Page,
+                                    .VolCert = documentInstrument.VolCert,
+                                    .BookType = bookType.TypeName,
+                                    .Department = department.DepartmentName,
+                                    .FieldGroupID = instrument.FieldGroupId,
+                                    .FieldGroupName = fieldGroup.GroupName,
+                                    .TabName = fieldGroup.TabName
+                                }
+                    documents.AddRange(query.ToList().DistinctBy(Function(item) item.DocumentId))
+                End While
+            End Using
+
+            documents = _LoadCustomFields(documents)
+            documents = _LoadParties(documents)
+            documents = _LoadLegals(documents)
+            documents = _LoadRelatedDocs(documents)
+            documents = _LoadAssessorNumbers(documents)
+            documents = _LoadCollateralInformation(documents)
+            documents = _LoadClasses(documents)
+            documents = _LoadFees(documents)
+            documents = _LoadImages(documents, resourcePath)
+
+            Return documents.Select(Function(item) New Document With {
+                                        .DocumentId = item.DocumentId, .Number = item.Number, .RecordDateTime = item.RecordDateTime,
+                                        .DocumentDate = item.DocumentDate, .Pages = item.Pages, .ReturnTo = item.ReturnTo,
+                                        .ReturnAddress1 = item.ReturnAddress1, .ReturnAddress2 = item.ReturnAddress2, .ReturnCity = item.ReturnCity,
+                                        .ReturnState = item.ReturnState, .ReturnZip = item.ReturnZip, .ReturnDate = item.ReturnDate,
+                                        .Restricted = item.Restricted, .ValidatedDate = item.ValidatedDate, .Notes = item.Notes,
+                                        .Consideration = item.Consideration, .Description = item.Description, .FileNumber = item.FileNumber,
+                                        .ReleasedBy = item.ReleasedBy, .ExpirationDate = item.ExpirationDate, .MortgageAmount = item.MortgageAmount,
+                                        .InstrumentId = item.InstrumentId, .InstrumentName = item.InstrumentName,
+                                        .IsInstrumentRestricted = item.IsInstrumentRestricted, .Book = item.Book, .Page = item.Page,
+                                        .BookType = item.BookType, .Department = item.Department, .Type = item.Type, .VolCert = item.VolCert,
+                                        .Parties = item.Parties.ToList(), .Legals = item.Legals.ToList(),
+                                        .RelatedDocuments = item.RelatedDocuments.ToList(), .Assessors = item.Assessors.ToList(),
+                                        .Collaterals = item.Collaterals.ToList(), .Classes = item.Classes.ToList(),
+                                        .CustomFields = item.CustomFields, .Fees = item.Fees, .Images = item.Images.ToList()
+                                    }).ToList()
+        End Function
+
+        ''' <summary>
+        ''' The instruments exported to iDoc, by name.
+        ''' </summary>
+        Public Function GetInstrumentsForiDocExport() As iDocExportInstruments
+            Dim instruments = New iDocExportInstruments()
+
+            Using db = New DocuProDataContext(_connectionString)
+                instruments.Instruments = (From instrument In db.InstrumentEntities
+                                           Where instrument.ExportToiDoc = True
+                                           Order By instrument.Name
+                                           Select New iDocExportInstrument With {.Id = instrument.InstrumentId, .Name = instrument.Name}).ToList()
+            End Using
+
+            Return instruments
+        End Function
+
+        ''' <summary>
+        ''' The parties of the documents, by document and sort order, fetched 1000 documents at a time.
+        ''' </summary>
+        Public Function GetPartiesForDocuments(documentIds As List(Of Integer)) As List(Of DocumentParty)
+            Dim parties As New List(Of DocumentParty)
+
+            Using db = New DocuProDataContext(_connectionString)
+                Dim thousandDocumentsList As New List(Of Integer)
+                thousandDocumentsList.AddRange(documentIds)
+
+                While thousandDocumentsList.Any()
+                    Dim thousandDocuments = thousandDocumentsList.Take(1000).ToList()
+                    thousandDocumentsList.RemoveRange(0, thousandDocuments.Count)
+
+                    parties.AddRange((From party In db.PartyEntities
+                                      Where party.DocumentId.HasValue AndAlso thousandDocuments.Contains(party.DocumentId.Value)
+                                      Order By party.DocumentId, party.SortOrder
+                                      Select New DocumentParty With {
+                                          .PartyId = party.PartyId,
+                                          .DocumentID = party.DocumentId.Value,
+                                          .PartyName = party.PartyName,
+                                          .PartyType = party.PartyType,
+                                          .SortOrder = party.SortOrder
+                                      }).ToList())
+                End While
+            End Using
+
+            Return parties
+        End Function
+
+        ''' <summary>
+        ''' The legal descriptions of the documents with their subdivision and city names, by document
+        ''' and sort order, fetched 1000 documents at a time.
+        ''' </summary>
+        Public Function GetLegalsForDocuments(documentIds As List(Of Integer)) As List(Of DocumentLegal)
+            Dim legals As New List(Of DocumentLegal)
+
+            Using db = New DocuProDataContext(_connectionString)
+                Dim thousandDocumentsList As New List(Of Integer)
+                thousandDocumentsList.AddRange(documentIds)
+
+                While thousandDocumentsList.Any()
+                    Dim thousandDocuments = thousandDocumentsList.Take(1000).ToList()
+                    thousandDocumentsList.RemoveRange(0, thousandDocuments.Count)
+
+                    legals.AddRange((From legal In db.LegalEntities
+                                     Group Join subdivision In db.SubdivisionEntities On legal.SubdivisionId Equals subdivision.SubdivisionId Into subdivisions = Group
+                                     From subdivision In subdivisions.DefaultIfEmpty()
+                                     Group Join city In db.CityEntities On legal.CityId Equals city.CityId Into cities = Group
+                                     From city In cities.DefaultIfEmpty()
+                                     Where legal.DocumentId.HasValue AndAlso thousandDocuments.Contains(legal.DocumentId.Value)
+                                     Order By legal.DocumentId, legal.SortOrder
+                                     Select New DocumentLegal With {
+                                         .LegalId = legal.LegalId,
+                                         .DocumentID = legal.DocumentId.Value,
+                                         .Lot = legal.Lot,
+                                         .Block = legal.Block,
+                                         .Subdivision = subdivision.Name,
+                                         .City = city.CityName,
+                                         .Township = legal.Township,
+                                         .Range = legal.Range,
+                                         .Section = legal.Section,
+                                         .SurveyName = legal.SurveyName,
+                                         .AbstractNumber = legal.AbstractNumber,
+                                         .Legal = legal.Legal,
+                                         .LegalCompare = legal.LegalCompare,
+                                         .Notes = legal.Notes,
+                                         .Custom1 = legal.Custom1,
+                                         .Custom2 = legal.Custom2,
+                                         .Custom3 = legal.Custom3,
+                                         .SortOrder = legal.SortOrder
+                                     }).ToList())
+                End While
+            End Using
+
+            Return legals
+        End Function
+
+        ''' <summary>
+        ''' The custom field values of the documents, each with its field's group, name and sort order,
+        ''' fetched 1000 documents at a time.
+        ''' </summary>
+        Public Function GetCustomFieldInformationForDocuments(documentIds As List(Of Integer)) As List(Of DocumentCustomFieldsField)
+            Dim fields As New List(Of DocumentCustomFieldsField)
+
+            Using db = New DocuProDataContext(_connectionString)
+                Dim thousandDocumentsList As New List(Of Integer)
+                thousandDocumentsList.AddRange(documentIds)
+
+                While thousandDocumentsList.Any()
+                    Dim thousandDocuments = thousandDocumentsList.Take(1000).ToList()
+                    thousandDocumentsList.RemoveRange(0, thousandDocuments.Count)
+
+                    fields.AddRange((From fieldValue In db.CustomFieldValueEntities
+                                     Join field In db.CustomFieldEntities On fieldValue.FieldId Equals field.FieldId
+                                     Where fieldValue.DocumentId.HasValue AndAlso thousandDocuments.Contains(fieldValue.DocumentId.Value)
+                                     Order By fieldValue.DocumentId, field.SortOrder
+                                     Select New DocumentCustomFieldsField With {
+                                         .DocumentId = fieldValue.DocumentId.Value,
+                                         .FieldGroupId = field.FieldGroupId,
+                                         .FieldName = field.FieldName,
+                                         .FieldValue = fieldValue.FieldValue,
+                                         .SortOrder = field.SortOrder
+                                     }).ToList())
+                End While
+            End Using
+
+            Return fields
+        End Function
+
+        ''' <summary>
+        ''' The documents the given documents relate to, by document and sort order, fetched 1000
+        ''' documents at a time.
+        ''' </summary>
+        Private Function _GetRelatedDocumentsForDocument(documentIds As List(Of Integer)) As List(Of DocumentRelatedDocument)
+            Dim relatedDocuments As New List(Of DocumentRelatedDocument)
+
+            Using db = New DocuProDataContext(_connectionString)
+                Dim thousandDocumentsList As New List(Of Integer)
+                thousandDocumentsList.AddRange(documentIds)
+
+                While thousandDocumentsList.Any()
+                    Dim thousandDocuments = thousandDocumentsList.Take(1000).ToList()
+                    thousandDocumentsList.RemoveRange(0, thousandDocuments.Count)
+
+                    relatedDocuments.AddRange((From related In db.RelatedDocumentEntities
+                                               Where related.DocumentId.HasValue AndAlso thousandDocuments.Contains(related.DocumentId.Value)
+                                               Order By related.DocumentId, related.SortOrder
+                                               Select New DocumentRelatedDocument With {
+                                                   .DocumentId = related.DocumentId.Value,
+                                                   .RelatedDocumentId = related.RelatedDocumentId,
+                                                   .RelatedDocumentNumber = related.RelatedDocumentNumber,
+                                                   .Book = related.RelatedBook,
+                                                   .Page = related.RelatedPage,
+                                                   .VolCert = related.RelatedVolCert,
+                                                   .PartialRelease = related.PartialRelease,
+                                                   .FullRelease = related.FullRelease
+                                               }).ToList())
+                End While
+            End Using
+
+            Return relatedDocuments
         End Function
 
         Public Function GetRemovalsForiDocExport(lastSyncDateTime As Date?) As iDocExportRemovals
