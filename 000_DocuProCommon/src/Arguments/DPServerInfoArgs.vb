@@ -5,6 +5,10 @@ Namespace DocuProCommon.Arguments
     ''' </summary>
     Public Class DPServerInfoArgs
 
+        Public Property ServerName As String
+
+        Public Property ServerIP As String
+
         Public Property DocuProServerVersion As String
 
         Public Property OperatingSystem As String

@@ -10,7 +10,7 @@ Namespace DocuProCommon.Entities
         Public Property ReportSort As Integer?
         Public Property Group As String
         Public Property Type As Integer?
-        Public Property TaskKey As String
+        Public Property TaskKey As Integer?
 
     End Class
 

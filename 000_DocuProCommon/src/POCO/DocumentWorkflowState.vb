@@ -1,3 +1,4 @@
+Imports DocuProCommon.Enums
 Namespace DocuProCommon.POCO
 
     ''' <summary>
@@ -7,7 +8,7 @@ Namespace DocuProCommon.POCO
 
         Public Property TaskId As Integer
 
-        Public Property TaskKey As String
+        Public Property TaskKey As WorkflowTaskKeys?
 
         Public Property TaskName As String
 

@@ -142,6 +142,8 @@ Namespace DAL
 
                 With serverInfo
                     .DateStamp = Now
+                    .ServerName = args.ServerName
+                    .ServerIP = args.ServerIP
                     .DocuProServerVersion = args.DocuProServerVersion
                     .OperatingSystem = args.OperatingSystem
                     .SQLServerName = args.SQLServerName

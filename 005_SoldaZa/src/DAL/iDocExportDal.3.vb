@@ -33,7 +33,7 @@ Namespace DAL
                                     .DocumentId = docClass.DocumentId.Value,
                                     .Name = If(foundClass Is Nothing, String.Empty, foundClass.ClassName)
                                 }
-                    classes.AddRange(query.DistinctBy(Function(item) item.ClassId).ToList)
+                    classes.AddRange(query.DistinctBy(Function(item) New With {Key item.DocumentId, Key item.ClassId}).ToList)
                 End While
             End Using
             Return classes
