@@ -305,6 +305,9 @@ Public Class DalGroup6Tests
         _Add(New PartyEntity With {.DocumentId = docs(0).DocumentId, .PartyName = "GRANTOR ONE", .SortOrder = 1})
         _Add(New LegalEntity With {.DocumentId = docs(0).DocumentId, .Lot = "7", .SortOrder = 1})
         _Add(New AssessorNumberEntity With {.DocumentId = docs(0).DocumentId, .AssessorNumber1 = "12-34", .Sort = 1})
+        _Add(New AssessorNumberEntity With {.DocumentId = docs(1).DocumentId, .AssessorNumber1 = "tenth", .Sort = 10})
+        _Add(New AssessorNumberEntity With {.DocumentId = docs(1).DocumentId, .AssessorNumber1 = "second", .Sort = 2})
+        _Add(New HistoricalIndexListingEntity With {.Name = "Export Book", .LastModifiedDateTime = #2024-03-05#})
         _Add(New TransactionEntity With {.DocumentId = docs(0).DocumentId, .PaymentType = "Charge", .Amount = -18D})
         Dim imageType = _Add(New ImageTypeEntity With {.Name = "Public", .IsPrivate = False, .ExportToiDoc = True})
         _Add(New ImageEntity With {.DocumentId = docs(0).DocumentId, .ImageTypeId = imageType.ImageTypeId, .Filename = "ex1.tif", .RelativePath = "2024", .PageNumber = 1})
@@ -333,6 +336,8 @@ Public Class DalGroup6Tests
         ' Both documents carry the class they share.
         Assert.All(exported, Sub(d) Assert.Equal("Export Mineral", d.Classes.Single().Name))
 
+        Assert.Equal({"second", "tenth"}, exported.Single(Function(d) d.Number = "EX-2").Assessors.Select(Function(a) a.Number))
+        Assert.NotEmpty(dal.GetNewAndChangeHistoricalIndexIdsForiDocExport(New iDocExportCriteria With {.LastSyncDateTime = #2024-03-01#}))
         Assert.Contains(dal.GetRemovalsForiDocExport(#2024-03-06#).RemovalDocuments, Function(r) r.DocumentNumber = "EX-9")
         Assert.Contains(dal.GetGovernmentLotsForExport(2, False, False, 2).Lots, Function(l) l.Lot = "GL 2" AndAlso l.Section = "3")
         Assert.Contains(dal.GetInstrumentsForiDocExport().Instruments, Function(i) i.Name = "Export Deed")

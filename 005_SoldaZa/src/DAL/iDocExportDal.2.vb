@@ -57,9 +57,9 @@ Namespace DAL
                 End While
             End Using
 
-            ' Sort is text by this point, so ThenBy compares strings: "10" sorts before "2". This
-            ' ordering spans all batches.
-            listOfAssessors = assessorNumberInformation.OrderBy(Function(item) item.DocumentId).ThenBy(Function(item) item.Sort).ToList()
+            ' Sort is text by this point, so ThenBy compares it as a number: "2" sorts before "10".
+            ' This ordering spans all batches.
+            listOfAssessors = assessorNumberInformation.OrderBy(Function(item) item.DocumentId).ThenBy(Function(item) CInt(item.Sort)).ToList()
 
             Return listOfAssessors
         End Function
