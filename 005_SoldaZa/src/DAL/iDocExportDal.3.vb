@@ -33,7 +33,7 @@ Namespace DAL
                                     .DocumentId = docClass.DocumentId.Value,
                                     .Name = If(foundClass Is Nothing, String.Empty, foundClass.ClassName)
                                 }
-                    classes.AddRange(query.DistinctBy(Function(item) item.ClassId).ToList)
+                    classes.AddRange(query.DistinctBy(Function(item) New With {Key item.DocumentId, Key item.ClassId}).ToList)
                 End While
             End Using
             Return classes
@@ -88,7 +88,7 @@ Namespace DAL
                 ' Unlike the title check, this replace is case-sensitive.
                 result = details.Replace("Flagged for iDoc Removal:", String.Empty)
             Else
-                Dim detailsSplit = details.Split(" ")
+                Dim detailsSplit = details.Split(" "c)
 
                 If detailsSplit.Length > 1 Then
                     result = detailsSplit(1)

@@ -1,0 +1,17 @@
+Imports DocuProCommon.Enums
+Namespace DocuProCommon.POCO
+
+    ''' <summary>
+    ''' The pending workflow task of a document.
+    ''' </summary>
+    Public Class DocumentWorkflowState
+
+        Public Property TaskId As Integer
+
+        Public Property TaskKey As WorkflowTaskKeys?
+
+        Public Property TaskName As String
+
+    End Class
+
+End Namespace
