@@ -1,13 +1,22 @@
-Imports DocuProCommon.Core.EventAggregation
+Imports Microsoft.Practices.Prism.Events
 
 Namespace DocuProCommon.Core
 
     ''' <summary>
-    ''' The common library's shared members: the process-wide event aggregator and text helpers.
+    ''' Holds what the whole program shares in one process: the event aggregator and text helpers.
     ''' </summary>
     Public Module DocuProCommonModule
 
-        Public ReadOnly Property DocuProEventAggregator As New EventAggregator
+        Private ReadOnly _docuProEventAggregator As IEventAggregator = New EventAggregator()
+
+        ''' <summary>
+        ''' The one event aggregator of the process, through which progress and cancel events travel.
+        ''' </summary>
+        Public ReadOnly Property DocuProEventAggregator As IEventAggregator
+            Get
+                Return _docuProEventAggregator
+            End Get
+        End Property
 
         ''' <summary>
         ''' Joins the non-blank name parts with single spaces: "John", "", "Smith", "Jr" gives "John Smith Jr".

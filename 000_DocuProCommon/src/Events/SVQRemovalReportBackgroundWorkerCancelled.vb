@@ -1,9 +1,9 @@
-Imports DocuProCommon.Core.EventAggregation
+Imports Microsoft.Practices.Prism.Events
 
 Namespace DocuProCommon.Events
 
     ''' <summary>
-    ''' Published when the user cancels the SVQ removal report while its related numbers load.
+    ''' Published when the user cancels the SVQ removal report.
     ''' </summary>
     Public Class SVQRemovalReportBackgroundWorkerCancelled
         Inherits CompositePresentationEvent(Of Boolean)
