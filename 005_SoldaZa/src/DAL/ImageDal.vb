@@ -336,6 +336,26 @@ Public Class ImageDal
         End Using
     End Sub
 
+    ''' <summary>
+    ''' The images stored under this relative path, by document and page, for correcting the path
+    ''' </summary>
+    <ExcludeFromCodeCoverage(ExcludeFromCodeCoverageReasons.DatabaseQuery)>
+    Public Function GetImagesByPath(path As String) As List(Of PathCorrectionImage)
+        ' Create a new data context
+        Using dataContext As DocuProDataContext = New DocuProDataContext(_connectionString)
+            ' Perform query
+            Return (From imageEntity In dataContext.ImageEntities
+                    Where imageEntity.RelativePath = path
+                    Order By imageEntity.DocumentId, imageEntity.PageNumber
+                    Select New PathCorrectionImage() With {
+                        .ImageId = imageEntity.ImageId,
+                        .DocumentId = imageEntity.DocumentId,
+                        .PageNumber = imageEntity.PageNumber,
+                        .RelativePath = imageEntity.RelativePath,
+                        .Filename = imageEntity.Filename}).ToList()
+        End Using
+    End Function
+
 #End Region
 
 End Class
