@@ -17,13 +17,13 @@ Partial Public Class DocumentDal
             ' 15.00 and DocumentFee 10.00.
             Dim receiptCharges = (From ri In context.ReceiptItemEntities
                                   Join r In context.ReceiptEntities On ri.ReceiptId Equals r.ReceiptId
-                                  Where r.ReceiptId = receiptId And ri.DocumentId = documentId).Sum(Function(ri) ri.ChargeTotal)
+                                  Where r.ReceiptId = receiptId And ri.DocumentId = documentId).Sum(Function(x) x.ri.ChargeTotal).GetValueOrDefault()
 
             ' Only transactions whose fee item has LabelCode "doc" count as document fees. Every
             ' other fee stays in RecordingFee.
             Dim recipientFees = (From t In context.TransactionEntities
                                  Join fi In context.FeeItemEntities On t.FeeItemId Equals fi.FeeItemId
-                                 Where fi.LabelCode = "doc" And t.DocumentId = documentId).Sum(Function(t) t.Amount)
+                                 Where fi.LabelCode = "doc" And t.DocumentId = documentId).Sum(Function(x) x.t.Amount).GetValueOrDefault()
 
 
             dataFields.Add(New DocuProCommon.DocumentAPI.Document.documentSetDocumentField With {

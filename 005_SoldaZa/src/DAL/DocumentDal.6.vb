@@ -45,7 +45,7 @@ Namespace DAL
         ''' Retrieve a document based on the primary key
         ''' </summary>
         <ExcludeFromCodeCoverage(ExcludeFromCodeCoverageReasons.ExtensiveMocking)>
-        Function GetDocumentEntity(documentId As Integer, includeDocInstruments As Boolean) As DocumentEntity
+        Function GetDocumentEntity(documentId As Integer, includeDocInstruments As Boolean, Optional includeLegals As Boolean = False, Optional includeImages As Boolean = False, Optional includeParties As Boolean = False) As DocumentEntity
 
             Using context As DocuProDataContext = New DocuProDataContext(_connectionString)
                 Dim query = (From documentEntity In context.DocumentEntities
@@ -56,6 +56,9 @@ Namespace DAL
                     ' property breaks it only at run time. It does not load InstrumentEntity.
                     query = query.Include("DocumentInstruments")
                 End If
+                If includeLegals Then query = query.Include("Legals")
+                If includeImages Then query = query.Include("Images")
+                If includeParties Then query = query.Include("Parties")
                 ' Returns Nothing when no row matches.
                 Return query.SingleOrDefault
             End Using

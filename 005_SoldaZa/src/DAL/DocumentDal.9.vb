@@ -92,12 +92,12 @@ Namespace DAL
             Dim results = New List(Of Object)
 
             ' Batches id filters over 1000 into runs of 1000, so 2500 ids give batches of 1000,
-            ' 1000 and 500. The caller's list is emptied by RemoveRange, and afterwards the
-            ' criteria filter holds only the last batch.
+            ' 1000 and 500. The batches are taken from a copy, so the caller's list keeps its ids;
+            ' afterwards the criteria filter holds only the last batch.
             If criteria.DocumentIdsFilter IsNot Nothing AndAlso Not criteria.DocumentIdsFilter.Any = False AndAlso Not criteria.DocumentIdsFilter.Count <= 1000 Then
                 Dim docIdcount = criteria.DocumentIdsFilter.Count
                 Dim runningCount = 0
-                Dim data = criteria.DocumentIdsFilter
+                Dim data = criteria.DocumentIdsFilter.ToList
                 While runningCount < docIdcount
                     criteria.DocumentIdsFilter = data.Take(1000).ToList
                     runningCount += criteria.DocumentIdsFilter.Count

@@ -62,6 +62,17 @@ Public Class PartyDal
         Return parties
     End Function
 
+    ''' <summary>
+    ''' The parties of the documents, ordered by document, party type and sort order, as the documents grid shows them.
+    ''' </summary>
+    Public Function GetPartiesByDocumentIdForDocumentsGridDetailItem(documentIds As List(Of Integer)) As List(Of DocuProCommon.POCO.DocumentsGridPartyItem)
+        Using context = New DocuProDataContext(_connectionString)
+            Return context.PartyEntities.Where(Function(p) documentIds.Contains(p.DocumentId.Value)).
+                OrderBy(Function(p) p.DocumentId).ThenBy(Function(p) p.PartyType).ThenBy(Function(p) p.SortOrder).
+                Select(Function(p) New DocuProCommon.POCO.DocumentsGridPartyItem With {.DocumentId = p.DocumentId.Value, .PartyType = p.PartyType, .PartyName = p.PartyName, .SortOrder = p.SortOrder}).ToList()
+        End Using
+    End Function
+
     Public Sub SaveRaces(partyId As Integer, races As List(Of MarriagePartyRacesEntity))
         Using context = New DocuProDataContext(_connectionString)
             Dim marriagePartyRacesEntities = context.MarriagePartyRaceEntities.Where(Function(mpre) mpre.PartyID = partyId).Select(Function(mpre) mpre)
