@@ -1,10 +1,12 @@
 Namespace DocuProCommon.POCO
 
     ''' <summary>
-    ''' An assessor (parcel) number.
+    ''' One assessor (parcel) number of a document.
     ''' </summary>
     Public Class AssessorNumber
 
+        Public Property AssessorId As Integer
+        Public Property DocumentId As Integer
         Public Property Number As String
 
     End Class
