@@ -2,8 +2,7 @@ Namespace DocuProCommon.Enums
 
     ''' <summary>
     ''' Rows of MarriageStates; the value is MarriageStateID. Wyoming is 5, the state release 2017.3
-    ''' P2 adds the Hispanic Origin field for. WY names the same row by its abbreviation; it is
-    ''' declared after Wyoming so that Wyoming.ToString() stays "Wyoming".
+    ''' P2 adds the Hispanic Origin field for.
     ''' </summary>
     Public Enum MarriageStates
         Utah = 1
@@ -14,7 +13,6 @@ Namespace DocuProCommon.Enums
         Nebraska = 6
         Virginia = 7
         MO = 8
-        WY = Wyoming
     End Enum
 
 End Namespace
