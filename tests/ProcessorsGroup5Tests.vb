@@ -3,6 +3,10 @@ Imports DocuProCommon.Criteria
 Imports DocuProCommon.Entities
 Imports DocuProCommon.Enums
 Imports DocuProCommon.POCO
+Imports System.Configuration
+Imports System.IO
+Imports System.Net
+Imports System.Net.Sockets
 Imports Processors
 Imports SoldaZa.Data
 Imports Xunit
@@ -15,9 +19,13 @@ Imports Xunit
 Public Class ProcessorsGroup5Tests
 
     Private Const ConnectionString As String = "Data Source=in-process;IsTransient=false;InstanceId=ProcessorsGroup5Tests"
+    Private Const CountyConnectionString As String = "Data Source=in-process;IsTransient=false;InstanceId=ProcessorsGroup5Tests.iDocCounty"
+    Private Const MasterConnectionString As String = "Data Source=in-process;IsTransient=false;InstanceId=ProcessorsGroup5Tests.Master"
 
     Shared Sub New()
         Using ctx As New DocuProDataContext(ConnectionString) : ctx.Database.CreateIfNotExists() : End Using
+        Using ctx As New iDocCountyDataContext(CountyConnectionString) : ctx.Database.CreateIfNotExists() : End Using
+        Using ctx As New IDocMasterDBContext(MasterConnectionString) : ctx.Database.CreateIfNotExists() : End Using
     End Sub
 
     Private Shared Sub _Add(ParamArray rows() As Object)
@@ -123,6 +131,109 @@ Public Class ProcessorsGroup5Tests
         Assert.Equal("Abstract Co", processor.GetByReceiptItemId(5101).Name)
         processor.DeleteReceiptItemReturnTo(5101)
         Assert.Null(processor.GetByReceiptItemId(5101))
+    End Sub
+
+    <Fact>
+    Public Sub PublicPrintingDepartmentAccessFollowsTheOptionAndTheUsersDepartments()
+        Dim department As New DepartmentEntity With {.DepartmentName = "Copies Desk"}
+        _Add(department)
+        _Add(New OptionEntity With {.OptionKey = "public_printing_department", .OptionValue = CStr(department.DepartmentId)},
+             New UserDepartmentEntity With {.UserId = 71, .DepartmentId = department.DepartmentId, .IsDefaultDepartment = False})
+        Dim processor As New PublicPrintingProcessor(ConnectionString)
+
+        Dim allowed = processor.DoesUserHaveAccessToPublicPrintingDepartment(71)
+        Assert.True(allowed.CanAccessPublicPrintingDepartment)
+        Assert.Equal(CLng(department.DepartmentId), allowed.PublicPrintingDepartmentId)
+        Assert.Equal("Copies Desk", allowed.PublicPrintingDepartmentName)
+        Assert.False(processor.DoesUserHaveAccessToPublicPrintingDepartment(72).CanAccessPublicPrintingDepartment)
+    End Sub
+
+    <Fact>
+    Public Sub SyncQueueIsFilledFromChangesAndRemovalsAndReadBackAsArgs()
+        Dim resourcePath = Path.Combine(Path.GetTempPath(), "ProcessorsGroup5Tests")
+        Directory.CreateDirectory(Path.Combine(resourcePath, "Images", "2026"))
+        File.WriteAllBytes(Path.Combine(resourcePath, "Images", "2026", "sync.tif"), {1, 2, 3})
+        Dim department As New DepartmentEntity With {.DepartmentName = "Sync Dept", .ExportToiDoc = True}
+        Dim instrument As New InstrumentEntity With {.Name = "Sync Deed", .ExportToiDoc = True}
+        Dim imageType As New ImageTypeEntity With {.Name = "Sync Page", .IsPrivate = False, .ExportToiDoc = True}
+        _Add(department, instrument, imageType, New OptionEntity With {.OptionKey = "resource_path", .OptionValue = resourcePath})
+        Dim document As New DocumentEntity With {.DocumentNumber = "S-1", .DocumentNumberPadded = "S-1", .ReturnToSelectionName = "", .DepartmentId = department.DepartmentId, .LastModifiedDateTime = Now}
+        _Add(document)
+        Dim image As New ImageEntity With {.DocumentId = document.DocumentId, .RelativePath = "2026", .Filename = "sync.tif", .PageNumber = 1, .ImageTypeId = imageType.ImageTypeId, .LastModified = Now}
+        _Add(image, New DocumentInstrumentEntity With {.DocumentId = document.DocumentId, .InstrumentId = instrument.InstrumentId, .IsPrimary = True},
+             New EventLogEntity With {.Title = "Document Deleted", .Details = "Document S-0 deleted", .ItemId = 7701, .EventDateTime = Now})
+
+        Dim processor As New RecordSyncQueueProcessor(ConnectionString)
+        processor.PopulateRecordSyncQueue(New iDocExportCriteria With {.LastSyncDateTime = Now.AddHours(-1)})
+        Dim args = processor.GetRecordSyncQueueProcessArgs("PINE", False)
+
+        Assert.Equal(3, args.Count)
+        Dim documentArgs = args.Single(Function(a) a.SyncQueueRecord.DocumentID = document.DocumentId AndAlso a.SyncQueueRecord.ImageID Is Nothing)
+        Assert.Equal(CInt(SyncActions.AddOrUpdate), documentArgs.SyncQueueRecord.ActionID)
+        Assert.Equal("Sync Dept", documentArgs.DocumentArgs.Document.Department)
+        Dim imageArgs = args.Single(Function(a) a.SyncQueueRecord.ImageID.HasValue).ImageArgs
+        Assert.Equal(Convert.ToBase64String({1, 2, 3}), imageArgs.ImageAsBase64String)
+        Assert.Equal("S-1", imageArgs.DocumentNumber)
+        Dim removal = args.Single(Function(a) a.SyncQueueRecord.DocumentID = 7701)
+        Assert.Equal(CInt(SyncActions.Remove), removal.SyncQueueRecord.ActionID)
+        Assert.Equal("S-0", removal.DocumentArgs.Document.Number)
+
+        ' A checked item keeps its row with the answer; removed items leave the queue.
+        processor.MarkItemAsChecked(removal.SyncQueueRecord, removal.SyncQueueIdsForItem, "Not on iDoc")
+        processor.RemoveRecords(args.Where(Function(a) a IsNot removal).SelectMany(Function(a) a.SyncQueueIdsForItem).ToList())
+        Assert.Equal("Not on iDoc", processor.GetRecordSyncQueueProcessArgs("PINE", False).Single().SyncQueueRecord.ResponseMessage)
+    End Sub
+
+    <Fact>
+    Public Sub SyncClockAsksTheTimeServerTheSettingNames()
+        Dim port As Integer
+        Using probe As New UdpClient(New IPEndPoint(IPAddress.Loopback, 0))
+            port = CType(probe.Client.LocalEndPoint, IPEndPoint).Port
+        End Using
+        Dim settings = CType(GetType(RecordSyncQueueProcessor).Assembly.GetType("Processors.My.MySettings").GetProperty("Default").GetValue(Nothing), ApplicationSettingsBase)
+        settings("TimeServer") = "127.0.0.1:" & port
+        Using server As New TimeServer.TimeServer(port, 0) With {.Offset = TimeSpan.FromDays(3)}
+            server.Start()
+            Assert.InRange(New RecordSyncQueueProcessor(ConnectionString).CurrentDateTime, Now.AddDays(3).AddMinutes(-1), Now.AddDays(3).AddMinutes(1))
+            Assert.Equal(1, server.RequestCount)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub IDocCountyDocumentsAndImagesAreFoundByEitherKey()
+        Dim processor As New iDocCountyProcessor(CountyConnectionString)
+        Dim document As New DocuProCommon.Entities.iDocCounty.DocumentEntity With {.DocumentProDocumentId = 8101, .DocumentNumber = "C-1", .Department = "Land"}
+        processor.InsertDocument(document)
+        Assert.Equal("C-1", processor.GetDocument(8101, "", "").DocumentNumber)
+        Assert.Equal(document.DocumentId, processor.GetDocument(0, "C-1", "Land").DocumentId)
+        Assert.Null(processor.GetDocument(0, "C-1", "Plats"))
+        Assert.Equal(document.DocumentId, processor.GetDocumentId("", "", 8101))
+        Assert.Equal(document.DocumentId, processor.GetDocumentId("C-1", "Land", 0))
+
+        Dim image As New DocuProCommon.Entities.iDocCounty.ImageEntity With {.DocId = document.DocumentId, .RelativePath = "2026", .Filename = "c1.tif", .PageNumber = 1}
+        processor.InsertImage(image)
+        image.PageNumber = 2
+        processor.UpdateImage(image)
+        Assert.Equal(image.ImageId, processor.GetImage(document.DocumentId, "2026", "c1.tif", 2).ImageId)
+        Assert.Equal({"c1.tif"}, processor.GetDocumentImages(document.DocumentId).Select(Function(i) i.Filename))
+        ' UpdateDocument, RemoveDocumentAndRelatedRecords and RemoveImageRecord send raw T-SQL: tested with the raw-SQL stand-in.
+    End Sub
+
+    <Fact>
+    Public Sub IDocMasterAnswersFromTheMasterDatabaseItIsGiven()
+        Using ctx As New IDocMasterDBContext(MasterConnectionString)
+            ctx.CountyEntities.Add(New DocuProCommon.Entities.iDocMaster.CountyEntity With {.Name = "Pine", .State = "ND", .Key = "PINE-G5", .GisUrl = "",
+                .DatabaseServer = "127.0.0.1", .DatabaseName = "iDocPine", .ImagePath = "/srv/pine"})
+            ctx.SaveChanges()
+        End Using
+        Dim processor As New iDocMasterProcessor(MasterConnectionString)
+
+        Assert.NotEqual(0, processor.GetCustomerId("PINE-G5"))
+        Assert.Equal("/srv/pine", processor.GetCountyImagePath("PINE-G5"))
+        Dim builder As New SqlClient.SqlConnectionStringBuilder(processor.GetCountyConnectionString("PINE-G5"))
+        Assert.Equal({"127.0.0.1", "iDocPine", "DocuProServer"}, {builder.DataSource, builder.InitialCatalog, builder.UserID})
+        Assert.False(builder.IntegratedSecurity)
+        Assert.Equal("", processor.GetCountyConnectionString("NONE"))
     End Sub
 
 End Class

@@ -46,7 +46,7 @@ Public Class RecordSyncQueueProcessor
         End Get
     End Property
 
-    Private Const TIME_SERVER = "tick.usno.navy.mil"
+    Private ReadOnly TIME_SERVER As String = My.Settings.TimeServer
 
     ''' <summary>
     ''' Documents gathered by PopulateRecordSyncQueue stay on this instance and are reused by
@@ -155,12 +155,12 @@ Public Class RecordSyncQueueProcessor
 
     <ExcludeFromCodeCoverage(ExcludeFromCodeCoverageReasons.GenericWrapper)>
     Public Sub RemoveRecords(queueRecordIds As List(Of Integer))
-        _recordSyncQueueDal.Value.RemoveRecords(queueRecordIds)
+        _recordSyncQueueDal.Value.RemoveDocumentSyncQueueRecords(queueRecordIds)
     End Sub
 
     <ExcludeFromCodeCoverage(ExcludeFromCodeCoverageReasons.GenericWrapper)>
     Public Sub MarkItemAsChecked(recordSyncQueueEntity As RecordSyncQueueEntity, queueRecordIds As List(Of Integer), message As String)
-        _recordSyncQueueDal.Value.MarkItemAsChecked(recordSyncQueueEntity, queueRecordIds, message)
+        _recordSyncQueueDal.Value.MarkDocumentSyncQueueItemAsChecked(recordSyncQueueEntity, queueRecordIds, message)
     End Sub
 
     <ExcludeFromCodeCoverage(ExcludeFromCodeCoverageReasons.FileAccess)>
@@ -234,9 +234,9 @@ Public Class RecordSyncQueueProcessor
                             .DocumentNumber = document.Number,
                             .DocumentID = document.DocumentId,
                             .DepartmentName = document.Department,
-                            .TypeID = RecordSyncQueueTypesEnum.TypeDocument,
-                           .ActionID = RecordSyncQueueActionsEnum.ActionAddOrUpdate,
-                           .ProcessID = RecordSyncQueueProcessesEnum.iDocSync}
+                            .TypeID = SyncItemTypes.Document,
+                           .ActionID = SyncActions.AddOrUpdate,
+                           .ProcessID = SyncProcesses.iDocSync, .ResponseMessage = String.Empty}
                     recordsToAdd.Add(documentQueueRecord)
 
 
@@ -251,9 +251,9 @@ Public Class RecordSyncQueueProcessor
                                 .DocumentID = document.DocumentId,
                                 .ImageID = image.ImageId,
                                 .DepartmentName = document.Department,
-                                .TypeID = RecordSyncQueueTypesEnum.TypeImage,
-                                .ActionID = RecordSyncQueueActionsEnum.ActionAddOrUpdate,
-                                .ProcessID = RecordSyncQueueProcessesEnum.iDocSync}
+                                .TypeID = SyncItemTypes.Image,
+                                .ActionID = SyncActions.AddOrUpdate,
+                                .ProcessID = SyncProcesses.iDocSync, .ResponseMessage = String.Empty}
                             recordsToAdd.Add(imageQueueRecord)
                         End If
                     Next
@@ -275,9 +275,9 @@ Public Class RecordSyncQueueProcessor
                     Dim documentQueueRecord = New RecordSyncQueueEntity() With {
                         .DocumentNumber = removal.Number,
                         .DocumentID = removal.DocumentId,
-                        .TypeID = RecordSyncQueueTypesEnum.TypeDocument,
-                       .ActionID = RecordSyncQueueActionsEnum.ActionRemove,
-                       .ProcessID = RecordSyncQueueProcessesEnum.iDocSync}
+                        .TypeID = SyncItemTypes.Document,
+                       .ActionID = SyncActions.Remove,
+                       .ProcessID = SyncProcesses.iDocSync, .ResponseMessage = String.Empty}
                     ' Removals are saved one at a time, right away, so they are stored before the
                     ' bulk insert of add and update records below.
                     _recordSyncQueueDal.Value.AddQueueItem(documentQueueRecord)
@@ -302,7 +302,7 @@ Public Class RecordSyncQueueProcessor
         Dim resourcePath = _optionsDal.Value.GetOptionValue(New OptionCriteria() With {.OptionKey = "resource_path"})
 
         ' Get items from processing queue
-        Dim allSyncQueueItems = _recordSyncQueueDal.Value.GetListOfSyncQueueItems()
+        Dim allSyncQueueItems = _recordSyncQueueDal.Value.GetListOfSyncDocumentQueueItems()
         ' DistinctBy keeps only the first queue item for each DocumentID and ImageID pair; the Key
         ' fields make the anonymous type compare by value. This loop runs once per document or
         ' image, not once per queue row.
@@ -328,11 +328,11 @@ Public Class RecordSyncQueueProcessor
             End If
 
             ' Overwrite currentSyncItem with removal (if applicable)
-            If syncItemsForCurrentDoc.Any(Function(x) x.ActionID = RecordSyncQueueActionsEnum.ActionRemove OrElse x.ActionID = RecordSyncQueueActionsEnum.ActionAdd) Then
+            If syncItemsForCurrentDoc.Any(Function(x) x.ActionID = SyncActions.Remove OrElse x.ActionID = SyncActions.Add) Then
                 ' A Remove or Add record wins over any newer AddOrUpdate for the same item. The
                 ' list is sorted newest first, so this picks the newest Remove or Add.
                 currentSyncItem = syncItemsForCurrentDoc.Select(Function(record) record) _
-                    .Where(Function(record) record.ActionID = RecordSyncQueueActionsEnum.ActionRemove OrElse record.ActionID = RecordSyncQueueActionsEnum.ActionAdd) _
+                    .Where(Function(record) record.ActionID = SyncActions.Remove OrElse record.ActionID = SyncActions.Add) _
                     .FirstOrDefault()
             ElseIf syncItemsForCurrentDoc.Any()
                 ' If there is no Remove or Add, the newest record by DateTimeStamp decides the
@@ -354,16 +354,16 @@ Public Class RecordSyncQueueProcessor
 
             ' A non-remove item whose document cannot be found still gets an args entry, with
             ' neither DocumentArgs nor ImageArgs set.
-            If currentSyncItem.ActionID <> RecordSyncQueueActionsEnum.ActionRemove AndAlso doc IsNot Nothing Then
+            If currentSyncItem.ActionID <> SyncActions.Remove AndAlso doc IsNot Nothing Then
                 Select Case currentSyncItem.TypeID
-                    Case RecordSyncQueueTypesEnum.TypeDocument
+                    Case SyncItemTypes.Document
                         ' Set the DocumentArgs
                         Dim documentArgs = New DocumentArgs() With {
                            .CountyKey = countyKey,
                            .Document = doc
                             }
                         recordSyncQueueProcessArgs.DocumentArgs = documentArgs
-                    Case RecordSyncQueueTypesEnum.TypeImage
+                    Case SyncItemTypes.Image
                         ' Image-type records built in this class always carry an ImageID, so
                         ' .Value relies on that.
                         Dim imageEntity As ImageEntity = _imageDal.Value.GetImageEntity(currentSyncItem.ImageID.Value)
@@ -382,9 +382,9 @@ Public Class RecordSyncQueueProcessor
                             }
                         recordSyncQueueProcessArgs.ImageArgs = imageArgs
                 End Select
-            ElseIf currentSyncItem.ActionID = RecordSyncQueueActionsEnum.ActionRemove Then
+            ElseIf currentSyncItem.ActionID = SyncActions.Remove Then
                 Select Case currentSyncItem.TypeID
-                    Case RecordSyncQueueTypesEnum.TypeDocument
+                    Case SyncItemTypes.Document
                         ' Set the DocumentArgs
                         Dim docSyncDoc As New DocuProCommon.iDocSync.Document() With {
                             .Number = currentSyncItem.DocumentNumber,
@@ -395,7 +395,7 @@ Public Class RecordSyncQueueProcessor
                             .CountyKey = countyKey
                           }
                         recordSyncQueueProcessArgs.DocumentArgs = documentArgs
-                    Case RecordSyncQueueTypesEnum.TypeImage
+                    Case SyncItemTypes.Image
                         ' Set the ImageArgs
                         Dim imageArgs = New ImageArgs()
                         recordSyncQueueProcessArgs.ImageArgs = imageArgs

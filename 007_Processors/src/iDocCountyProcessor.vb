@@ -137,12 +137,12 @@ Public Class iDocCountyProcessor
     ''' <summary>
     ''' Saves the document, then removes every stored image that has no entry in images with the
     ''' same filename and page. Each removed image loses both its record and its file. Returns an
-    ''' empty string when every file delete succeeds, otherwise a delete error message.
+    ''' empty string when the update and every file delete succeed, otherwise the update's or a delete's error message.
     ''' </summary>
     <ExcludeFromCodeCoverage(ExcludeFromCodeCoverageReasons.DataAccessLayer)>
     Public Function UpdateDocument(iDocDocument As DocumentEntity, images As List(Of DocumentImage), countyImagePath As String) As String
         Dim errorMessage As String = String.Empty
-        iDocCountyDal.Value.UpdateDocument(iDocDocument)
+        errorMessage = iDocCountyDal.Value.UpdateDocument(iDocDocument)
 
         Dim existingImages As List(Of ImageEntity) = iDocCountyDal.Value.GetDocumentImages(iDocDocument.DocumentId)
         For Each existingImage In existingImages

@@ -53,7 +53,7 @@ Public Class iDocMasterProcessor
     ''' <returns></returns>
     <ExcludeFromCodeCoverage(ExcludeFromCodeCoverageReasons.Initilization)>
     Private Function _LoadiDocMasterDal() As iDocMasterDal
-        Return New iDocMasterDal()
+        Return If(String.IsNullOrWhiteSpace(_connectionString), New iDocMasterDal(), New iDocMasterDal(_connectionString))
     End Function
 
 #End Region

@@ -7,6 +7,8 @@ Namespace DocuProCommon.Criteria
 
         Public Property LastSyncDateTime As Date?
 
+        Public Property EnableLogging As Boolean
+
     End Class
 
 End Namespace
