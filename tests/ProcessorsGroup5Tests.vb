@@ -192,11 +192,15 @@ Public Class ProcessorsGroup5Tests
         End Using
         Dim settings = CType(GetType(RecordSyncQueueProcessor).Assembly.GetType("Processors.My.MySettings").GetProperty("Default").GetValue(Nothing), ApplicationSettingsBase)
         settings("TimeServer") = "127.0.0.1:" & port
-        Using server As New TimeServer.TimeServer(port, 0) With {.Offset = TimeSpan.FromDays(3)}
-            server.Start()
-            Assert.InRange(New RecordSyncQueueProcessor(ConnectionString).CurrentDateTime, Now.AddDays(3).AddMinutes(-1), Now.AddDays(3).AddMinutes(1))
-            Assert.Equal(1, server.RequestCount)
-        End Using
+        Try
+            Using server As New TimeServer.TimeServer(port, 0) With {.Offset = TimeSpan.FromDays(3)}
+                server.Start()
+                Assert.InRange(New RecordSyncQueueProcessor(ConnectionString).CurrentDateTime, Now.AddDays(3).AddMinutes(-1), Now.AddDays(3).AddMinutes(1))
+                Assert.Equal(1, server.RequestCount)
+            End Using
+        Finally
+            settings("TimeServer") = "127.0.0.1"
+        End Try
     End Sub
 
     <Fact>
