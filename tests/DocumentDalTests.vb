@@ -353,6 +353,53 @@ Public Class DocumentDalTests
     End Sub
 
     <Fact>
+    Public Sub ExportExtractCountsAndRecordingVolumeChart()
+        Dim dal As New DocumentDal(ConnectionString)
+        Dim department = _Add(New DepartmentEntity With {.DepartmentName = "Recording"})
+        Dim bookType = _Add(New BookTypeEntity With {.TypeName = "Official"})
+        Dim instrument = _Add(New InstrumentEntity With {.Name = "MORTGAGE", .BookTypeId = bookType.BookTypeId, .Restricted = True})
+        Dim vendor = _Add(New EVendorEntity With {.VendorName = "Vendor A"})
+        Dim paper = _AddDocument("E-1", department.DepartmentId, New Date(2026, 6, 1, 9, 30, 0), instrumentId:=instrument.InstrumentId)
+        Dim electronic = _AddDocument("E-2", department.DepartmentId, New Date(2026, 6, 1, 10, 15, 0))
+        _AddDocument("E-3", department.DepartmentId, New Date(2026, 6, 2, 9, 0, 0))
+        _AddDocument("E-4", department.DepartmentId, New Date(2026, 6, 3, 9, 0, 0))
+        Using ctx As New DocuProDataContext(ConnectionString)
+            For Each saved In ctx.DocumentEntities.Where(Function(d) d.DepartmentId = department.DepartmentId).ToList()
+                saved.Source = If(saved.DocumentId = electronic.DocumentId, "ERECORDING", "PAPER")
+            Next
+            ctx.DocumentEntities.Find(electronic.DocumentId).IsERecorded = True
+            ctx.DocumentEntities.Find(electronic.DocumentId).EVendorId = vendor.EVendorID
+            Dim owner = ctx.PartyEntities.Add(New PartyEntity With {.DocumentId = paper.DocumentId, .PartyName = "OWNER", .PartyType = PartyType.Grantor})
+            ctx.SaveChanges()
+            ctx.PartyAddressEntities.Add(New PartyAddressEntity With {.PartyId = owner.PartyId, .City = "BISMARCK"})
+            ctx.SaveChanges()
+        End Using
+        Dim departments As New List(Of Integer) From {department.DepartmentId}
+
+        ' The end day counts whole.
+        Assert.Equal(3, dal.GetDocumentsRecordedCount(New DocumentsRecordedCriteria With {.DepartmentIds = departments, .StartDate = New Date(2026, 6, 1), .EndDate = New Date(2026, 6, 2)}))
+        Assert.Equal({paper.DocumentId, electronic.DocumentId}, dal.GetDocumentIds(New GetDocumentIdsCriteria With {.DepartmentIds = departments, .EndRecordDate = New Date(2026, 6, 1)}).ToArray())
+        Dim extract = dal.GetDocumentForExtract(paper.DocumentId)
+        Assert.Equal({"E-1", "Recording", "MORTGAGE", "B1"}, {extract.DocumentNumber, extract.DepartmentName, extract.InstrumentName, extract.Book})
+        Assert.Null(dal.GetDocumentForExtract(-1))
+
+        Dim exported = dal.GetDocumentsForExport(New DocumentExportCriteria With {.DocumentIds = New List(Of Integer) From {paper.DocumentId, electronic.DocumentId}})
+        Assert.Equal({"E-1", "E-2"}, exported.Select(Function(e) e.DocumentNumber).ToArray())
+        Assert.Equal({"Official", "Recording", "MORTGAGE"}, {exported(0).BookTypeName, exported(0).DepartmentName, exported(0).InstrumentName})
+        Assert.True(exported(0).IsRestricted)
+        Assert.Null(exported(1).InstrumentName)
+        Dim party = dal.GetNDRINPartiesForExport(New List(Of Integer) From {paper.DocumentId, electronic.DocumentId}).Single()
+        Assert.Equal({"OWNER", "BISMARCK"}, {party.PartyName, party.City})
+
+        Dim points = dal.GetRecordingVolumeBySourceChartData(New RecordingVolumeBySourceCriteria With {.DepartmentIds = departments, .StartDate = New Date(2026, 6, 1), .EndDate = New Date(2026, 6, 2)})
+        Assert.Equal({"ERECORDING 1", "PAPER 1", "PAPER 1"}, points.Select(Function(p) p.Source & " " & p.Value).ToArray())
+        Assert.Equal("Vendor A", points(0).eRecordingVendorBreakdown.Single().VendorName)
+        Assert.Empty(points(1).eRecordingVendorBreakdown)
+        Dim hourly = dal.GetRecordingVolumeBySourceChartData(New RecordingVolumeBySourceCriteria With {.DepartmentIds = departments, .StartDate = New Date(2026, 6, 1), .EndDate = New Date(2026, 6, 1), .IsHourly = True})
+        Assert.Equal({New Date(2026, 6, 1, 9, 0, 0), New Date(2026, 6, 1, 10, 0, 0)}, hourly.Select(Function(p) p.Argument).ToArray())
+    End Sub
+
+    <Fact>
     Public Sub AssessorNumbers()
         Dim dal As New AssessorNumberDal(ConnectionString)
         Dim first = _AddDocument("N-1", 91)

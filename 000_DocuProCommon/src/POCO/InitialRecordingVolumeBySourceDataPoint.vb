@@ -7,6 +7,7 @@ Namespace DocuProCommon.POCO
 
         Public Property Source As String
         Public Property RecordDate As Date
+        Public Property IsERecorded As Boolean
         Public Property ERecordingVendor As String
 
     End Class

@@ -148,6 +148,170 @@ Namespace DAL
         End Sub
 #End Region
 
+#Region "Export and charts"
+        ''' <summary>
+        ''' Documents of the departments (all when none given) recorded from the start date through the whole end day
+        ''' (either bound open when not given).
+        ''' </summary>
+        Private Shared Function _FilterDocuments(documents As IQueryable(Of DocumentEntity), departmentIds As List(Of Integer), startDate As Date?, endDate As Date?) As IQueryable(Of DocumentEntity)
+            If departmentIds IsNot Nothing AndAlso departmentIds.Any() Then documents = documents.Where(Function(d) departmentIds.Contains(d.DepartmentId.Value))
+            If startDate.HasValue Then
+                Dim fromDate = startDate.Value
+                documents = documents.Where(Function(d) d.DateRecorded >= fromDate)
+            End If
+            If endDate.HasValue Then
+                Dim beforeDate = endDate.Value.Date.AddDays(1)
+                documents = documents.Where(Function(d) d.DateRecorded < beforeDate)
+            End If
+            Return documents
+        End Function
+
+        ''' <summary>
+        ''' The document with its primary instrument and department, for an extract; Nothing when it does not exist.
+        ''' </summary>
+        Public Function GetDocumentForExtract(documentId As Integer) As DocumentExtract
+            Using context As New DocuProDataContext(_connectionString)
+                Return (From d In context.DocumentEntities
+                        From di In d.DocumentInstruments.Where(Function(x) x.IsPrimary).DefaultIfEmpty()
+                        From dept In context.DepartmentEntities.Where(Function(x) x.DepartmentId = d.DepartmentId).DefaultIfEmpty()
+                        Where d.DocumentId = documentId
+                        Select New DocumentExtract With {
+                            .DocumentId = d.DocumentId,
+                            .DocumentNumber = d.DocumentNumber,
+                            .DepartmentName = dept.DepartmentName,
+                            .InstrumentName = di.InstrumentEntity.Name,
+                            .Book = di.Book,
+                            .Page = di.Page,
+                            .VolCert = di.VolCert,
+                            .RecordDateTime = d.DateRecorded,
+                            .DocumentDate = d.DocumentDate,
+                            .Pages = d.Pages,
+                            .Notes = d.Notes}).FirstOrDefault()
+            End Using
+        End Function
+
+        ''' <summary>
+        ''' The ids, in order, of the documents of the departments recorded within the range.
+        ''' </summary>
+        Public Function GetDocumentIds(criteria As GetDocumentIdsCriteria) As List(Of Integer)
+            Using context As New DocuProDataContext(_connectionString)
+                Return _FilterDocuments(context.DocumentEntities, criteria.DepartmentIds, criteria.StartRecordDate, criteria.EndRecordDate).
+                    Select(Function(d) d.DocumentId).OrderBy(Function(id) id).ToList()
+            End Using
+        End Function
+
+        ''' <summary>
+        ''' How many documents of the departments were recorded within the range.
+        ''' </summary>
+        Public Function GetDocumentsRecordedCount(criteria As DocumentsRecordedCriteria) As Integer
+            Using context As New DocuProDataContext(_connectionString)
+                Return _FilterDocuments(context.DocumentEntities, criteria.DepartmentIds, criteria.StartDate, criteria.EndDate).Count(Function(d) d.DateRecorded.HasValue)
+            End Using
+        End Function
+
+        ''' <summary>
+        ''' One point per day (or hour, labelled by the hour) and source with the number of documents recorded then, and
+        ''' the e-recorded ones broken down by vendor.
+        ''' </summary>
+        Public Function GetRecordingVolumeBySourceChartData(criteria As RecordingVolumeBySourceCriteria) As List(Of RecordingVolumeBySourceDataPoint)
+            Dim items As List(Of InitialRecordingVolumeBySourceDataPoint)
+            Using context As New DocuProDataContext(_connectionString)
+                items = (From d In _FilterDocuments(context.DocumentEntities, criteria.DepartmentIds, criteria.StartDate, criteria.EndDate)
+                         From v In context.EVendorEntities.Where(Function(x) x.EVendorID = d.EVendorId).DefaultIfEmpty()
+                         Where d.DateRecorded.HasValue
+                         Select New InitialRecordingVolumeBySourceDataPoint With {
+                             .Source = d.Source,
+                             .RecordDate = d.DateRecorded.Value,
+                             .IsERecorded = If(d.IsERecorded, False),
+                             .ERecordingVendor = v.VendorName}).ToList()
+            End Using
+
+            Dim points As New List(Of RecordingVolumeBySourceDataPoint)
+            For Each group In items.GroupBy(Function(i) New With {Key .Argument = If(criteria.IsHourly, i.RecordDate.Date.AddHours(i.RecordDate.Hour), i.RecordDate.Date), Key .Source = If(i.Source, "")})
+                Dim point As New RecordingVolumeBySourceDataPoint With {
+                    .Argument = group.Key.Argument,
+                    .Source = group.Key.Source,
+                    .Value = group.Count(),
+                    .Label = If(criteria.IsHourly, _DetermineHourlyChartLabel(group.Key.Argument.Hour), group.Key.Argument.ToShortDateString())}
+                _LoadERecordingBreakdownsForRecordingVolumeBySource(point, group.Where(Function(i) i.IsERecorded).ToList())
+                points.Add(point)
+            Next
+            Return points.OrderBy(Function(p) p.Argument).ThenBy(Function(p) p.Source).ToList()
+        End Function
+
+        ''' <summary>
+        ''' The documents an export takes (the ids given, else those of the departments within the range), ordered by id,
+        ''' with their primary instrument, department and book type; the related rows are loaded by the caller.
+        ''' </summary>
+        Public Function GetDocumentsForExport(criteria As DocumentExportCriteria) As List(Of DocumentExportResult)
+            Using context As New DocuProDataContext(_connectionString)
+                Dim documents = _FilterDocuments(context.DocumentEntities, criteria.DepartmentIds, criteria.StartRecordDate, criteria.EndRecordDate)
+                If criteria.DocumentIds IsNot Nothing AndAlso criteria.DocumentIds.Any() Then
+                    Dim ids = criteria.DocumentIds
+                    documents = documents.Where(Function(d) ids.Contains(d.DocumentId))
+                End If
+                Return (From d In documents
+                        From di In d.DocumentInstruments.Where(Function(x) x.IsPrimary).DefaultIfEmpty()
+                        From dept In context.DepartmentEntities.Where(Function(x) x.DepartmentId = d.DepartmentId).DefaultIfEmpty()
+                        From bt In context.BookTypeEntities.Where(Function(x) x.BookTypeId = di.InstrumentEntity.BookTypeId).DefaultIfEmpty()
+                        Order By d.DocumentId
+                        Select New DocumentExportResult With {
+                            .DocumentId = d.DocumentId,
+                            .DocumentNumber = d.DocumentNumber,
+                            .DocumentNumberPadded = d.DocumentNumberPadded,
+                            .Pages = d.Pages,
+                            .CreateDateTime = d.CreateDateTime,
+                            .Book = di.Book,
+                            .Page = di.Page,
+                            .VolCert = di.VolCert,
+                            .InstrumentId = di.InstrumentId,
+                            .InstrumentName = di.InstrumentEntity.Name,
+                            .IsRestricted = If(di.InstrumentEntity.Restricted, False),
+                            .RecordDateTime = d.DateRecorded,
+                            .DocumentDate = d.DocumentDate,
+                            .ReturnTo = d.ReturnTo,
+                            .ReturnAddressLine1 = d.ReturnAddressLine1,
+                            .ReturnAddressLine2 = d.ReturnAddressLine2,
+                            .ReturnCity = d.ReturnCity,
+                            .ReturnState = d.ReturnState,
+                            .ReturnZip = d.ReturnZip,
+                            .DateReturned = d.DateReturned,
+                            .ValidatedDate = d.ValidatedDate,
+                            .Notes = d.Notes,
+                            .UCCDescription = d.UCCDescription,
+                            .FileNumber = d.FileNumber,
+                            .ReleasedBy = d.ReleasedBy,
+                            .BookTypeName = bt.TypeName,
+                            .DepartmentName = dept.DepartmentName,
+                            .FieldGroupID = di.InstrumentEntity.FieldGroupId}).ToList()
+            End Using
+        End Function
+
+        ''' <summary>
+        ''' The parties of the documents with their addresses (empty when a party has none), ordered by document, party
+        ''' type and sort order.
+        ''' </summary>
+        Public Function GetNDRINPartiesForExport(documentIds As List(Of Integer)) As List(Of NDRINParty)
+            Using context As New DocuProDataContext(_connectionString)
+                Return (From p In context.PartyEntities
+                        From a In context.PartyAddressEntities.Where(Function(x) x.PartyId = p.PartyId).DefaultIfEmpty()
+                        Where documentIds.Contains(p.DocumentId.Value)
+                        Order By p.DocumentId, p.PartyType, p.SortOrder
+                        Select New NDRINParty With {
+                            .DocumentID = p.DocumentId.Value,
+                            .PartyId = p.PartyId,
+                            .PartyType = p.PartyType,
+                            .PartyName = p.PartyName,
+                            .SortOrder = p.SortOrder,
+                            .AddressLine1 = a.AddressLine1,
+                            .AddressLine2 = a.AddressLine2,
+                            .City = a.City,
+                            .State = a.State,
+                            .ZipCode = a.ZipCode}).ToList()
+            End Using
+        End Function
+#End Region
+
 #Region "Read"
         ''' <summary>
         ''' Lists every source, ordered by name, with the return methods allowed for it.
