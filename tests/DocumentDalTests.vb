@@ -198,6 +198,8 @@ Public Class DocumentDalTests
         Assert.False(dal.DoDocumentsContainOnlyPrivateImages(ids))
         Assert.True(dal.DoDocumentsContainOnlyPrivateImages(New List(Of Integer) From {other.DocumentId}))
         Assert.Equal(document.DocumentId, dal.GetDocumentIDFromImageID(page2.ImageId))
+        Assert.True(dal.DoesPageExist(document.DocumentId, 2))
+        Assert.False(dal.DoesPageExist(document.DocumentId, 3))
         Assert.Contains(publicType.ImageTypeId, dal.GetExtraImageTypeIds())
     End Sub
 
@@ -231,10 +233,15 @@ Public Class DocumentDalTests
         Dim paper As New DocumentSource With {.SourceName = "PAPER", .DefaultReturnMethodID = mail.ReturnMethodID}
         dal.AddSource(paper)
         dal.AddSourceReturnMethodRecord(paper.SourceID, pickup.ReturnMethodID)
+        Dim courier As New DocumentReturnMethod With {.ReturnMethodName = "COURIER"}
+        dal.AddReturnMethod(courier)
+        dal.AddSourceReturnMethodRecord(paper.SourceID, courier.ReturnMethodID)
 
-        Assert.Equal({pickup.ReturnMethodID}, dal.GetSources().Single(Function(s) s.SourceID = paper.SourceID).AllowedReturnTypes.ToArray())
-        Assert.Equal({"PICKUP"}, dal.GetReturnMethodsForSelection(paper.SourceID).Select(Function(r) r.DisplayText).ToArray())
-        Assert.Equal({"MAIL", "PICKUP"}, dal.GetReturnMethods().Select(Function(r) r.ReturnMethodName).ToArray())
+        Assert.Equal({courier.ReturnMethodID, pickup.ReturnMethodID}, dal.GetSources().Single(Function(s) s.SourceID = paper.SourceID).AllowedReturnTypes.OrderBy(Function(id) id = pickup.ReturnMethodID).ToArray())
+        ' Sorted by name.
+        Assert.Equal({"COURIER", "PICKUP"}, dal.GetReturnMethodsForSelection(paper.SourceID).Select(Function(r) r.DisplayText).ToArray())
+        Assert.Equal({"COURIER", "MAIL", "PICKUP"}, dal.GetReturnMethodsForSelection(Nothing).Select(Function(r) r.DisplayText).ToArray())
+        Assert.Equal({"COURIER", "MAIL", "PICKUP"}, dal.GetReturnMethods().Select(Function(r) r.ReturnMethodName).ToArray())
         Assert.Contains(dal.GetSourcesForSelection(), Function(s) s.DisplayText = "PAPER")
         Assert.Equal({"MAIL", "PAPER"}, {dal.GetReturnMethodName(mail.ReturnMethodID), dal.GetSourceName(paper.SourceID)})
         Assert.True(dal.IsDocumentSourceNameUsed("PAPER", 0))

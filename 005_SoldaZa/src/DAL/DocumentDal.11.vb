@@ -64,7 +64,7 @@ Namespace DAL
                 End If
                 ' Distinct collapses the duplicate rows the join yields when one return method is
                 ' linked to the chosen source more than once.
-                returnMethods = q.Distinct().ToList()
+                returnMethods = q.Distinct().OrderBy(Function(item) item.DisplayText).ToList()
             End Using
 
             Return returnMethods
