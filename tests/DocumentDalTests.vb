@@ -445,6 +445,15 @@ Public Class DocumentDalTests
         dal.UpdateParty(grantee)
         Assert.Equal({"A", "B2"}, dal.GetPartiesByDocumentIdRange(document.DocumentId, document.DocumentId).Select(Function(p) p.PartyName).ToArray())
         Assert.Equal({"A", "B2"}, dal.GetPartiesByDocumentIdForDocumentsGridDetailItem(New List(Of Integer) From {document.DocumentId}).Select(Function(p) p.PartyName).ToArray())
+        dal.AddPartyEntity(New PartyEntity With {.DocumentId = document.DocumentId, .PartyName = "C", .PartyType = PartyType.Grantee, .SortOrder = 2})
+        Dim criteria As New PartyCriteria With {.DocumentIds = New List(Of Integer) From {document.DocumentId}, .PartyType = PartyTypes.Grantee}
+        Assert.Equal({"B2", "C"}, dal.GetPartiesByDocumentId(criteria).Select(Function(p) p.PartyName).ToArray())
+        criteria.ExcludePrimary = True
+        Assert.Equal({"C"}, dal.GetPartiesByDocumentId(criteria).Select(Function(p) p.PartyName).ToArray())
+        criteria.ExcludePrimary = False
+        criteria.OnlyPrimary = True
+        criteria.PartyType = Nothing
+        Assert.Equal({"A", "B2"}, dal.GetPartiesByDocumentId(criteria).Select(Function(p) p.PartyName).ToArray())
     End Sub
 
 End Class

@@ -73,6 +73,25 @@ Public Class PartyDal
         End Using
     End Function
 
+    ''' <summary>
+    ''' The parties of the documents, of the party type when one is given, only or without the primary (first, sort order 1)
+    ''' party when asked, ordered by document, party type and sort order.
+    ''' </summary>
+    Public Function GetPartiesByDocumentId(criteria As PartyCriteria) As List(Of DocuProCommon.POCO.Party)
+        Using context = New DocuProDataContext(_connectionString)
+            Dim documentIds = criteria.DocumentIds
+            Dim query = context.PartyEntities.Where(Function(p) documentIds.Contains(p.DocumentId.Value))
+            If criteria.PartyType.HasValue Then
+                Dim partyType = CInt(criteria.PartyType.Value)
+                query = query.Where(Function(p) p.PartyType = partyType)
+            End If
+            If criteria.OnlyPrimary Then query = query.Where(Function(p) p.SortOrder = 1)
+            If criteria.ExcludePrimary Then query = query.Where(Function(p) p.SortOrder <> 1)
+            Return query.OrderBy(Function(p) p.DocumentId).ThenBy(Function(p) p.PartyType).ThenBy(Function(p) p.SortOrder).
+                Select(Function(p) New DocuProCommon.POCO.Party With {.DocumentId = p.DocumentId.Value, .PartyId = p.PartyId, .PartyType = p.PartyType, .PartyName = p.PartyName, .SortOrder = p.SortOrder}).ToList()
+        End Using
+    End Function
+
     Public Sub SaveRaces(partyId As Integer, races As List(Of MarriagePartyRacesEntity))
         Using context = New DocuProDataContext(_connectionString)
             Dim marriagePartyRacesEntities = context.MarriagePartyRaceEntities.Where(Function(mpre) mpre.PartyID = partyId).Select(Function(mpre) mpre)
