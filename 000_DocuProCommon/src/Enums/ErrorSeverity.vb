@@ -1,0 +1,10 @@
+Namespace DocuProCommon.Enums
+
+    ''' <summary>
+    ''' How severe a validation issue is.
+    ''' </summary>
+    Public Enum ErrorSeverity
+        Failed
+    End Enum
+
+End Namespace

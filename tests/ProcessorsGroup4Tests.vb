@@ -1,0 +1,102 @@
+Imports DocuProCommon.Arguments
+Imports DocuProCommon.Entities
+Imports DocuProCommon.Entities.ApexProducts
+Imports Processors
+Imports SoldaZa.Data
+Imports Xunit
+
+''' <summary>
+''' The first half of the processors over the DALs (products database, business registrations,
+''' checkouts, dashboards, marital statuses, error log, field options), each job through its
+''' processor on an in-memory store of this class's own (the products processor, which takes no
+''' connection string, on the configured products store).
+''' </summary>
+Public Class ProcessorsGroup4Tests
+
+    Private Const ConnectionString As String = "Data Source=in-process;IsTransient=false;InstanceId=ProcessorsGroup4Tests"
+
+    Shared Sub New()
+        Using ctx As New DocuProDataContext(ConnectionString) : ctx.Database.CreateIfNotExists() : End Using
+        Using ctx As New ApexProductsDataContext() : ctx.Database.CreateIfNotExists() : End Using
+    End Sub
+
+    Private Shared Sub _Add(ParamArray rows() As Object)
+        Using ctx As New DocuProDataContext(ConnectionString)
+            For Each row In rows
+                ctx.Set(row.GetType()).Add(row)
+            Next
+            ctx.SaveChanges()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ApexTelemetryKeepsOneServerRowAndOneWorkstationRowPerUser()
+        Dim customer As New ApexCustomerEntity With {.CustomerName = "Pine County", .CustomerKey = "PINE-G4", .DocuproVersion = "2019.2",
+            .CustomerType = New ApexCustomerTypeEntity With {.Description = "County"}}
+        Using ctx As New ApexProductsDataContext()
+            ctx.ApexCustomerEntities.Add(customer)
+            ctx.SaveChanges()
+        End Using
+        Dim processor As New ApexProductsProcessor()
+        Assert.Equal("2019.2", processor.GetAssignedDocumentProVersion("PINE-G4"))
+        Dim countyId = CInt(processor.GetCustomerIdFromCustomerKey("PINE-G4"))
+        Assert.Equal(customer.CustomerId, countyId)
+
+        For Each version In {"6.0", "6.1"}
+            processor.UpdateServerInformation(New DPServerInfoArgs With {.CountyID = countyId, .ServerName = "PINE-SQL", .ServerIP = "127.0.0.1", .DocuProServerVersion = version,
+                .OperatingSystem = "Windows Server 2019", .SQLServerName = "PINE-SQL", .SQLServerVersion = "14.0", .CPU = "Xeon", .Memory = "32 GB", .FreeDiskSpace = "1 TB"})
+            processor.UpdateWorkstationDetails(New UpdateWorkstationDetailsArgs With {.CustomerId = countyId, .WindowsUser = "clerk", .WorkstationName = "FRONT1",
+                .OperatingSystem = "Windows 10", .Memory = "8 GB", .CPU = "i5", .IsInternetConnected = True, .DocuProVersion = version, .MaxDotNetVersion = "4.8"})
+        Next
+        ' The same machine under another Windows user is a row of its own.
+        processor.UpdateWorkstationDetails(New UpdateWorkstationDetailsArgs With {.CustomerId = countyId, .WindowsUser = "deputy", .WorkstationName = "FRONT1",
+            .OperatingSystem = "Windows 10", .Memory = "8 GB", .CPU = "i5", .DocuProVersion = "6.0", .MaxDotNetVersion = "4.8"})
+
+        Assert.Equal("6.1", processor.GetServerInfo(countyId).Single().DPServerVersion)
+        Dim details = processor.GetWorkstationDetails(countyId)
+        Assert.Equal({"clerk:6.1", "deputy:6.0"}, details.Select(Function(d) d.WindowsUser & ":" & d.DPVersion))
+    End Sub
+
+    <Fact>
+    Public Sub BusinessRegistrationIsFoundByItsDocument()
+        Dim registration As New BusinessRegistrationEntity With {.BusinessName = "Pine Feed & Seed", .DocumentID = 4201}
+        _Add(registration)
+        Dim processor As New BusinessRegistrationProcessor(ConnectionString)
+        Assert.Equal(registration.BusinessRegistrationID, processor.GetBusinessRegistrationIdByDocumentId(4201))
+        Assert.Equal(0, processor.GetBusinessRegistrationIdByDocumentId(4202))
+    End Sub
+
+    <Fact>
+    Public Sub CheckoutLocksAnItemForOthersUntilCheckedIn()
+        Dim ann As New UserEntity With {.UserName = "ann", .FullName = "Ann Smith"}
+        Dim bob As New UserEntity With {.UserName = "bob", .FullName = "Bob Jones"}
+        _Add(ann, bob)
+        Dim processor As New CheckoutProcessor(ConnectionString)
+
+        processor.CheckOut(4301, 1, ann.UserId, "WS1", "app-a")
+        Assert.False(processor.IsCheckedOut(4301, 1, ann.UserId, "WS1", "app-a").IsCheckedOut)
+        Dim response = processor.IsCheckedOut(4301, 1, bob.UserId, "WS2", "app-b")
+        Assert.True(response.IsCheckedOut)
+        Assert.Equal("Ann Smith", response.UserName)
+        processor.CheckIn(4301, 1, bob.UserId, "WS2", "app-b")
+        Assert.True(processor.IsCheckedOut(4301, 1, bob.UserId, "WS2", "app-b").IsCheckedOut)
+        processor.CheckIn(4301, 1, ann.UserId, "WS1", "app-a")
+        Assert.False(processor.IsCheckedOut(4301, 1, bob.UserId, "WS2", "app-b").IsCheckedOut)
+
+        processor.CheckOut(4302, 1, bob.UserId, "WS2", "app-b")
+        processor.CheckOut(4303, 1, bob.UserId, "WS2", "app-b")
+        processor.CheckIn(4302, 1)
+        Dim held = processor.GetCheckouts().Single(Function(c) c.UserId = bob.UserId)
+        Assert.Equal(4303, held.ItemId)
+        processor.DeleteCheckout(held.CheckoutId)
+        Assert.DoesNotContain(processor.GetCheckouts(), Function(c) c.UserId = bob.UserId)
+    End Sub
+
+    <Fact>
+    Public Sub MaritalStatusesAreListedWithTheirIdsAndDescriptions()
+        Dim items = New DeathRecordsProcessor().GetMaritalStatusTypes()
+        Assert.Equal({"0:Unknown", "1:Never Married", "2:Married", "3:Married, Separated", "4:Widowed", "5:Divorced"},
+                     items.Select(Function(i) i.Value & ":" & i.DisplayText))
+    End Sub
+
+End Class
