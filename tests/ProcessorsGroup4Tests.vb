@@ -1,4 +1,5 @@
 Imports DocuProCommon.Arguments
+Imports DocuProCommon.Criteria
 Imports DocuProCommon.Entities
 Imports DocuProCommon.Entities.ApexProducts
 Imports Processors
@@ -50,7 +51,7 @@ Public Class ProcessorsGroup4Tests
         Next
         ' The same machine under another Windows user is a row of its own.
         processor.UpdateWorkstationDetails(New UpdateWorkstationDetailsArgs With {.CustomerId = countyId, .WindowsUser = "deputy", .WorkstationName = "FRONT1",
-            .OperatingSystem = "Windows 10", .Memory = "8 GB", .CPU = "i5", .DocuProVersion = "6.0", .MaxDotNetVersion = "4.8"})
+            .OperatingSystem = "Windows 10", .Memory = "8 GB", .CPU = "i5", .IsInternetConnected = False, .DocuProVersion = "6.0", .MaxDotNetVersion = "4.8"})
 
         Assert.Equal("6.1", processor.GetServerInfo(countyId).Single().DPServerVersion)
         Dim details = processor.GetWorkstationDetails(countyId)
@@ -93,10 +94,91 @@ Public Class ProcessorsGroup4Tests
     End Sub
 
     <Fact>
+    Public Sub DashboardsAreValidatedListedByPermissionAndLaidOutPerUser()
+        Dim dora As New UserEntity With {.UserName = "dora", .FullName = "Dora Lee", .Active = True}
+        Dim eli As New UserEntity With {.UserName = "eli", .FullName = "Eli Park", .Active = True}
+        Dim role As New RoleEntity With {.RoleName = "Dashboard designers"}
+        _Add(dora, eli, role)
+        _Add(New UserRoleEntity With {.UserId = dora.UserId, .RoleId = role.RoleId},
+             New RoleKeyEntity With {.RoleId = role.RoleId, .KeyId = "dash_view_default_dashboard"},
+             New RoleKeyEntity With {.RoleId = role.RoleId, .KeyId = "dash_add_dashboard"})
+        Dim documents As New WidgetCatalogEntity With {.Name = "Documents"}
+        Dim receipts As New WidgetCatalogEntity With {.Name = "Receipts"}
+        Dim recorded As New WidgetEntity With {.Name = "Recorded today", .InternalKey = 41}
+        Dim cash As New WidgetEntity With {.Name = "Cash drawer", .InternalKey = 42}
+        _Add(documents, receipts, recorded, cash)
+        _Add(New WidgetCatalogWidgetEntity With {.CatalogID = CInt(documents.Id), .WidgetID = CInt(recorded.Id)},
+             New WidgetCatalogWidgetEntity With {.CatalogID = CInt(receipts.Id), .WidgetID = CInt(recorded.Id)},
+             New WidgetCatalogWidgetEntity With {.CatalogID = CInt(receipts.Id), .WidgetID = CInt(cash.Id)})
+        Dim processor As New DashboardProcessor(ConnectionString)
+
+        Dim categories = processor.GetWidgetCategories(New DashboardCriteria With {.IncludeAllCategory = True})
+        Assert.Equal({"All", "Documents", "Receipts"}, categories.Select(Function(c) c.Name))
+        Assert.Equal({"Cash drawer", "Recorded today"}, categories(0).Widgets.Select(Function(w) w.Name))
+
+        Dim county As New DashboardEntity With {.Name = "County Dashboard", .IsShared = True, .DashboardConfig = "{}"}
+        Assert.Empty(processor.SaveDashboard(county))
+        Dim own As New DashboardEntity With {.Name = "Abstracts", .UserId = dora.UserId, .DashboardConfig = "{}"}
+        Assert.Empty(processor.SaveDashboard(own))
+        Assert.Equal("A dashboard with that name already exists.  Please enter a different name.",
+                     processor.SaveDashboard(New DashboardEntity With {.Name = "Abstracts", .DashboardConfig = "{}"}).Single().Message)
+        Assert.Single(processor.SaveDashboard(New DashboardEntity With {.Name = " ", .DashboardConfig = "{}"}))
+        own.Name = "Abstracts and liens"
+        Assert.Empty(processor.SaveDashboard(own))
+        Assert.Equal("Abstracts and liens", processor.GetDashboardById(own.Id).Name)
+
+        Dim doraList = processor.GetUserDashboardList(dora.UserId)
+        Assert.Equal({"Abstracts and liens", "County Dashboard", "Add New..."}, doraList.Select(Function(d) d.Name))
+        Assert.Equal(-1L, doraList.Last().Id)
+        Assert.Empty(processor.GetUserDashboardList(eli.UserId))
+
+        Dim countyId = CInt(county.Id)
+        _Add(New UserDashboardWidgetEntity With {.DashboardId = county.Id, .WidgetId = recorded.Id, .DocumentName = "default", .DisplayStack = 0, .DisplayIndex = 0})
+        For Each user In {dora, eli}
+            processor.SaveUserDashboardWidgets(New List(Of UserDashboardWidgetEntity) From {
+                New UserDashboardWidgetEntity With {.DashboardId = county.Id, .UserId = user.UserId, .WidgetId = cash.Id, .DocumentName = user.UserName, .DisplayStack = 0, .DisplayIndex = 0}},
+                county.Id, user.UserId)
+        Next
+        Assert.Equal({"eli"}, processor.GetUserDashboardWidgets(eli.UserId, countyId).Select(Function(w) w.DocumentName))
+        ' An empty layout clears only the saving user's widgets.
+        processor.SaveUserDashboardWidgets(New List(Of UserDashboardWidgetEntity), county.Id, dora.UserId)
+        Assert.Equal({"default"}, processor.GetUserDashboardWidgets(dora.UserId, countyId).Select(Function(w) w.DocumentName))
+        Assert.Equal({"eli"}, processor.GetUserDashboardWidgets(eli.UserId, countyId).Select(Function(w) w.DocumentName))
+        Assert.Equal(42, processor.GetUserDashboardWidgets(eli.UserId, countyId).Single().InternalKey)
+    End Sub
+
+    <Fact>
     Public Sub MaritalStatusesAreListedWithTheirIdsAndDescriptions()
         Dim items = New DeathRecordsProcessor().GetMaritalStatusTypes()
         Assert.Equal({"0:Unknown", "1:Never Married", "2:Married", "3:Married, Separated", "4:Widowed", "5:Divorced"},
                      items.Select(Function(i) i.Value & ":" & i.DisplayText))
+    End Sub
+
+    <Fact>
+    Public Sub ErrorLogRowIsAddedAndMarkedEmailed()
+        Dim logged As New ErrorLogEntity With {.UserName = "ann", .StackTrace = "at Intake.Save()", .DateStamp = Now, .Workstation = "WS1",
+            .ExceptionType = "System.InvalidOperationException", .ExceptionMessage = "No book type"}
+        Dim processor As New ErrorLogProcessor(ConnectionString)
+        processor.AddErrorLog(logged)
+        Assert.NotEqual(0L, logged.ErrorLogId)
+        processor.LogEmail(CInt(logged.ErrorLogId))
+        Using ctx As New DocuProDataContext(ConnectionString)
+            Assert.True(ctx.ErrorLogEntities.Single(Function(e) e.ErrorLogId = logged.ErrorLogId).EmailSent)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub FieldOptionsOfAFormAreListedInOrderAndTheirTabStopsSaved()
+        _Add(New FieldOptionEntity With {.FieldID = 4401, .FormID = 44, .FieldName = "Grantor", .TabStop = True, .SortOrder = 2},
+             New FieldOptionEntity With {.FieldID = 4402, .FormID = 44, .FieldName = "Book", .TabStop = True, .SortOrder = 1},
+             New FieldOptionEntity With {.FieldID = 4501, .FormID = 45, .FieldName = "Page", .TabStop = True, .SortOrder = 1})
+        Dim processor As New FieldOptionProcessor(ConnectionString)
+        Dim options = processor.GetFieldOptions(44)
+        Assert.Equal({"Book", "Grantor"}, options.Select(Function(o) o.FieldName))
+        options(0).TabStop = False
+        processor.SaveFieldOptions(options)
+        Assert.Equal({False, True}, processor.GetFieldOptions(44).Select(Function(o) o.TabStop.Value))
+        Assert.True(processor.GetFieldOptions(45).Single().TabStop.Value)
     End Sub
 
 End Class

@@ -151,10 +151,10 @@ Public Class DashboardProcessor
     End Function
 
     Public Sub SaveUserDashboardWidgets(currentUserDashboardWidgets As List(Of UserDashboardWidgetEntity), dashboardId As Long, userId As Integer?)
-        ' A Nothing or empty list clears every widget on the dashboard. Otherwise the given rows
+        ' A Nothing or empty list clears the user's widgets on the dashboard. Otherwise the given rows
         ' are saved and dashboardId is not used.
         If currentUserDashboardWidgets Is Nothing OrElse currentUserDashboardWidgets.Count = 0 Then
-            _dashboardDal.Value.RemoveDashboardWidgets(dashboardId)
+            _dashboardDal.Value.RemoveUserDashboardWidgets(dashboardId, userId)
         Else
             _dashboardDal.Value.SaveUserDashboardWidgets(currentUserDashboardWidgets)
         End If
