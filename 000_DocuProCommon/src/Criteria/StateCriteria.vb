@@ -1,13 +1,13 @@
 Namespace DocuProCommon.Criteria
 
     ''' <summary>
-    ''' Which state to look up: by abbreviation, by id, or both.
+    ''' Selects a state by id and/or abbreviation.
     ''' </summary>
     Public Class StateCriteria
 
-        Public Property StateAbbreviation As String
-
         Public Property StateId As Integer?
+
+        Public Property StateAbbreviation As String
 
     End Class
 

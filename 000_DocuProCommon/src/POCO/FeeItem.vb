@@ -9,11 +9,19 @@ Namespace DocuProCommon.POCO
 
         Public Property FeeStructureId As Integer?
 
+        Public Property AccountId As Integer?
+
         Public Property Name As String
 
         Public Property Formula As String
 
         Public Property IsActive As Boolean
+
+        Public Property LabelCode As String
+
+        Public Property SeparateLineItem As Boolean
+
+        Public Property IncludeInMortgageRegistrationReportTotals As Boolean?
 
     End Class
 

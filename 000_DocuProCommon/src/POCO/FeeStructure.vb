@@ -13,6 +13,8 @@ Namespace DocuProCommon.POCO
 
         Public Property FeeItems As List(Of FeeItem) = New List(Of FeeItem)
 
+        Public Property RequirePagesInput As Boolean?
+
     End Class
 
 End Namespace

@@ -1,7 +1,7 @@
 Namespace DocuProCommon.iDocSync
 
     ''' <summary>
-    ''' A document with all its details as the iDoc export and sync send it.
+    ''' A document sent to the iDoc web site.
     ''' </summary>
     Public Class Document
 

@@ -1,13 +1,13 @@
 Namespace DocuProCommon.iDocSync
 
     ''' <summary>
-    ''' An image of a document in the iDoc export.
+    ''' An image of a document sent to the iDoc web site.
     ''' </summary>
     Public Class DocumentImage
 
-        Public Property ImageId As Integer
-
         Public Property DocumentId As Integer
+
+        Public Property ImageId As Integer
 
         Public Property LastModified As DateTime?
 

@@ -1,0 +1,11 @@
+Namespace DocuProCommon.Enums
+
+    ''' <summary>
+    ''' Receipts.Type, stored as the member's name (e.g. "Adjustment").
+    ''' </summary>
+    Public Enum ReceiptTypes
+        Adjustment
+        Currency
+    End Enum
+
+End Namespace
