@@ -17,8 +17,6 @@ Namespace DocuProCommon.Arguments
 
         Public Property CPU As String
 
-        Public Property IsInternetConnected As Boolean
-
         Public Property DocuProVersion As String
 
         Public Property ScreenResolution As String
@@ -28,6 +26,8 @@ Namespace DocuProCommon.Arguments
         Public Property ComputerDescription As String
 
         Public Property Domain As String
+
+        Public Property IsInternetConnected As String
 
         Public Property MaxDotNetVersion As String
 

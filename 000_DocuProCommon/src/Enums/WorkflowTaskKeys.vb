@@ -1,7 +1,7 @@
 Namespace DocuProCommon.Enums
 
     ''' <summary>
-    ''' Workflow tasks an event log entry can record (EventLog.WorkflowTaskID; 0 means none).
+    ''' Workflow tasks the code names (WorkflowTasks.TaskKey).
     ''' </summary>
     Public Enum WorkflowTaskKeys
         RecordConveyed = 1

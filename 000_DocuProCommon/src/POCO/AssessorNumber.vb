@@ -1,12 +1,14 @@
 Namespace DocuProCommon.POCO
 
     ''' <summary>
-    ''' One assessor (parcel) number of a document.
+    ''' An assessor (parcel) number.
     ''' </summary>
     Public Class AssessorNumber
 
         Public Property AssessorId As Integer
+
         Public Property DocumentId As Integer
+
         Public Property Number As String
 
     End Class
