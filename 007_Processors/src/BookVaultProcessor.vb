@@ -265,7 +265,7 @@ Public Class BookVaultProcessor
         Do While nextParentId.HasValue
             parent = _bookVaultDal.Value.GetBookVaultEntity(nextParentId.Value)
             If parent Is Nothing Then
-                Continue Do
+                Exit Do
             End If
             nextParentId = parent.ParentID
             parentPath = Path.Combine(parent.Name, parentPath)
@@ -328,8 +328,8 @@ Public Class BookVaultProcessor
         Dim imagePath As String = Path.Combine(resourcePath, IMAGE_DIRECTORY)
 
         ' BookVaultID is saved in bookVaultId first, then cleared, so this query lists children by
-        ' ParentIdFilter alone. The recursive calls receive this same criteria object, so any
-        ' filter they set is still set when control returns here.
+        ' ParentIdFilter alone. The recursive calls receive this same criteria object, so the
+        ' saved parentId is put back before this level's images are looked up.
         criteria.BookVaultID = Nothing
         Dim bookVaultEntities = _bookVaultDal.Value.GetBookVaultEntities(criteria)
 
@@ -352,6 +352,7 @@ Public Class BookVaultProcessor
 
         Next
 
+        criteria.ParentIdFilter = parentId
         Dim images = _bookVaultDal.Value.GetImagesByParent(criteria)
 
         ' Images are looked up by the vault ID only when the parent lookup finds none and a vault
@@ -447,6 +448,7 @@ Public Class BookVaultProcessor
             End If
         Next
 
+        criteria.ParentIdFilter = parentId
         Dim images = _bookVaultDal.Value.GetImagesByParent(criteria)
 
         If images.Count = 0 AndAlso bookVaultId.HasValue Then

@@ -175,7 +175,7 @@ Public Class HistoricalIndexProcessor
         ' top-level items.
         criteria.OnlyTopLevelItems = False
 
-        For Each entity In topLevelEntities
+        For Each entity As HistoricalIndexListingEntity In topLevelEntities
             criteria.ParentIdFilter = entity.HistoricalIndexListingId
 
             Dim subEntities = _historicalIndexDal.Value.GetHistoricalIndexEntities(criteria)
@@ -298,7 +298,7 @@ Public Class HistoricalIndexProcessor
 
         criteria.OnlyTopLevelItems = False
 
-        For Each entity In topLevelEntities
+        For Each entity As HistoricalIndexListingEntity In topLevelEntities
             criteria.ParentIdFilter = entity.HistoricalIndexListingId
             retVal += _RecurseHistoricalIndexEntitiesForExportMaxCount(criteria)
         Next
@@ -425,9 +425,9 @@ Public Class HistoricalIndexProcessor
             Dim imagePath As String = Path.Combine(imagesPath, imageEntity.RelativePath, imageEntity.FileName)
 
             Dim listingName = _historicalIndexDal.Value.GetHistoricalIndexName(imageEntity.HistoricalIndexListingId)
-            ' RelativePath must contain at least one backslash. Otherwise the index below is -1
-            ' and the code throws.
-            Dim historicalIndexName = imageEntity.RelativePath.Split("\"c)
+            ' A trailing backslash is made sure of, so the last folder of RelativePath is taken
+            ' with or without one.
+            Dim historicalIndexName = (imageEntity.RelativePath.TrimEnd("\"c) & "\").Split("\"c)
             ' For RelativePath "Deeds\1901\" the split gives "Deeds", "1901" and "", so the
             ' second-to-last segment is "1901". With page 7, the name becomes
             ' "1901-<listing>-0007".
@@ -444,6 +444,8 @@ Public Class HistoricalIndexProcessor
             If File.Exists(imagePath) Then
                 File.Copy(imagePath, archivedFilePath)
             End If
+            ' A progress event with the value 0 is published once for each exported image.
+            DocuProCommon.Core.DocuProCommonModule.DocuProEventAggregator.GetEvent(Of HistoricalIndexExportProgressChanged)().Publish(0)
         Next
 
     End Sub
@@ -485,8 +487,6 @@ Public Class HistoricalIndexProcessor
             oFile.IsReadOnly = False
             oFile.Delete()
             Threading.Thread.Sleep(50)
-            ' A progress event with the value 0 is published once for each deleted file.
-            DocuProCommon.Core.DocuProCommonModule.DocuProEventAggregator.GetEvent(Of HistoricalIndexExportProgressChanged)().Publish(0)
 
         Next
 

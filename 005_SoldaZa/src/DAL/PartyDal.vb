@@ -73,6 +73,21 @@ Public Class PartyDal
         End Using
     End Function
 
+    ''' <summary>
+    ''' The parties of one type on the documents, in sort order; the primary party is the one with sort order 1.
+    ''' </summary>
+    Public Function GetPartiesByDocumentId(criteria As PartyCriteria) As List(Of DocuProCommon.POCO.Party)
+        Dim partyType As Integer = criteria.PartyType
+        Dim documentIds As List(Of Integer) = criteria.DocumentIds
+        Using context = New DocuProDataContext(_connectionString)
+            Dim parties = context.PartyEntities.Where(Function(p) documentIds.Contains(p.DocumentId.Value) AndAlso p.PartyType = partyType)
+            If criteria.OnlyPrimary Then parties = parties.Where(Function(p) p.SortOrder = 1)
+            If criteria.ExcludePrimary Then parties = parties.Where(Function(p) p.SortOrder <> 1)
+            Return parties.OrderBy(Function(p) p.DocumentId).ThenBy(Function(p) p.SortOrder).
+                Select(Function(p) New DocuProCommon.POCO.Party With {.DocumentId = p.DocumentId.Value, .PartyName = p.PartyName}).ToList()
+        End Using
+    End Function
+
     Public Sub SaveRaces(partyId As Integer, races As List(Of MarriagePartyRacesEntity))
         Using context = New DocuProDataContext(_connectionString)
             Dim marriagePartyRacesEntities = context.MarriagePartyRaceEntities.Where(Function(mpre) mpre.PartyID = partyId).Select(Function(mpre) mpre)
