@@ -309,11 +309,11 @@ Public Class DalGroup5Tests
         _Add(New LegalEntity With {.DocumentId = doc.DocumentId, .SortOrder = 1, .Lot = "5", .Block = "2", .CityId = city.CityId},
              New LegalEntity With {.DocumentId = doc.DocumentId, .SortOrder = 2, .Legal = longText},
              New LegalEntity With {.DocumentId = doc.DocumentId, .SortOrder = 3, .Lot = "7"},
-             New PartyEntity With {.DocumentId = doc.DocumentId, .PartyName = "Seller One", .PartyType = PartyTypes.TYPE_GRANTOR, .SortOrder = 1},
-             New PartyEntity With {.DocumentId = doc.DocumentId, .PartyName = "Seller Two", .PartyType = PartyTypes.TYPE_GRANTOR, .SortOrder = 2},
-             New PartyEntity With {.DocumentId = doc.DocumentId, .PartyName = "Buyer One", .PartyType = PartyTypes.TYPE_GRANTEE, .SortOrder = 1},
-             New PartyEntity With {.DocumentId = doc.DocumentId, .PartyName = "Buyer Two", .PartyType = PartyTypes.TYPE_GRANTEE, .SortOrder = 2},
-             New PartyEntity With {.DocumentId = doc.DocumentId, .PartyName = "Buyer Three", .PartyType = PartyTypes.TYPE_GRANTEE, .SortOrder = 3})
+             New PartyEntity With {.DocumentId = doc.DocumentId, .PartyName = "Seller One", .PartyType = PartyTypes.Grantor, .SortOrder = 1},
+             New PartyEntity With {.DocumentId = doc.DocumentId, .PartyName = "Seller Two", .PartyType = PartyTypes.Grantor, .SortOrder = 2},
+             New PartyEntity With {.DocumentId = doc.DocumentId, .PartyName = "Buyer One", .PartyType = PartyTypes.Grantee, .SortOrder = 1},
+             New PartyEntity With {.DocumentId = doc.DocumentId, .PartyName = "Buyer Two", .PartyType = PartyTypes.Grantee, .SortOrder = 2},
+             New PartyEntity With {.DocumentId = doc.DocumentId, .PartyName = "Buyer Three", .PartyType = PartyTypes.Grantee, .SortOrder = 3})
         Dim dal As New ReportsDal(ConnectionString)
         Dim args As New PT55ReportArgs With {.LegalFormat = "[lot] [block] [city] [legal]", .LotLabel = "Lot ", .BlockLabel = "Blk ", .CityLabel = "City of ", .LegalLabel = ""}
 

@@ -1,19 +1,14 @@
-Imports DocuProCommon.Enums
-
 Namespace DocuProCommon.Criteria
 
     ''' <summary>
-    ''' Filters of the party lists: documents, party type and the primary (first) party.
+    ''' Which parties of which documents to list; the primary party is the first (sort order 1).
     ''' </summary>
     Public Class PartyCriteria
 
-        Public Property DocumentIds As List(Of Integer)
-
+        Public Property DocumentIds As New List(Of Integer)
+        Public Property PartyType As DocuProCommon.Enums.PartyTypes?
         Public Property ExcludePrimary As Boolean
-
         Public Property OnlyPrimary As Boolean
-
-        Public Property PartyType As PartyTypes
 
     End Class
 

@@ -7,6 +7,16 @@ Namespace DocuProCommon.iDocSync
 
         Public Property DocumentId As Integer
 
+        Public Property ImageId As Integer
+
+        Public Property LastModified As DateTime?
+
+        Public Property RelativePath As String
+
+        Public Property Filename As String
+
+        Public Property Page As String
+
     End Class
 
 End Namespace

@@ -74,17 +74,21 @@ Public Class PartyDal
     End Function
 
     ''' <summary>
-    ''' The parties of one type on the documents, in sort order; the primary party is the one with sort order 1.
+    ''' The parties of the documents, of the party type when one is given, only or without the primary (first, sort order 1)
+    ''' party when asked, ordered by document, party type and sort order.
     ''' </summary>
     Public Function GetPartiesByDocumentId(criteria As PartyCriteria) As List(Of DocuProCommon.POCO.Party)
-        Dim partyType As Integer = criteria.PartyType
-        Dim documentIds As List(Of Integer) = criteria.DocumentIds
         Using context = New DocuProDataContext(_connectionString)
-            Dim parties = context.PartyEntities.Where(Function(p) documentIds.Contains(p.DocumentId.Value) AndAlso p.PartyType = partyType)
-            If criteria.OnlyPrimary Then parties = parties.Where(Function(p) p.SortOrder = 1)
-            If criteria.ExcludePrimary Then parties = parties.Where(Function(p) p.SortOrder <> 1)
-            Return parties.OrderBy(Function(p) p.DocumentId).ThenBy(Function(p) p.SortOrder).
-                Select(Function(p) New DocuProCommon.POCO.Party With {.DocumentId = p.DocumentId.Value, .PartyName = p.PartyName}).ToList()
+            Dim documentIds = criteria.DocumentIds
+            Dim query = context.PartyEntities.Where(Function(p) documentIds.Contains(p.DocumentId.Value))
+            If criteria.PartyType.HasValue Then
+                Dim partyType = CInt(criteria.PartyType.Value)
+                query = query.Where(Function(p) p.PartyType = partyType)
+            End If
+            If criteria.OnlyPrimary Then query = query.Where(Function(p) p.SortOrder = 1)
+            If criteria.ExcludePrimary Then query = query.Where(Function(p) p.SortOrder <> 1)
+            Return query.OrderBy(Function(p) p.DocumentId).ThenBy(Function(p) p.PartyType).ThenBy(Function(p) p.SortOrder).
+                Select(Function(p) New DocuProCommon.POCO.Party With {.DocumentId = p.DocumentId.Value, .PartyId = p.PartyId, .PartyType = p.PartyType, .PartyName = p.PartyName, .SortOrder = p.SortOrder}).ToList()
         End Using
     End Function
 

@@ -61,14 +61,14 @@ Namespace DAL
                     .TransferFee = tempResult.TransferFee,
                     .Legals = tempResult.Legals,
                     .Parties = partiesGroup,
-                    .PrimaryGrantor = partiesGroup.SingleOrDefault(Function(party) party.Type = PartyTypes.TYPE_GRANTOR AndAlso party.Sort = 1),
-                    .PrimaryGrantee = partiesGroup.SingleOrDefault(Function(party) party.Type = PartyTypes.TYPE_GRANTEE AndAlso party.Sort = 1),
-                    .OtherGrantor = If(partiesGroup.Where(Function(item) item.Type = PartyTypes.TYPE_GRANTOR).Count() <> 2, If(partiesGroup.Where(Function(item) item.Type = PartyTypes.TYPE_GRANTOR).Count() <= 2, Nothing, New PT55Party With {
+                    .PrimaryGrantor = partiesGroup.SingleOrDefault(Function(party) party.Type = PartyTypes.Grantor AndAlso party.Sort = 1),
+                    .PrimaryGrantee = partiesGroup.SingleOrDefault(Function(party) party.Type = PartyTypes.Grantee AndAlso party.Sort = 1),
+                    .OtherGrantor = If(partiesGroup.Where(Function(item) item.Type = PartyTypes.Grantor).Count() <> 2, If(partiesGroup.Where(Function(item) item.Type = PartyTypes.Grantor).Count() <= 2, Nothing, New PT55Party With {
                         .PartyName = more_pt55_parties_message
-                    }), partiesGroup.SingleOrDefault(Function(party) party.Type = PartyTypes.TYPE_GRANTOR AndAlso party.Sort = 2)),
-                    .OtherGrantee = If(partiesGroup.Where(Function(item) item.Type = PartyTypes.TYPE_GRANTEE).Count() <> 2, If(partiesGroup.Where(Function(item) item.Type = PartyTypes.TYPE_GRANTEE).Count() <= 2, Nothing, New PT55Party With {
+                    }), partiesGroup.SingleOrDefault(Function(party) party.Type = PartyTypes.Grantor AndAlso party.Sort = 2)),
+                    .OtherGrantee = If(partiesGroup.Where(Function(item) item.Type = PartyTypes.Grantee).Count() <> 2, If(partiesGroup.Where(Function(item) item.Type = PartyTypes.Grantee).Count() <= 2, Nothing, New PT55Party With {
                         .PartyName = more_pt55_parties_message
-                    }), partiesGroup.SingleOrDefault(Function(party) party.Type = PartyTypes.TYPE_GRANTEE AndAlso party.Sort = 2))
+                    }), partiesGroup.SingleOrDefault(Function(party) party.Type = PartyTypes.Grantee AndAlso party.Sort = 2))
                 }).DistinctBy(Function(item) item.DocumentId).ToList
 
             Return results
