@@ -6,6 +6,8 @@ Namespace DocuProCommon.Enums
     Public Enum PartyTypes
         TYPE_GRANTOR = 1
         TYPE_GRANTEE = 2
+        Grantor = 1
+        Grantee = 2
     End Enum
 
 End Namespace
