@@ -16,6 +16,8 @@ Imports DocuProCommon.POCO.Lookups
 Imports DocuProCommon.POCO.Results
 Imports DocuProCommon.Export
 Imports MoreLinq
+Imports DocumentImage = DocuProCommon.POCO.DocumentImage
+Imports Document = DocuProCommon.DocumentAPI.Document
 
 ''' <summary>
 ''' Business-layer entry point for recorded documents. It validates and saves book types,
@@ -50,8 +52,7 @@ Public Class DocumentProcessor
     Private _relatedDocumentDal As Lazy(Of RelatedDocumentDal)
     Private _idocSyncDal As Lazy(Of iDocExportDal)
     ''' <summary>
-    ''' Nothing or blank makes every lazy DAL use its parameterless constructor. CustomerDal,
-    ''' CustomFieldsDal and ERecordingDal are built directly with this value instead.
+    ''' Nothing or blank makes every DAL use its parameterless constructor.
     ''' </summary>
     Private ReadOnly _connectionString As String
 #End Region
@@ -263,9 +264,9 @@ Public Class DocumentProcessor
                         If IsDate(searchTo) AndAlso IsDate(searchFrom) Then
                             'the other problem is that search from is higher than search to - so you get no results
                             'so add a time to search from and searchTo is the whole day not 12:00:00AM so time the end time to 23:59:59
-                            If searchFrom <= searchTo Then
+                            If CDate(searchFrom) <= CDate(searchTo) Then
                                 Dim newSearchFrom As DateTime = CDate(searchFrom)
-                                Dim adjustedSearchTo As String = String.Format("{0} 23:59:59", newSearchFrom.ToShortDateString())
+                                Dim adjustedSearchTo As String = String.Format("{0} 23:59:59", CDate(searchTo).ToShortDateString())
                                 Dim newSearchTo As DateTime = CDate(adjustedSearchTo)
 
                                 searchCriteria.RecordedDateBeginFilter = CDate(searchFrom)
@@ -533,7 +534,7 @@ Public Class DocumentProcessor
         'Get a list of all of the return method iDs that are already in the DB
         Dim existingMethodIds As HashSet(Of Integer) = New HashSet(Of Integer)(_documentDal.Value.GetReturnMethodsForSelection(Nothing).Select(Function(returnMethod) returnMethod.Value.Value))
         Dim currentMethodIds As HashSet(Of Integer) = New HashSet(Of Integer)(documentReturnMethods.Select(Function(returnMethod) returnMethod.ReturnMethodID))
-        Dim customerDal As CustomerDal = New CustomerDal(_connectionString)
+        Dim customerDal As CustomerDal = If(String.IsNullOrWhiteSpace(_connectionString), New CustomerDal, New CustomerDal(_connectionString))
         'Get the IDs that are currently in the DB that need removed
         Dim deletedMethodIds As List(Of Integer) = existingMethodIds.Where(Function(p) Not currentMethodIds.Contains(p)).ToList()
         Dim newReturnMethods As List(Of DocumentReturnMethod) = documentReturnMethods.Where(Function(item) item.IsNew).ToList()
@@ -570,7 +571,7 @@ Public Class DocumentProcessor
         'Get a list of all of the source IDs that are already in the DB
         Dim existingSourceIds As HashSet(Of Integer) = New HashSet(Of Integer)(_documentDal.Value.GetSources().Select(Function(source) source.SourceID))
         Dim currentSourceIds As HashSet(Of Integer) = New HashSet(Of Integer)(documentSources.Select(Function(source) source.SourceID))
-        Dim customerDal As CustomerDal = New CustomerDal(_connectionString)
+        Dim customerDal As CustomerDal = If(String.IsNullOrWhiteSpace(_connectionString), New CustomerDal, New CustomerDal(_connectionString))
         'Get the IDs that are currently in the DB that need removed
         Dim deletedSourceIds As List(Of Integer) = existingSourceIds.Where(Function(p) Not currentSourceIds.Contains(p)).ToList()
         Dim newSources As List(Of DocumentSource) = documentSources.Where(Function(item) item.SourceID = 0).ToList()
@@ -686,7 +687,7 @@ Public Class DocumentProcessor
         If includeImages Then
             ' The same criteria object is reused, so IncludePrivateImages still applies. Only
             ' the id list changes.
-            imageCriteria.DocumentIds = relatedFromDocuments.Select(Function(item) item.DocumentId).ToList()
+            imageCriteria.DocumentIds = relatedFromDocuments.Select(Function(item) item.RelatedDocumentId).ToList()
             allImages = _documentDal.Value.GetDocumentImagesForDocuments(imageCriteria)
         End If
         'add from documents
@@ -1105,9 +1106,7 @@ Public Class DocumentProcessor
     End Function
     <Attributes.ExcludeFromCodeCoverage(ExcludeFromCodeCoverageReasons.SimpleProxy)>
     Public Function GetCustomFieldInformationByDocumentId(documentIds As List(Of Integer)) As List(Of CustomFieldResult)
-        ' This DAL is built with _connectionString directly, without the blank-string fallback
-        ' used for the lazy DALs.
-        Dim customFieldsDal As New CustomFieldsDal(_connectionString)
+        Dim customFieldsDal = If(String.IsNullOrWhiteSpace(_connectionString), New CustomFieldsDal, New CustomFieldsDal(_connectionString))
         Return customFieldsDal.GetCustomFieldInformationByDocumentId(documentIds)
     End Function
     <Attributes.ExcludeFromCodeCoverage(ExcludeFromCodeCoverageReasons.SimpleProxy)>
@@ -1134,7 +1133,7 @@ Public Class DocumentProcessor
     End Function
     <Attributes.ExcludeFromCodeCoverage(ExcludeFromCodeCoverageReasons.SimpleProxy)>
     Public Function GetDocumentIDForEPackageAndSequence(packageNumber As String, documentSequence As Integer, eVendorID As Integer) As Long
-        Dim eRecordingDal As ERecordingDal = New ERecordingDal(_connectionString)
+        Dim eRecordingDal As ERecordingDal = If(String.IsNullOrWhiteSpace(_connectionString), New ERecordingDal, New ERecordingDal(_connectionString))
         ' The package id is resolved from its number together with the vendor, because package
         ' numbers are only looked up per vendor here.
         Dim ePackageID As Long = eRecordingDal.GetEPackageIDFromNumberAndVendor(packageNumber, eVendorID)
@@ -1292,7 +1291,7 @@ Public Class DocumentProcessor
             ' if we have some departments then check what he has selected. If somethings selected then filter with whats selected otherwise with all his departments.
             If criteria.DepartmentFilters.Count > 0 Then
                 Dim tempList = criteria.DepartmentFilters.Where(Function(dept) userDepartmentIds.Contains(dept)).ToList()
-                criteria.DepartmentFilters.AddRange(tempList)
+                criteria.DepartmentFilters = tempList
             Else
                 ' When the user has selected no departments, all of the user's departments are
                 ' used.
@@ -1362,7 +1361,7 @@ Public Class DocumentProcessor
         ' For example, 2 days and 3 sources returned as 4 points get 2 zero points added,
         ' making 6. New points are appended at the end, not kept in date order.
         Dim days As List(Of Date) = initialResults.Select(Function(item) item.Argument).Distinct().ToList()
-        For Each day In days
+        For Each day As Date In days
             For Each source In sources
                 Dim relevantPoint As RecordingVolumeBySourceDataPoint =
                         initialResults.SingleOrDefault(
@@ -1539,7 +1538,7 @@ Public Class DocumentProcessor
         ' The customer warning is shown only when the name changes from the stored name,
         ' ignoring case.
         If Not source.SourceName.Equals(sourceName, StringComparison.OrdinalIgnoreCase) Then
-            Dim customerDal As CustomerDal = New CustomerDal(_connectionString)
+            Dim customerDal As CustomerDal = If(String.IsNullOrWhiteSpace(_connectionString), New CustomerDal, New CustomerDal(_connectionString))
             Dim numberOfUsers As Integer = customerDal.GetNumberOfCustomersUsingSourceAsDefault(source.SourceID)
             If numberOfUsers > 0 Then
                 ' For example, 1 customer gives "associated with 1 customer… for this
@@ -1567,7 +1566,7 @@ Public Class DocumentProcessor
         ' The customer warning is shown only when the name changes from the stored name,
         ' ignoring case. The message is built the same way as the source message.
         If Not returnMethod.ReturnMethodName.Equals(returnMethodName, StringComparison.OrdinalIgnoreCase) Then
-            Dim customerDal As CustomerDal = New CustomerDal(_connectionString)
+            Dim customerDal As CustomerDal = If(String.IsNullOrWhiteSpace(_connectionString), New CustomerDal, New CustomerDal(_connectionString))
             Dim numberOfUsers As Integer = customerDal.GetNumberOfCustomersUsingReturnMethodAsDefault(returnMethod.ReturnMethodID)
             If numberOfUsers > 0 Then
                 Dim warningMessage As String = String.Format("This Return Method is associated with {0} {1}. Are you sure you want to change the default for {2} {3}?", numberOfUsers, If(numberOfUsers = 1, "customer", "customers"), If(numberOfUsers = 1, "this", "these"), If(numberOfUsers = 1, "customer", "customers"))

@@ -16,10 +16,24 @@ Namespace DocuProCommon.Criteria
         Public Property MaxRecords As Integer
         Public Property ShowNonValidatedDocuments As Boolean
         Public Property ShowRestrictedDocuments As Boolean
+        Public Property ShowNonValidatedImages As Boolean
+        Public Property ShowPrivateImages As Boolean
+        Public Property DocumentId As Integer?
+        Public Property InstrumentCode As String
+        Public Property FileNumber As String
+        Public Property AssessorNumber As String
+        Public Property RecordedDateSearchOperator As DocuProCommon.Enums.SearchOperators
+        Public Property DocumentIdSearchOperator As DocuProCommon.Enums.SearchOperators
+        Public Property DocumentNumberSearchOperator As DocuProCommon.Enums.SearchOperators
+        Public Property InstrumentCodeSearchOperator As DocuProCommon.Enums.SearchOperators
+        Public Property FileNumberSearchOperator As DocuProCommon.Enums.SearchOperators
+        Public Property AssessorNumberSearchOperator As DocuProCommon.Enums.SearchOperators
+        Public Property FilterByCurrentUserDepartments As Boolean
+        Public Property UserId As Integer
 
         Public Function HasCriteria() As Boolean
             Return (DocumentIdsFilter IsNot Nothing AndAlso DocumentIdsFilter.Any()) OrElse (DepartmentFilters IsNot Nothing AndAlso DepartmentFilters.Any()) OrElse
-                Not String.IsNullOrWhiteSpace(DocumentNumber) OrElse RecordedDateBeginFilter.HasValue OrElse RecordedDateEndFilter.HasValue
+                Not String.IsNullOrWhiteSpace(DocumentNumber) OrElse DocumentId.HasValue OrElse Not String.IsNullOrWhiteSpace(InstrumentCode) OrElse Not String.IsNullOrWhiteSpace(FileNumber) OrElse RecordedDateBeginFilter.HasValue OrElse RecordedDateEndFilter.HasValue
         End Function
 
         Public Function ToExpression() As Expression(Of Func(Of T, Boolean))
@@ -28,6 +42,9 @@ Namespace DocuProCommon.Criteria
             If DocumentIdsFilter IsNot Nothing AndAlso DocumentIdsFilter.Any() Then body = _And(body, item, "DocumentId", Function(p) _InList(p, DocumentIdsFilter))
             If DepartmentFilters IsNot Nothing AndAlso DepartmentFilters.Any() Then body = _And(body, item, "DepartmentId", Function(p) _InList(p, DepartmentFilters))
             If Not String.IsNullOrWhiteSpace(DocumentNumber) Then body = _And(body, item, "DocumentNumber", Function(p) Expression.Equal(p, Expression.Constant(DocumentNumber)))
+            If DocumentId.HasValue Then body = _And(body, item, "DocumentId", Function(p) Expression.Equal(p, Expression.Constant(DocumentId.Value, p.Type)))
+            If Not String.IsNullOrWhiteSpace(InstrumentCode) Then body = _And(body, item, "InstrumentCode", Function(p) Expression.Equal(p, Expression.Constant(InstrumentCode)))
+            If Not String.IsNullOrWhiteSpace(FileNumber) Then body = _And(body, item, "FileNumber", Function(p) Expression.Equal(p, Expression.Constant(FileNumber)))
             If RecordedDateBeginFilter.HasValue Then body = _And(body, item, "RecordedDate", Function(p) Expression.GreaterThanOrEqual(p, Expression.Constant(RecordedDateBeginFilter.Value, p.Type)))
             If RecordedDateEndFilter.HasValue Then body = _And(body, item, "RecordedDate", Function(p) Expression.LessThanOrEqual(p, Expression.Constant(RecordedDateEndFilter.Value, p.Type)))
             Return Expression.Lambda(Of Func(Of T, Boolean))(body, item)

@@ -18,6 +18,7 @@ Namespace DocuProCommon.DocumentAPI
         Public Property NumberOfPages As Integer
         Public Property ReceiptId As Integer
         Public Property InstrumentCode As String
+        Public Property FileNumber As String
         Public Property IsValidated As Boolean
         Public Property IsRestricted As Boolean
 

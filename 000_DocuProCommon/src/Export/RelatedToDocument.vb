@@ -9,7 +9,7 @@ Namespace DocuProCommon.Export
 
         Public Property RelatedDocumentId As Integer
 
-        Public Property Images As New List(Of DocuProCommon.iDocSync.DocumentImage)
+        Public Property Images As New List(Of DocuProCommon.POCO.DocumentImage)
 
     End Class
 

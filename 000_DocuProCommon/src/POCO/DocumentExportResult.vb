@@ -33,6 +33,20 @@ Namespace DocuProCommon.POCO
         Public Property BookTypeName As String
         Public Property DepartmentName As String
         Public Property FieldGroupID As Integer?
+        Public Property Consideration As String
+        Public Property ExpirationDate As Date?
+        Public Property MortgageAmount As Decimal?
+        Public Property Images As List(Of DocumentImage)
+        Public Property Parties As List(Of DocuProCommon.iDocSync.DocumentParty)
+        Public Property Legals As List(Of DocuProCommon.iDocSync.DocumentLegal)
+        Public Property RelatedToDocuments As New List(Of DocuProCommon.Export.RelatedToDocument)
+        Public Property RelatedFromDocuments As New List(Of DocuProCommon.Export.RelatedFromDocument)
+        Public Property Assessors As List(Of DocuProCommon.iDocSync.DocumentAssessor)
+        Public Property Collaterals As List(Of DocuProCommon.iDocSync.DocumentCollateral)
+        Public Property CustomFields As New DocuProCommon.iDocSync.DocumentCustomFields
+        Public Property Classes As List(Of DocuProCommon.iDocSync.DocumentClass)
+        Public Property Fees As List(Of DocuProCommon.iDocSync.DocumentFees)
+        Public Property NDRINParties As List(Of NDRINParty)
 
     End Class
 

@@ -11,6 +11,7 @@ Namespace DocuProCommon.POCO
         Public Property IsPrivate As Boolean
         Public Property LastModifiedDate As Date?
         Public Property PageNumber As Integer
+        Public Property OriginalFileBytes As Long
 
     End Class
 

@@ -10,6 +10,7 @@ Namespace DocuProCommon.POCO
         Public Property PrintBatchReturnLabel As Boolean
         Public Property PrintReceiptReturnLabel As Boolean
         Public Property IsAssociatedWithSelectedSource As Boolean
+        Public Property IsNew As Boolean
 
     End Class
 

@@ -48,6 +48,7 @@ Namespace DAL
                                 .NumberOfPages = If(d.Pages, 0),
                                 .ReceiptId = If(d.ReceiptId, 0),
                                 .InstrumentCode = di.InstrumentEntity.Code,
+                                .FileNumber = d.FileNumber,
                                 .IsValidated = d.ValidatedDate.HasValue,
                                 .IsRestricted = If(di.InstrumentEntity.Restricted, False)}
                 If criteria.HasCriteria() Then query = query.Where(criteria.ToExpression())

@@ -13,7 +13,7 @@ Namespace DocuProCommon.DocumentAPI.Document
         Public Property documenttype As String
         Public Property mimetype As String
         Public Property modificationdate As String
-        Public Property attachments As Object
+        Public Property attachments As documentSetDocumentAttachments
 
     End Class
 

@@ -13,7 +13,7 @@ Namespace DocuProCommon.POCO.Lookups
             Me.DisplayText = displayText
         End Sub
 
-        Public Property Value As Integer
+        Public Property Value As Integer?
 
         Public Property DisplayText As String
 
