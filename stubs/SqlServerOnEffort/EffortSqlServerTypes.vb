@@ -1,3 +1,4 @@
+' Stand-in for SQL Server's column type names on the in-memory store (Effort).
 Imports System.Collections.ObjectModel
 Imports System.Data.Entity.Core.Common
 Imports System.Data.Entity.Core.Metadata.Edm
@@ -8,7 +9,7 @@ Imports Effort.Provider
 ''' <summary>
 ''' Stands in for SQL Server's column type names on the in-memory store: the maps name SQL Server
 ''' types (HasColumnType("int"), "varchar", "money", ...), which the Effort manifest does not list.
-''' The tests' App.config registers this as the "Effort.Provider" services; each SQL Server name is
+''' A host's App.config (the tests' one) registers this as the "Effort.Provider" services; each SQL Server name is
 ''' a store type of the Effort type that holds the same values.
 ''' </summary>
 Public Class SqlServerTypesEffortProviderServices
