@@ -5,6 +5,9 @@ Namespace DocuProCommon.Enums
     ''' </summary>
     Public Enum ErrorSeverity
         Failed
+
+        Critical
+        Warning
     End Enum
 
 End Namespace
