@@ -5,6 +5,7 @@
 ' table; statements only a server has (BACKUP, DBCC reseed/reindex, triggers, constraint toggles) do nothing, and
 ' @@Version names the store.
 Imports System.Data.Common
+Imports System.Data.Entity.Core.EntityClient
 Imports System.Data.Entity.Core.Metadata.Edm
 Imports System.Data.Entity.Infrastructure.Interception
 Imports System.Data.Entity.Migrations.History
@@ -39,6 +40,9 @@ Public Class RawSqlInterceptor
         {"int", 4}, {"bigint", 8}, {"smallint", 2}, {"tinyint", 1}, {"bit", 1}, {"money", 8}, {"smallmoney", 4}, {"float", 8},
         {"real", 4}, {"datetime", 8}, {"smalldatetime", 4}, {"date", 3}, {"time", 5}, {"datetime2", 8}, {"datetimeoffset", 10},
         {"uniqueidentifier", 16}, {"decimal", 9}, {"numeric", 9}, {"text", 16}, {"ntext", 16}, {"image", 16}, {"xml", -1}}
+
+    ''' <summary>The tables each open transaction's statements work on.</summary>
+    Private Shared ReadOnly _transactionTables As New Runtime.CompilerServices.ConditionalWeakTable(Of DbTransaction, StoreTables)
 
 #End Region
 
@@ -149,11 +153,14 @@ Public Class RawSqlInterceptor
         Return False
     End Function
 
-    ''' <summary>The store's tables as the sending context's model maps them, on the command's connection and transaction.</summary>
+    ''' <summary>The store's tables as the sending context's model maps them, on its connection and transaction.</summary>
     Private Shared Function _Tables(command As DbCommand, interceptionContext As DbInterceptionContext) As StoreTables
         Dim context = interceptionContext.ObjectContexts.FirstOrDefault()
         If context Is Nothing Then Throw New NotSupportedException("Raw SQL on the in-memory store needs the context that sends it.")
-        Return New StoreTables(context.MetadataWorkspace, command.Connection, command.Transaction)
+        If command.Transaction Is Nothing Then Return New StoreTables(context.MetadataWorkspace, DirectCast(context.Connection, EntityConnection), False)
+        ' The store does not let a transaction read a table it has changed (the read waits for the transaction's
+        ' own lock), so every statement of one transaction works on the rows its first statement loaded.
+        Return _transactionTables.GetValue(command.Transaction, Function(t) New StoreTables(context.MetadataWorkspace, DirectCast(context.Connection, EntityConnection), True))
     End Function
 
     ''' <summary>The command's parameters by name without "@" (EF names {0} p0).</summary>

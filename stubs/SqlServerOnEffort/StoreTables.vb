@@ -15,8 +15,8 @@ End Class
 
 ''' <summary>
 ''' The store's tables as one statement sees them: each table's rows are loaded once (tracked by an
-''' ObjectContext of the sender's model over the same connection and transaction), deletes and updates
-''' are written by <see cref="Save"/>.
+''' ObjectContext over the sender's connection, in its transaction), deletes and updates are written by
+''' <see cref="Save"/>.
 ''' </summary>
 Friend Class StoreTables
     Implements IDisposable
@@ -33,18 +33,16 @@ Friend Class StoreTables
 
     Private ReadOnly _maps As New Dictionary(Of String, TableMap)(StringComparer.OrdinalIgnoreCase)
     Private ReadOnly _rows As New Dictionary(Of String, List(Of StoreRow))(StringComparer.OrdinalIgnoreCase)
-    Private ReadOnly _workspace As MetadataWorkspace
-    Private ReadOnly _connection As DbConnection
-    Private ReadOnly _transaction As DbTransaction
+    Private ReadOnly _connection As EntityConnection
+    Private ReadOnly _transactionBound As Boolean
     Private _context As ObjectContext
-    Private _dbContext As DbContext
 
 #End Region
 
-    Public Sub New(workspace As MetadataWorkspace, connection As DbConnection, transaction As DbTransaction)
-        _workspace = workspace
+    ''' <param name="transactionBound">True: the tables serve every statement of the connection's open transaction (Dispose keeps them).</param>
+    Public Sub New(workspace As MetadataWorkspace, connection As EntityConnection, transactionBound As Boolean)
         _connection = connection
-        _transaction = transaction
+        _transactionBound = transactionBound
         Dim objectItems = DirectCast(workspace.GetItemCollection(DataSpace.OSpace), ObjectItemCollection)
         For Each containerMapping In workspace.GetItems(Of EntityContainerMapping)(DataSpace.CSSpace)
             For Each setMapping In containerMapping.EntitySetMappings
@@ -131,7 +129,7 @@ Friend Class StoreTables
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        If _dbContext IsNot Nothing Then _dbContext.Dispose()
+        If _context IsNot Nothing AndAlso Not _transactionBound Then _context.Dispose()
     End Sub
 
     Private Shared Function _Ordinal(values As CurrentValueRecord, name As String) As Integer
@@ -141,14 +139,12 @@ Friend Class StoreTables
         Return -1
     End Function
 
-    ''' <summary>An ObjectContext of the sender's model over the command's open connection, in its transaction.</summary>
+    ''' <summary>
+    ''' An ObjectContext over the sender's own open EntityConnection: its queries and saves run in the
+    ''' transaction the sender's command runs in, and it leaves the connection open.
+    ''' </summary>
     Private Function _OpenContext() As ObjectContext
-        If _context Is Nothing Then
-            Dim entityConnection As New EntityConnection(_workspace, _connection, False)
-            _context = New ObjectContext(entityConnection)
-            _dbContext = New DbContext(_context, True)
-            If _transaction IsNot Nothing Then _dbContext.Database.UseTransaction(_transaction)
-        End If
+        If _context Is Nothing Then _context = New ObjectContext(_connection)
         Return _context
     End Function
 
