@@ -1,11 +1,11 @@
 Namespace DocuProCommon.Enums
 
     ''' <summary>
-    ''' Parties.PartyType: 1 grantor, 2 grantee.
+    ''' The side a party of a document stands on, as the exports name it (Parties.PartyType).
     ''' </summary>
     Public Enum PartyTypes
-        TYPE_GRANTOR = 1
-        TYPE_GRANTEE = 2
+        Grantor = 1
+        Grantee = 2
     End Enum
 
 End Namespace

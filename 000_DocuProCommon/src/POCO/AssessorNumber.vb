@@ -5,6 +5,10 @@ Namespace DocuProCommon.POCO
     ''' </summary>
     Public Class AssessorNumber
 
+        Public Property AssessorId As Integer
+
+        Public Property DocumentId As Integer
+
         Public Property Number As String
 
     End Class
