@@ -17,7 +17,7 @@ Namespace DocuProCommon.Arguments
 
         Public Property CPU As String
 
-        Public Property IsInternetConnected As Boolean
+        Public Property IsInternetConnected As String
 
         Public Property DocuProVersion As String
 
