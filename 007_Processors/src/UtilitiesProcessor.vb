@@ -303,9 +303,9 @@ Public Class UtilitiesProcessor
 
         Do
 
-            servername = NTPServer(ServerSelector(CurrenTimeServer), 1)
+            servername = If(System.Configuration.ConfigurationManager.AppSettings("NetworkTimeServer"), "127.0.0.1")
             ' Try to read data from the time servers
-            ipendpoint = New IPEndPoint(Net.IPAddress.Parse(servername), 37)
+            ipendpoint = New IPEndPoint(Net.IPAddress.Parse(servername), CInt(If(System.Configuration.ConfigurationManager.AppSettings("NetworkTimePort"), "37")))
             socketdescryptor = New Socket(AddressFamily.InterNetwork, SocketType.Stream, ProtocolType.IP)
             Dim datagot As Boolean = True
 
@@ -495,18 +495,11 @@ Public Class UtilitiesProcessor
         Dim migrations As IEnumerable(Of String) = dbMigrator.GetPendingMigrations()
 
         For Each m In migrations
-            Dim seperatorIndex As Integer = m.IndexOf("_")
-            Dim migrationName As String = String.Format("SoldaZa.Migrations.{0}", m.Substring(seperatorIndex, m.Length - seperatorIndex))
-
-            If migrationName.ToLower.Contains("initial") Then
-                migrationName = migrationName.Replace("_", String.Empty)
-            End If
-
             Dim asm = System.Reflection.Assembly.LoadWithPartialName("SoldaZa")
-            Dim migrationType = asm.GetType(migrationName)
+            Dim migrationType = asm.GetTypes().FirstOrDefault(Function(t) GetType(Migrations.Infrastructure.IMigrationMetadata).IsAssignableFrom(t) AndAlso Not t.IsAbstract AndAlso CType(Activator.CreateInstance(t), Migrations.Infrastructure.IMigrationMetadata).Id = m)
 
             If migrationType IsNot Nothing Then
-                Dim migrationInstance As Object = Activator.CreateInstance(asm.GetType(migrationName))
+                Dim migrationInstance As Object = Activator.CreateInstance(migrationType)
 
                 Dim prop = migrationInstance.GetType().GetProperty("UpdateDescriptions")
 
@@ -663,6 +656,8 @@ Public Class UtilitiesProcessor
 
         For Each rangeSegment As String In rangeListSplit
             If rangeSegment.Contains("-") Then
+                fromRange = String.Empty
+                toRange = CStr(maxPages)
                 dashIndex = rangeSegment.IndexOf("-", StringComparison.Ordinal)
 
                 If dashIndex > 0 Then
@@ -934,6 +929,7 @@ Public Class UtilitiesProcessor
         If zipCode.ZipCodeId = 0 Then
             _utilitiesDal.Value.AddZipCode(zipCode)
         Else
+            _utilitiesDal.Value.UpdateZipCode(zipCode)
         End If
     End Sub
 
@@ -1145,7 +1141,7 @@ Public Class UtilitiesProcessor
     Private Function _IsInternetConnected() As Boolean
         Dim isConnected As Boolean
 
-        If My.Computer.Network.Ping("www.Google.com") Then
+        If My.Computer.Network.Ping(If(System.Configuration.ConfigurationManager.AppSettings("ConnectivityCheckHost"), "127.0.0.1")) Then
             isConnected = True
         End If
 

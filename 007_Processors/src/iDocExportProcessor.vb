@@ -47,7 +47,7 @@ Public Class iDocExportProcessor
     Private Const default_current_export_log_file_name As String = "CurrentExportLog.txt"
 	Private Const default_debug_export_log_file_name As String = "DebugLog.txt"
 	Private Const log_file_name As String = "SyncLog.txt"
-    Private Const time_server As String = "tick.usno.navy.mil"
+    Private Shared ReadOnly time_server As String = If(System.Configuration.ConfigurationManager.AppSettings("SyncTimeServer"), "127.0.0.1")
 
 #End Region
 #Region "Constructors"
@@ -130,7 +130,7 @@ Public Class iDocExportProcessor
 				' CurrentDateTime asks the time server again, or falls back to local time, so the
 				' stored value and the logged value can differ slightly.
 				lastSyncTime = CurrentDateTime
-				result.LastSyncTime = CurrentDateTime.ToString("M/d/yyyy h: mm:ss tt")
+				result.LastSyncTime = CurrentDateTime.ToString("M/d/yyyy h:mm:ss tt")
 			Catch exception As Exception
 				WriteToDebugLog(String.Format("Error: {0}", exception.ToString), criteria.DebugMode)
 				result.Errors.Add(String.Format("{0}: Unable to export: Encountered an error retrieving document data.", CurrentDateTime.ToString()))
@@ -281,7 +281,7 @@ Public Class iDocExportProcessor
                     ' The new sync time is stored only when the whole run, including any FTP step,
                     ' ended without errors. A failed run keeps the previous value, so the next run
                     ' exports the same window again.
-                    _optionsDal.Value.SetOption(New OptionCriteria() With {.OptionKey = syncOptionName, .OptionValue = result.LastSyncTime})
+                    Call New UtilitiesProcessor(_connectionString).SetOption(New OptionCriteria() With {.OptionKey = syncOptionName, .OptionValue = result.LastSyncTime})
 					WriteToDebugLog("Done Updating last sync date option", criteria.DebugMode)
 				End If
 			Else
@@ -724,6 +724,8 @@ Public Class iDocExportProcessor
 												_WriteToCurrentExportLog(message, exportResults)
 											Next
 										End If
+
+										Exit For
 									Else
 										Dim message As String = String.Format("{0}: Upload of {1} succeeded", CurrentDateTime.ToString, result.Name)
 										WriteToDebugLog(message, criteria.DebugMode)
@@ -749,6 +751,10 @@ Public Class iDocExportProcessor
 
 					retryCount = retryCount + 1
 				End While
+
+				If Not isSuccessful Then
+					ftpErrors.Add(String.Format("{0}: Unable to transmit to the FTP site: the upload failed.", CurrentDateTime.ToString))
+				End If
 			End If
 		Else
 			WriteToDebugLog("Done validating FTP settings: Validation Failed", criteria.DebugMode)
