@@ -162,6 +162,14 @@ Public Class UtilitiesProcessorTests
             Assert.NotEqual("-", info.SQLServerVersion)
         End Using
 
+        ' The migrator (SQL Server's provider name: the store, see tests/App.config): every migration is pending, and the
+        ' release notes of each come by its Id, whatever its class name.
+        Assert.Equal(113, p.GetPendingMigrationsCount())
+        Assert.False(p.DoesDatabaseHaveRecordSyncQueueTables())
+        Dim notes = p.GetPendingDBUpdatesList()
+        Assert.Contains(notes, Function(u) u.Description = "Adding additional race value for WY counties" AndAlso u.ReleaseVersion = "2017.3 P2")
+        Assert.Contains(notes, Function(u) u.Description = "Creating eRecording Catalog")
+
         p.BackupDatabase("\\server\share", "DocuPro", "2.0")
         p.RebuildDatabaseIndexes()
         p.SetAuditingTriggers()
@@ -276,5 +284,119 @@ Public Class UtilitiesProcessorTests
     End Sub
 
 #End Region
+
+#Region "iDocExportProcessor"
+
+    ''' <summary>
+    ''' I1: a run writes the changed document's XML and image with the reference files, zips them, uploads the zip to
+    ''' the (stand-in) FTP server and stores its sync time, created on the first run; a failed upload is reported and
+    ''' leaves the stored sync time alone. The run's parameters are checked first.
+    ''' </summary>
+    <Fact>
+    Public Sub ExportRunUploadsTheZipAndKeepsTheSyncTime()
+        Dim root = Path.Combine(Path.GetTempPath(), "UtilitiesProcessorTests-idoc")
+        If Directory.Exists(root) Then Directory.Delete(root, True)
+        Dim resources = Path.Combine(root, "resources")
+        Directory.CreateDirectory(Path.Combine(resources, "Images", "2026"))
+        File.WriteAllBytes(Path.Combine(resources, "Images", "2026", "I-1_1.tif"), {1, 2, 3})
+        _Processor().SetOption(New OptionCriteria("resource_path") With {.OptionValue = resources})
+
+        Dim department As New DepartmentEntity With {.DepartmentName = "I1 Recorder", .ExportToiDoc = True}
+        Dim instrument As New InstrumentEntity With {.Name = "I1 DEED", .Code = "I1", .ExportToiDoc = True}
+        Dim imageType As New ImageTypeEntity With {.Name = "I1 page", .IsPrivate = False, .ExportToiDoc = True}
+        _Add(department, instrument, imageType)
+        Dim document As New DocumentEntity With {.DocumentNumber = "I-1", .ReturnToSelectionName = "", .DepartmentId = department.DepartmentId, .LastModifiedDateTime = Now}
+        _Add(document)
+        _Add(New DocumentInstrumentEntity With {.DocumentId = document.DocumentId, .InstrumentId = instrument.InstrumentId, .IsPrimary = True},
+             New ImageEntity With {.DocumentId = document.DocumentId, .RelativePath = "2026", .Filename = "I-1_1.tif", .PageNumber = 1, .ImageTypeId = imageType.ImageTypeId, .LastModified = Now})
+
+        Dim export As New iDocExportProcessor(ConnectionString)
+        Assert.Equal(2, export.PerformInitialExportValidation("sometimes", "").Errors.Count)
+        Assert.Empty(export.PerformInitialExportValidation("archive", root).Errors)
+
+        Using ftp As New FtpServer.FtpServer("idoc", "secret", Path.Combine(root, "ftp"), 0)
+            ftp.Start()
+            Dim criteria As New iDocExportCriteria With {
+                .BaseExportFolder = Path.Combine(root, "export"), .SubsetToExport = "Deeds", .LocalExport = True, .FilterOption = iDocExportFilterOptions.All,
+                .LastSyncDateTime = Now.AddHours(-1), .FTPExport = True, .FTPTransferMode = FTPTransferMode.FTP, .FTPHost = "127.0.0.1:" & ftp.Port,
+                .FTPPort = ftp.Port, .RemoteFTPPath = "/incoming", .FTPUsername = "idoc", .FTPPassword = "secret", .FTPRetryCount = 0}
+            Dim result = export.DoExport(criteria)
+
+            Assert.Empty(result.Errors)
+            Assert.Equal(1, result.ExportedDocumentCount)
+            Dim syncTime = Date.ParseExact(result.LastSyncTime, "M/d/yyyy h:mm:ss tt", CultureInfo.CurrentCulture)
+            Assert.InRange(syncTime, Now.Add(_timeOffset).AddMinutes(-2), Now.Add(_timeOffset).AddMinutes(2))
+            Assert.Equal(result.LastSyncTime, _Processor().GetGlobalOption("last_Deeds_sync"))
+
+            ' Only the archive stays in the export folder, and the server holds it.
+            Dim zipName = Path.GetFileName(Directory.GetFiles(criteria.BaseExportFolder).Single())
+            Assert.Matches("^DeedsExport_\d{8}_\d{6}\.zip$", zipName)
+            Using zip = Ionic.Zip.ZipFile.Read(Path.Combine(root, "ftp", "incoming", zipName))
+                Assert.Equal({"I-1.xml", "I-1_1.tif", "gov_lots.xml", "instruments.xml", "removals.xml", "stats.xml"}, zip.EntryFileNames.OrderBy(Function(n) n, StringComparer.Ordinal))
+                Using entry As New MemoryStream()
+                    zip("I-1.xml").Extract(entry)
+                    Assert.Contains("<Number>I-1</Number>", Text.Encoding.UTF8.GetString(entry.ToArray()))
+                End Using
+            End Using
+
+            ' A refused login: the run reports it and the stored sync time stays.
+            _Processor().SetOption(New OptionCriteria("last_Deeds_sync") With {.OptionValue = "before"})
+            criteria.FTPPassword = "wrong"
+            Assert.NotEmpty(export.DoExport(criteria).Errors)
+            Assert.Equal("before", _Processor().GetGlobalOption("last_Deeds_sync"))
+        End Using
+    End Sub
+
+    ''' <summary>I2: a sync notification is added, then updated by its Id; a customer with one has sync history.</summary>
+    <Fact>
+    Public Sub SyncNotificationsAreSavedAndFound()
+        Dim export As New iDocExportProcessor(ConnectionString)
+        Dim notification As New IDocSyncNotificationEntity With {.CustomerId = 9101, .Type = "Sync", .Message = "started", .StartDateTime = Now}
+        Dim id = export.SaveIDocSyncNotification(notification)
+        Assert.NotEqual(0L, id)
+        notification.Message = "finished"
+        Assert.Equal(id, export.SaveIDocSyncNotification(notification))
+        Using ctx As New ApexProductsDataContext()
+            Assert.Equal("finished", ctx.IDocSyncNotificationEntities.Single(Function(n) n.Id = id).Message)
+        End Using
+        Assert.True(export.DoesCustomerHaveiDocSyncHistory(9101))
+        Assert.False(export.DoesCustomerHaveiDocSyncHistory(9102))
+    End Sub
+
+    ''' <summary>I3: the clock asks the (stand-in) SNTP server; the run's logs beside the assembly and the debug log.</summary>
+    <Fact>
+    Public Sub ExportLogsAndClock()
+        Dim export As New iDocExportProcessor(ConnectionString)
+        Assert.InRange(export.CurrentDateTime, Now.Add(_timeOffset).AddMinutes(-1), Now.Add(_timeOffset).AddMinutes(1))
+
+        _Processor().SetOption(New OptionCriteria("temp_log_filename") With {.OptionValue = "I3CurrentLog.txt"})
+        Dim folder = Path.GetDirectoryName(GetType(iDocExportProcessor).Assembly.Location)
+        File.WriteAllText(Path.Combine(folder, "I3CurrentLog.txt"), "an earlier run" & Environment.NewLine)
+        export.PerformInitialExportLogging()
+        Dim current = File.ReadAllLines(Path.Combine(folder, "I3CurrentLog.txt")).Single()
+        Assert.EndsWith(": Beginning export", current)
+        Assert.InRange(Date.Parse(current.Replace(": Beginning export", "")), Now.Add(_timeOffset).AddMinutes(-1), Now.Add(_timeOffset).AddMinutes(1))
+        Assert.Equal(current, File.ReadAllLines(Path.Combine(folder, "SyncLog.txt")).Last())
+
+        export.WriteToDebugLog("I3 debug line", True)
+        Assert.Contains("I3 debug line", File.ReadAllText(Path.Combine(folder, "DebugLog.txt")))
+        export.WriteEventLog("I3 event", EventLogEntryType.Information, True)
+    End Sub
+
+#End Region
+
+End Class
+
+''' <summary>
+''' EF's code configuration of the test host (tests/App.config names it): SQL Server's provider name, which
+''' UtilitiesProcessor's migrator gives its connection string, opens the in-memory store (the framework's
+''' DbProviderFactories keeps its own SqlClient entry whatever App.config says).
+''' </summary>
+Public Class SqlClientOnEffortConfiguration
+    Inherits System.Data.Entity.DbConfiguration
+
+    Public Sub New()
+        SetProviderFactory("System.Data.SqlClient", SqlServerOnEffort.SqlServerEffortProviderFactory.Instance)
+    End Sub
 
 End Class

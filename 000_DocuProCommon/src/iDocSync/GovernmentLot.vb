@@ -5,6 +5,12 @@ Namespace DocuProCommon.iDocSync
     ''' </summary>
     Public Class GovernmentLot
 
+        ''' <summary>
+        ''' For the XML serializer of the export (gov_lots.xml).
+        ''' </summary>
+        Public Sub New()
+        End Sub
+
         Public Sub New(township As String, townshipDirection As String, range As String, rangeDirection As String, section As String, lot As String, legalCompare As String,
                        townshipLength As Integer, usePrefix As Boolean, useSuffix As Boolean, rangeLength As Integer)
             Me.Township = township
