@@ -289,7 +289,7 @@ Public Class UtilitiesProcessorTests
 
     ''' <summary>
     ''' I1: a run writes the changed document's XML and image with the reference files, zips them, uploads the zip to
-    ''' the (stand-in) FTP server and stores its sync time, created on the first run; a failed upload is reported and
+    ''' the (stand-in) FTP server (and to an SFTP server) and stores its sync time, created on the first run; a failed upload is reported and
     ''' leaves the stored sync time alone. The run's parameters are checked first.
     ''' </summary>
     <Fact>
@@ -344,6 +344,16 @@ Public Class UtilitiesProcessorTests
             criteria.FTPPassword = "wrong"
             Assert.NotEmpty(export.DoExport(criteria).Errors)
             Assert.Equal("before", _Processor().GetGlobalOption("last_Deeds_sync"))
+
+            ' The same run over SFTP, to Debian's sshd that .ci/run starts on 127.0.0.1:18922 for the user idocsftp.
+            criteria.FTPTransferMode = FTPTransferMode.SFTP
+            criteria.FTPHost = "127.0.0.1:18922"
+            criteria.RemoteFTPPath = String.Empty
+            criteria.FTPUsername = "idocsftp"
+            criteria.FTPPassword = "idoc-sftp-test"
+            Assert.Empty(export.DoExport(criteria).Errors)
+            Dim sftpZip = Path.GetFileName(Directory.GetFiles(criteria.BaseExportFolder).Single())
+            Assert.Equal(File.ReadAllBytes(Path.Combine(criteria.BaseExportFolder, sftpZip)), File.ReadAllBytes(Path.Combine("/home/idocsftp", sftpZip)))
         End Using
     End Sub
 
