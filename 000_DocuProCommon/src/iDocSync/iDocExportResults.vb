@@ -7,6 +7,10 @@ Namespace DocuProCommon.iDocSync
 
         Public Property Errors As List(Of String) = New List(Of String)
 
+        Public Property LastSyncTime As String
+
+        Public Property ExportedDocumentCount As Integer
+
     End Class
 
 End Namespace
