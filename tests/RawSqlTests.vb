@@ -1,5 +1,4 @@
 Imports System.Data.Entity
-Imports System.Data.SqlClient
 Imports DocuProCommon.Entities
 Imports DocuProCommon.Entities.DocuproAuditing
 Imports SoldaZa.DAL
@@ -9,8 +8,7 @@ Imports IDoc = DocuProCommon.Entities.iDocCounty
 
 ''' <summary>
 ''' The raw SQL the DALs send gets its SQL Server effect on the in-memory store through the stand-in
-''' stubs/SqlServerOnEffort that tests/App.config registers: through the DAL where it is in the build, else
-''' sent as the DAL sends it (same text, same parameters, same transaction).
+''' stubs/SqlServerOnEffort that tests/App.config registers, each job through its DAL.
 ''' </summary>
 Public Class RawSqlTests
 
@@ -33,12 +31,6 @@ Public Class RawSqlTests
         Return rows
     End Function
 
-    ''' <summary>The two columns UtilitiesDal.LoadDocumentProField reads into its DocumentProField.</summary>
-    Public Class ColumnInfo
-        Public Property DataType As String
-        Public Property MaxLength As String
-    End Class
-
     Private Shared Function _Rows(Of T As Class)() As List(Of T)
         Using ctx As New DocuProDataContext(ConnectionString)
             Return ctx.Set(Of T)().AsNoTracking().ToList()
@@ -59,29 +51,20 @@ Public Class RawSqlTests
                 New AuditRecordEntity With {.DatabaseName = "Other", .TableName = "OtherOld", .UpdateDate = #2020-01-01#}})
             ctx.SaveChanges()
         End Using
-        Using context As New DocuproAuditingDataContext(AuditingConnectionString)
-            Using dbContextTransaction = context.Database.BeginTransaction()
-                Dim iQuery = "DELETE FROM AuditRecords WHERE UpdateDate < @p0 And DatabaseName = @p1"
-                context.Database.ExecuteSqlCommand(iQuery, #2023-01-01#, "DocuPro")
-                dbContextTransaction.Commit()
-            End Using
-        End Using
+        Call New AuditingDal(AuditingConnectionString).DeleteAuditRecords(#2023-01-01#, "DocuPro")
         Using ctx As New DocuproAuditingDataContext(AuditingConnectionString)
             Assert.Equal({"New", "OtherOld"}, ctx.AuditRecordEntities.Select(Function(r) r.TableName).OrderBy(Function(n) n).ToArray())
         End Using
     End Sub
 
-    ''' <summary>BookVaultDal.TruncateTables (as it sends them) and HistoricalIndexDal.TruncateTables empty their tables.</summary>
+    ''' <summary>BookVaultDal.TruncateTables and HistoricalIndexDal.TruncateTables empty their tables.</summary>
     <Fact>
     Public Sub BookVaultAndHistoricalIndexWipesEmptyTheirTables()
         Dim vault = _Add(New BookVaultEntity With {.Name = "VAULT"})(0)
         _Add(New BookVaultImageEntity With {.BookVaultID = vault.BookVaultID, .RelativePath = "v", .FileName = "1.tif"})
         Dim listing = _Add(New HistoricalIndexListingEntity With {.Name = "INDEX"})(0)
         _Add(New HistoricalIndexImageEntity With {.HistoricalIndexListingId = listing.HistoricalIndexListingId, .PageNumber = 1})
-        Using objDocuProDataContext As New DocuProDataContext(ConnectionString)
-            objDocuProDataContext.Database.ExecuteSqlCommand("TRUNCATE TABLE BookVault")
-            objDocuProDataContext.Database.ExecuteSqlCommand("TRUNCATE TABLE BookVaultImages")
-        End Using
+        Call New BookVaultDal(ConnectionString).TruncateTables()
         Call New HistoricalIndexDal(ConnectionString).TruncateTables()
         Assert.Empty(_Rows(Of BookVaultEntity)())
         Assert.Empty(_Rows(Of BookVaultImageEntity)())
@@ -132,6 +115,30 @@ Public Class RawSqlTests
         Assert.True(voided.Void)
         Assert.Equal("Document Deleted From System", voided.VoidReason)
         Assert.Equal(0, _Rows(Of EventLogEntity)().Single(Function(e) e.EntryId = entry.EntryId).WorkflowTaskId)
+    End Sub
+
+    ''' <summary>
+    ''' DocumentDal.DeleteDocumentImages, DeleteDocumentLegals and DeleteDocumentParties remove the rows of that document
+    ''' only; ClearSourceReturnMethods empties its table.
+    ''' </summary>
+    <Fact>
+    Public Sub DocumentChildDeletesAndSourceReturnMethodsWipe()
+        Dim dal As New DocumentDal(ConnectionString)
+        Dim ids = {_Document("CHILD-1").DocumentId, _Document("CHILD-2").DocumentId}
+        For Each id In ids
+            _Add(New ImageEntity With {.DocumentId = id})
+            _Add(New LegalEntity With {.DocumentId = id})
+            _Add(New PartyEntity With {.DocumentId = id})
+        Next
+        _Add(New SourceReturnMethodsEntity With {.SourceID = 1, .ReturnMethodID = 2})
+        dal.DeleteDocumentImages(ids(0))
+        dal.DeleteDocumentLegals(ids(0))
+        dal.DeleteDocumentParties(ids(0))
+        dal.ClearSourceReturnMethods()
+        Assert.Equal({ids(1)}, _Rows(Of ImageEntity)().Where(Function(i) ids.Contains(i.DocumentId.GetValueOrDefault)).Select(Function(i) i.DocumentId.Value))
+        Assert.Equal({ids(1)}, _Rows(Of LegalEntity)().Where(Function(l) ids.Contains(l.DocumentId.GetValueOrDefault)).Select(Function(l) l.DocumentId.Value))
+        Assert.Equal({ids(1)}, _Rows(Of PartyEntity)().Where(Function(p) ids.Contains(p.DocumentId.GetValueOrDefault)).Select(Function(p) p.DocumentId.Value))
+        Assert.Empty(_Rows(Of SourceReturnMethodsEntity)())
     End Sub
 
     ''' <summary>DocumentDal.TruncateDocumentDataWithChildren: every document table is emptied, print queues and receipts too.</summary>
@@ -210,117 +217,81 @@ Public Class RawSqlTests
     End Sub
 
     ''' <summary>
-    ''' iDocCountyDal.RemoveDocumentAndRelatedRecords (its statements with their SqlParameters, in its transaction)
-    ''' and RemoveImageRecord: the document's rows go, another document's stay.
+    ''' iDocCountyDal.UpdateDocument replaces the document's child rows with the ones it carries and keeps its images;
+    ''' RemoveDocumentAndRelatedRecords, RemoveImageRecord and RemoveHistoricalIndexImageRecord delete their rows;
+    ''' another document's rows stay.
     ''' </summary>
     <Fact>
-    Public Sub IDocCountyDeletesRemoveTheDocumentRows()
+    Public Sub IDocCountyUpdateAndDeletes()
         Dim doc As New IDoc.DocumentEntity With {.DocumentNumber = "ID-1"}
         Dim other As New IDoc.DocumentEntity With {.DocumentNumber = "ID-2"}
+        Dim listing As New IDoc.HistoricalIndexEntity With {.Name = "INDEX"}
         Using ctx As New iDocCountyDataContext(IDocConnectionString)
             ctx.DocumentEntities.AddRange({doc, other})
+            ctx.HistoricalIndexEntities.Add(listing)
             ctx.SaveChanges()
-            ctx.LegalEntities.AddRange({New IDoc.LegalEntity With {.DocumentId = doc.DocumentId}, New IDoc.LegalEntity With {.DocumentId = other.DocumentId}})
+            ctx.LegalEntities.AddRange({New IDoc.LegalEntity With {.DocumentId = doc.DocumentId, .Legal = "OLD"}, New IDoc.LegalEntity With {.DocumentId = other.DocumentId}})
             ctx.PartyEntities.Add(New IDoc.PartyEntity With {.DocumentId = doc.DocumentId})
             ctx.ImageEntities.AddRange({New IDoc.ImageEntity With {.DocId = doc.DocumentId}, New IDoc.ImageEntity With {.DocId = other.DocumentId}, New IDoc.ImageEntity With {.DocId = other.DocumentId}})
+            ctx.HistoricalIndexImageEntities.Add(New IDoc.HistoricalIndexImageEntity With {.HistoricalIndexId = listing.HistoricalIndexId})
             ctx.SaveChanges()
         End Using
-        Dim iDocDocumentID = doc.DocumentId
-        Using Context As New iDocCountyDataContext(IDocConnectionString)
-            Using dbContextTransaction As DbContextTransaction = Context.Database.BeginTransaction()
-                Dim dbContext = Context
-                dbContext.Database.ExecuteSqlCommand("DELETE FROM AssessorNumbers WHERE DocID = @DocId", New SqlClient.SqlParameter("@DocId", iDocDocumentID))
-                dbContext.Database.ExecuteSqlCommand("DELETE FROM Collateral WHERE DocID = @DocId", New SqlClient.SqlParameter("@DocId", iDocDocumentID))
-                dbContext.Database.ExecuteSqlCommand("DELETE FROM CustomFields WHERE DocID = @DocId", New SqlClient.SqlParameter("@DocId", iDocDocumentID))
-                dbContext.Database.ExecuteSqlCommand("DELETE FROM DocClasses WHERE DocID = @DocId", New SqlClient.SqlParameter("@DocId", iDocDocumentID))
-                dbContext.Database.ExecuteSqlCommand("DELETE FROM Images WHERE DocID = @DocId", New SqlClient.SqlParameter("@DocId", iDocDocumentID))
-                dbContext.Database.ExecuteSqlCommand("DELETE FROM Legals WHERE DocID = @DocId", New SqlClient.SqlParameter("@DocId", iDocDocumentID))
-                dbContext.Database.ExecuteSqlCommand("DELETE FROM Parties WHERE DocID = @DocId", New SqlClient.SqlParameter("@DocId", iDocDocumentID))
-                dbContext.Database.ExecuteSqlCommand("DELETE FROM RelatedDocs WHERE DocID = @DocId", New SqlClient.SqlParameter("@DocId", iDocDocumentID))
-                Context.Database.ExecuteSqlCommand("DELETE FROM Documents WHERE DocID = @DocId", New SqlClient.SqlParameter("@DocId", iDocDocumentID))
-                Context.SaveChanges()
-                dbContextTransaction.Commit()
-            End Using
-        End Using
+        Dim dal As New iDocCountyDal(IDocConnectionString)
+        Dim update As New IDoc.DocumentEntity With {.DocumentId = doc.DocumentId, .DocumentNumber = "ID-1"}
+        update.Legals.Add(New IDoc.LegalEntity With {.Legal = "NEW"})
+        Assert.Equal(String.Empty, dal.UpdateDocument(update))
         Using ctx As New iDocCountyDataContext(IDocConnectionString)
-            Dim imageId = ctx.ImageEntities.First().ImageId
-            ctx.Database.ExecuteSqlCommand("DELETE FROM Images WHERE ImageID = @ImageId", New SqlClient.SqlParameter("@ImageId", imageId))
+            Assert.Equal({"NEW"}, ctx.LegalEntities.Where(Function(l) l.DocumentId = doc.DocumentId).Select(Function(l) l.Legal).ToArray())
+            Assert.Empty(ctx.PartyEntities)
+            Assert.Single(ctx.ImageEntities.Where(Function(i) i.DocId = doc.DocumentId))
         End Using
+
+        Assert.Equal(String.Empty, dal.RemoveDocumentAndRelatedRecords(doc.DocumentId))
+        dal.RemoveImageRecord(dal.GetDocumentImages(other.DocumentId).First().ImageId)
+        dal.RemoveHistoricalIndexImageRecord(dal.GeHistoricalIndextImages(listing.HistoricalIndexId).Single().HistoricalIndexImageId)
         Using ctx As New iDocCountyDataContext(IDocConnectionString)
             Assert.Equal({other.DocumentId}, ctx.DocumentEntities.Select(Function(d) d.DocumentId).ToArray())
             Assert.Equal({other.DocumentId}, ctx.LegalEntities.Select(Function(l) l.DocumentId.Value).ToArray())
-            Assert.Empty(ctx.PartyEntities)
             Assert.Equal({other.DocumentId}, ctx.ImageEntities.Select(Function(i) i.DocId.Value).ToArray())
+            Assert.Empty(ctx.HistoricalIndexImageEntities)
         End Using
     End Sub
 
     ''' <summary>
-    ''' UtilitiesDal.BackupDatabase, RebuildDatabaseIndexes and SetAuditingTrigger (as they send them), and the
-    ''' reseeds and constraint toggles of the wipes: statements only a server has run without touching the data.
+    ''' UtilitiesDal.BackupDatabase, RebuildDatabaseIndexes and SetAuditingTrigger: statements only a server has run
+    ''' without touching the data.
     ''' </summary>
     <Fact>
     Public Sub BackupReindexAndTriggersRun()
         Dim document = _Document("SERVER-1")
-        Using db As New DocuProDataContext(ConnectionString)
-            db.Database.ExecuteSqlCommand(TransactionalBehavior.DoNotEnsureTransaction, "BACKUP DATABASE @databaseName TO DISK = @backupFilePath WITH FORMAT, MEDIANAME='DocuProBackups', NAME = @backupName",
-                                          New SqlParameter("@databaseName", "DocuPro"), New SqlParameter("@backupFilePath", "DocuPro_1_0.bak"), New SqlParameter("@backupName", "Full backup of DocuPro"))
-            Dim sql As New Text.StringBuilder
-            sql.AppendLine("DECLARE @TableName varchar(255) ")
-            sql.AppendLine("DECLARE TableCursor CURSOR FOR ")
-            sql.AppendLine("SELECT table_name FROM information_schema.tables ")
-            sql.AppendLine("WHERE table_type = 'base table' ")
-            sql.AppendLine("OPEN TableCursor ")
-            sql.AppendLine("FETCH NEXT FROM TableCursor INTO @TableName ")
-            sql.AppendLine("WHILE @@FETCH_STATUS = 0 ")
-            sql.AppendLine("BEGIN ")
-            sql.AppendLine("DBCC DBREINDEX(@TableName,' ',90) ")
-            sql.AppendLine("FETCH NEXT FROM TableCursor INTO @TableName ")
-            sql.AppendLine("END ")
-            sql.AppendLine("CLOSE TableCursor ")
-            sql.AppendLine("DEALLOCATE TableCursor ")
-            db.Database.ExecuteSqlCommand(sql.ToString)
-            db.Database.ExecuteSqlCommand(String.Format("DISABLE TRIGGER [tr_{0}] ON [{0}];", "Documents".Replace("]", "]]")))
-            db.Database.ExecuteSqlCommand(String.Format("ENABLE TRIGGER [tr_{0}] ON [{0}];", "Documents".Replace("]", "]]")))
-        End Using
+        Dim dal As New UtilitiesDal(ConnectionString)
+        dal.BackupDatabase(IO.Path.Combine(IO.Path.GetTempPath(), "RawSqlTestsBackup"), "DocuPro", "1.0")
+        dal.RebuildDatabaseIndexes()
+        dal.SetAuditingTrigger("Documents", False)
+        dal.SetAuditingTrigger("Documents", True)
         Assert.Contains(_Rows(Of DocumentEntity)(), Function(d) d.DocumentId = document.DocumentId)
     End Sub
 
     ''' <summary>
     ''' UtilitiesDal.GetFeeInputLengths, LoadDocumentProField, GetServerDateAndTime, GetSqlServerVersionInfo and
-    ''' GetNumberOfMigrationsRan (as they send them): lengths and types from the model's store columns, the clock,
-    ''' a version text, and the one entry EF's schema creation records in __MigrationHistory.
+    ''' GetNumberOfMigrationsRan: lengths and types from the model's store columns, the clock, a version text, and the
+    ''' one entry EF's schema creation records in __MigrationHistory.
     ''' </summary>
     <Fact>
     Public Sub FieldLengthDateVersionAndMigrationLookUps()
-        Using db As New DocuProDataContext(ConnectionString)
-            Assert.Equal(CShort(30), db.Database.SqlQuery(Of Short)("SELECT COL_LENGTH('dbo.DocInstruments', 'Book')").SingleOrDefault)
-            Assert.Equal(CShort(10), db.Database.SqlQuery(Of Short)("SELECT COL_LENGTH('dbo.DocInstruments', 'Page')").SingleOrDefault)
-            Assert.Equal(CShort(140), db.Database.SqlQuery(Of Short)("SELECT COL_LENGTH('dbo.Parties', 'PartyName')").SingleOrDefault)
+        Dim dal As New UtilitiesDal(ConnectionString)
+        Dim lengths = dal.GetFeeInputLengths().ToDictionary(Function(l) l.StringValue, Function(l) l.IntegerValue)
+        Assert.Equal(30, lengths("Book"))
+        Assert.Equal(10, lengths("Page"))
+        Assert.Equal(140, lengths("Grantee"))
 
-            Dim sql As New Text.StringBuilder
-            sql.Append("SELECT ")
-            sql.Append("t.name 'DataType', ")
-            sql.Append("CAST(c.max_length as varchar(15)) 'MaxLength' ")
-            sql.Append("FROM sys.columns c ")
-            sql.Append("INNER JOIN ")
-            sql.Append("sys.types t ON c.user_type_id = t.user_type_id ")
-            sql.Append("WHERE OBJECT_NAME(c.object_id) = @tableName ")
-            sql.Append("AND c.Name = @fieldName")
-            Dim field = db.Database.SqlQuery(Of ColumnInfo)(sql.ToString, New SqlParameter("@tableName", "Documents"), New SqlParameter("@fieldName", "FileNumber")).SingleOrDefault
-            Assert.Equal("varchar", field.DataType)
-            Assert.Equal("50", field.MaxLength)
+        Dim field = dal.LoadDocumentProField(New DocuProCommon.POCO.DocumentProField With {.TableName = "Documents", .DocumentProFieldName = "FileNumber"})
+        Assert.Equal("varchar", field.DataType)
+        Assert.Equal("50", field.MaxLength)
 
-            Dim now = db.Database.SqlQuery(Of DateTime)("SELECT getdate()").AsEnumerable.FirstOrDefault
-            Assert.InRange(now, DateTime.Now.AddMinutes(-1), DateTime.Now.AddMinutes(1))
-            Assert.Contains("SQL Server", db.Database.SqlQuery(Of String)("SELECT @@Version").SingleOrDefault)
-
-            Dim migrations As String = "IF (EXISTS (SELECT * " &
-                "FROM INFORMATION_SCHEMA.TABLES " &
-                "WHERE TABLE_SCHEMA = 'dbo'" &
-                " AND  TABLE_NAME = '__MigrationHistory')) " &
-                "BEGIN SELECT COUNT([MigrationId]) FROM [__MigrationHistory] END ELSE BEGIN SELECT 0 END"
-            Assert.Equal(1, db.Database.SqlQuery(Of Integer)(migrations).SingleOrDefault)
-        End Using
+        Assert.InRange(dal.GetServerDateAndTime(), DateTime.Now.AddMinutes(-1), DateTime.Now.AddMinutes(1))
+        Assert.Contains("SQL Server", dal.GetSqlServerVersionInfo())
+        Assert.Equal(1, dal.GetNumberOfMigrationsRan())
     End Sub
 
 End Class

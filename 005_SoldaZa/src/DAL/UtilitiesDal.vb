@@ -451,7 +451,7 @@ Namespace DAL
 
             Using db As New DocuProDataContext(_connectionString)
 
-                Dim docuProFields = db.Database.SqlQuery(Of DocumentProField)(sql.ToString,
+                Dim docuProFields = db.Database.SqlQuery(Of _ColumnTypeAndLength)(sql.ToString,
                                                                              New SqlParameter("@tableName", If(field.TableName, String.Empty)),
                                                                              New SqlParameter("@fieldName", If(field.DocumentProFieldName, String.Empty)))
 
@@ -1041,6 +1041,12 @@ Namespace DAL
         End Function
 
 #End Region
+
+        ''' <summary>The two columns the sys.columns look-up of LoadDocumentProField returns.</summary>
+        Private Class _ColumnTypeAndLength
+            Public Property DataType As String
+            Public Property MaxLength As String
+        End Class
 
     End Class
 
