@@ -13,7 +13,7 @@ Namespace DocuProCommon.POCO
 
         Public Property Details As String
 
-        Public Property QDocumentRejections As IEnumerable(Of DocumentRejection)
+        Public Property QDocumentRejections As IQueryable(Of DocumentRejection)
 
     End Class
 

@@ -397,7 +397,8 @@ Public Class ERecordingDal
 
             Dim existing As TemporaryERecordingDocumentFieldEntity = (From field In context.TemporaryERecordingDocumentFieldEntities
                                                                       Where field.EPackageId = temporaryERecordingDocumentFieldEntity.EPackageId _
-                                                                      And field.SequenceNumber = temporaryERecordingDocumentFieldEntity.SequenceNumber
+                                                                      And field.SequenceNumber = temporaryERecordingDocumentFieldEntity.SequenceNumber _
+                                                                      And field.ERecordingDocTempFieldID = temporaryERecordingDocumentFieldEntity.ERecordingDocTempFieldID
                                                                       Select field).SingleOrDefault()
 
             If existing IsNot Nothing Then

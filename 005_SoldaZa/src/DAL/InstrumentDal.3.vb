@@ -18,7 +18,7 @@ Partial Public Class InstrumentDal
         Using db As New DocuProDataContext(_connectionString)
             ' Returns Nothing when no instrument has this name; SingleOrDefault throws if more
             ' than one does.
-            Return db.InstrumentEntities.Where(Function(instrumentEntity) instrumentEntity.Name.Equals(instrumentName, StringComparison.OrdinalIgnoreCase)).Select(Function(instrumentEntity) instrumentEntity).SingleOrDefault
+            Return db.InstrumentEntities.Where(Function(instrumentEntity) instrumentEntity.Name.ToUpper() = instrumentName.ToUpper()).Select(Function(instrumentEntity) instrumentEntity).SingleOrDefault
         End Using
     End Function
 #End Region
