@@ -7,20 +7,6 @@ Imports DocuProCommon.POCO
 Partial Public Class DataIntegrationProcessor
 
 #Region " Constants "
-    ''' <summary>
-    ''' These are file name prefixes for the found-documents reports. The StartTime stamp and ".txt"
-    ''' are appended to them.
-    ''' </summary>
-    Const data_and_images_analyze_docs_found_file_name$ = "data_and_images_analyze_docs_found"
-    Const data_analyze_docs_found_file_name$ = "data_analyze_docs_found"
-    Const data_validate_docs_updated_file_name$ = "data_update_validate_docs_updated"
-    Const data_validate_docs_deleted_file_name$ = "data_delete_validate_docs_deleted"
-    Const data_docs_updated_file_name$ = "data_update_docs_updated"
-    Const data_docs_deleted_file_name$ = "data_delete_docs_deleted"
-    Const data_validate_docs_not_created_file_name$ = "data_create_validate_docs_not_created"
-    Const data_and_images_validate_docs_not_created_file_name$ = "data_and_images_create_validate_docs_not_created"
-    Const data_docs_not_created_file_name$ = "data_create_docs_not_created"
-    Const data_and_images_docs_not_created_file_name$ = "data_and_images_create_docs_not_created"
 #End Region
 
 #Region " Private Properties "

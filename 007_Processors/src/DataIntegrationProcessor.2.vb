@@ -213,7 +213,7 @@ Partial Public Class DataIntegrationProcessor
     End Function
 
     Private Sub _HandleNonSequentialCheck(ByRef document As DataIntegrationWizard.DocumentWithPagesListing, ByRef page As DataIntegrationWizard.Page)
-        Dim newPages = document.Pages.Select(Function(item) item.PageNumber).ToList
+        Dim newPages = document.Pages.Select(Function(item) item.PageNumber).Distinct().ToList
 
         ' Page 1 is never flagged, since the walk in _IsPageNumberOutOfSync ends there.
         If page.PageNumber > 1 Then
@@ -287,8 +287,8 @@ Partial Public Class DataIntegrationProcessor
 
                 ' Looked up before _SetSourceAndCheckForDuplicateSourceFile runs, so that call
                 ' receives the entry as it stood beforehand. SingleOrDefault throws if the
-                ' listing holds this path twice.
-                Dim documentMissingFromDataFile As StringValueComboBoxItem = results.SourceFilesListing.SingleOrDefault(Function(item) item.StringValue = file.FullName)
+                ' listing holds this name twice.
+                Dim documentMissingFromDataFile As StringValueComboBoxItem = results.SourceFilesListing.SingleOrDefault(Function(item) item.DisplayText = file.Name)
 
                 _SetSourceAndCheckForDuplicateSourceFile(results, file, documentMissingFromDataFile)
 

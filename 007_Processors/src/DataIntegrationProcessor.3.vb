@@ -78,7 +78,7 @@ Partial Public Class DataIntegrationProcessor
                                                               _wizardData.SharedSettings.DepartmentId)
                 If document IsNot Nothing Then
                     currentDocument.DocumentId = document.DocumentId
-                    currentDocument.DateRecorded = If(document.DateRecorded.HasValue, document.DateRecorded.Value, _wizardData.SharedSettings.DefaultRecordDate.Value)
+                    currentDocument.DateRecorded = If(document.DateRecorded.HasValue, document.DateRecorded.Value, _wizardData.SharedSettings.DefaultRecordDate.GetValueOrDefault(System.Data.SqlTypes.SqlDateTime.MinValue.Value))
                 End If
             Else
                 ' 0 marks "checked and not in Document Pro"; it is not a record id.
@@ -163,7 +163,7 @@ Partial Public Class DataIntegrationProcessor
                                 documentCreated.DocumentId = _AddNewDocument(documentNumber)
                                 If documentCreated.DocumentId > 0 Then
                                     _AddNewImage(file, documentCreated.DocumentId, pageNumber,
-                                             _wizardData.SharedSettings.DefaultRecordDate.Value)
+                                             _wizardData.SharedSettings.DefaultRecordDate.GetValueOrDefault(System.Data.SqlTypes.SqlDateTime.MinValue.Value))
                                 End If
                             ElseIf Not CInt(pageNumber) = 1 Then
                                 ' The listing added above is withdrawn, so a document is never
@@ -209,7 +209,7 @@ Partial Public Class DataIntegrationProcessor
                                 If Not nonSeq Then
                                     existingDocument.Pages.Add(pageNumber)
                                     If Not validationOnly Then _AddNewImage(file, existingDocument.DocumentId, pageNumber,
-                                                      _wizardData.SharedSettings.DefaultRecordDate.Value)
+                                                      _wizardData.SharedSettings.DefaultRecordDate.GetValueOrDefault(System.Data.SqlTypes.SqlDateTime.MinValue.Value))
                                 End If
                             End If
                         End If
@@ -236,7 +236,7 @@ Partial Public Class DataIntegrationProcessor
             ' "3" and the document number is the first 12 - (1 + 4 + 1) = 6 characters,
             ' "ABC-12". A name with no hyphen makes that length negative and Substring throws,
             ' which the caller records as an invalid file name.
-            pageNumber = fileInfo.Name.ToLower.Replace(fileInfo.Extension, String.Empty).Split("-"c)(hyphens)
+            pageNumber = fileInfo.Name.ToLower.Replace(fileInfo.Extension.ToLower, String.Empty).Split("-"c)(hyphens)
             documentNumber = fileInfo.Name.Substring(0, fileInfo.Name.Length - (pageNumber.Length + fileInfo.Extension.Length + 1))
         Else
             Dim periods As Integer = fileInfo.Name.Length - fileInfo.Name.Replace(".", String.Empty).Length
@@ -245,7 +245,7 @@ Partial Public Class DataIntegrationProcessor
                 ' the last two. For "123.4.tif", periods = 2, the page is "4" and the document
                 ' number is the first 9 - (1 + 4 + 1) = 3 characters, "123". With fewer
                 ' periods both ByRef values are left as passed in.
-                pageNumber = fileInfo.Name.ToLower.Replace(".tif", String.Empty).Split("."c)(periods - 1)
+                pageNumber = fileInfo.Name.ToLower.Replace(fileInfo.Extension.ToLower, String.Empty).Split("."c)(periods - 1)
                 documentNumber = fileInfo.Name.Substring(0, fileInfo.Name.Length - (pageNumber.Length + fileInfo.Extension.Length + 1))
             End If
 
@@ -262,7 +262,7 @@ Partial Public Class DataIntegrationProcessor
 
             If _wizardData.SharedSettings.ImageNameFormatId = 1 Then
                 Dim hyphens As Integer = fileInfo.Name.Length - fileInfo.Name.Replace("-", String.Empty).Length
-                pageNumber = fileInfo.Name.ToLower.Replace(fileInfo.Extension, String.Empty).Split("-"c)(hyphens)
+                pageNumber = fileInfo.Name.ToLower.Replace(fileInfo.Extension.ToLower, String.Empty).Split("-"c)(hyphens)
                 ' CInt throws on a non-numeric page, which lands in the catch below.
                 pageNumberFromFile = CInt(pageNumber)
                 documentNumber = fileInfo.Name.Substring(0, fileInfo.Name.Length - (pageNumber.Length + fileInfo.Extension.Length + 1))
@@ -270,7 +270,7 @@ Partial Public Class DataIntegrationProcessor
             Else
                 Dim periods As Integer = fileInfo.Name.Length - fileInfo.Name.Replace(".", String.Empty).Length
                 If (periods > 1) Then
-                    pageNumber = fileInfo.Name.ToLower.Replace(".tif", String.Empty).Split("."c)(periods - 1)
+                    pageNumber = fileInfo.Name.ToLower.Replace(fileInfo.Extension.ToLower, String.Empty).Split("."c)(periods - 1)
                     pageNumberFromFile = CInt(pageNumber)
                     documentNumber = fileInfo.Name.Substring(0, fileInfo.Name.Length - (pageNumber.Length + fileInfo.Extension.Length + 1))
                 End If

@@ -383,7 +383,7 @@ Partial Public Class DataIntegrationProcessor
                                 'The Image format is the unlock id immediately in front of the page number extension
                                 '(ie 13-74-A.tif)
                                 If periodCount > 1 Then
-                                    pageNumString = fi.Name.ToLower.Replace(".tif", String.Empty).Split(".")(periodCount - 1)
+                                    pageNumString = fi.Name.ToLower.Replace(fi.Extension.ToLower, String.Empty).Split(".")(periodCount - 1)
                                     pageNumber = CInt(pageNumString)
                                 End If
                             End If

@@ -111,12 +111,12 @@ Partial Public Class DataIntegrationProcessor
             docInstrumentEntity.VolCert = String.Empty
             docInstrumentEntity.IsPrimary = True
 
-        ElseIf _wizardData.Step2Choice = DataIntegrationWizardStep2Choice.UpdateExistingDocument Then 'Otherwise if the chose the update path.
+        ElseIf _wizardData.Step2Choice = DataIntegrationWizardStep2Choice.UpdateExistingDocument OrElse documentAlreadyProcessed Then 'Otherwise if the chose the update path.
             ' documentId stays 0 when the number is not found in the department, leaving document
             ' blank. _ReadDataFile takes this path only for numbers that exist.
             documentId = CInt(_documentDal.Value.GetDocumentIdByNumberAndDepartment(documentNumber, _wizardData.SharedSettings.DepartmentId))
             If documentId > 0 Then
-                document = _documentDal.Value.GetDocumentEntity(documentId, False, True, True, True)
+                document = _documentDal.Value.GetDocumentEntity(documentId, True, True, True, True)
             End If
         ElseIf _wizardData.Step2Choice = DataIntegrationWizardStep2Choice.UpdateExistingDocumentsLegals Then
             ' The legals path starts from a blank entity. Its number, Book, Page and VolCert come
@@ -205,6 +205,9 @@ Partial Public Class DataIntegrationProcessor
                             imagePageNumber += 1
                         Next
 
+                        ' Update for log purposes.
+                        Dim primaryInstrument As DocumentInstrumentEntity = _documentDal.Value.GetPrimaryDocumentInstrumentEntity(document.DocumentId, True)
+                        Dim primaryInstrumentName As String = If(primaryInstrument IsNot Nothing, primaryInstrument.InstrumentEntity.Name, String.Empty)
                         ' WasOrWillBeDeleted and the event log are set only when the delete
                         ' reports success. If it fails, the document's rows remain, but the files
                         ' removed above stay removed.
@@ -212,16 +215,12 @@ Partial Public Class DataIntegrationProcessor
                         If deleteSuccess Then
                             documentInfo.WasOrWillBeDeleted = True
 
-                            ' Update for log purposes.
-                            Dim primaryInstrument As DocumentInstrumentEntity = _documentDal.Value.GetPrimaryDocumentInstrumentEntity(document.DocumentId, True)
-                            Dim primaryInstrumentName As String = If(primaryInstrument IsNot Nothing, primaryInstrument.InstrumentEntity.Name, String.Empty)
-
                             ' Add Event Log
                             Dim docDeleteEventLogArgs As New EventLogArgs()
                             docDeleteEventLogArgs.Title = "Document Deleted"
                             docDeleteEventLogArgs.UserId = 1
                             docDeleteEventLogArgs.Details = String.Format("Document {0} [{1}] was deleted via Data Integration Wizard utility", document.DocumentNumber, primaryInstrumentName)
-                            docDeleteEventLogArgs.ItemType = EventItemTypes.Document
+                            docDeleteEventLogArgs.ItemType = ItemTypes.Document
                             docDeleteEventLogArgs.ItemId = document.DocumentId
                             docDeleteEventLogArgs.Workstation = Environment.MachineName
 
@@ -338,9 +337,9 @@ Partial Public Class DataIntegrationProcessor
                     'If Grantor not already on document
                     'then add party and assign to document
                     Dim existingParty As PartyEntity
-                    ' Parties are matched on PartyNumber. SingleOrDefault throws if the document
+                    ' Parties are matched on PartyName. SingleOrDefault throws if the document
                     ' already has two parties with that number.
-                    existingParty = document.Parties.SingleOrDefault(Function(item) item.PartyNumber.Equals(grantorEntity.PartyNumber))
+                    existingParty = document.Parties.SingleOrDefault(Function(item) item.PartyName.Equals(grantorEntity.PartyName))
                     If existingParty Is Nothing Then
                         grantorEntity.DocumentId = documentId
                         partyDal.AddPartyEntity(grantorEntity)
@@ -354,7 +353,7 @@ Partial Public Class DataIntegrationProcessor
                     'If Grantee not already on document
                     'then add party and assign to document
                     Dim existingParty As PartyEntity
-                    existingParty = document.Parties.SingleOrDefault(Function(item) item.PartyNumber.Equals(granteeEntity.PartyNumber))
+                    existingParty = document.Parties.SingleOrDefault(Function(item) item.PartyName.Equals(granteeEntity.PartyName))
                     If existingParty Is Nothing Then
                         granteeEntity.DocumentId = documentId
                         partyDal.AddPartyEntity(granteeEntity)
@@ -379,7 +378,7 @@ Partial Public Class DataIntegrationProcessor
                     If existingLegal Is Nothing Then
                         Dim legalDal As New LegalsDal(_connectionString)
                         legal.DocumentId = document.DocumentId
-                        legalDal.AddLegalEntities(legalEntities)
+                        legalDal.AddLegalEntities(New List(Of LegalEntity) From {legal})
                     End If
 
                 Next
@@ -463,9 +462,9 @@ Partial Public Class DataIntegrationProcessor
                         results.Documents.Add(New DataIntegrationWizardDocument(documentNumber, existsInDocumentPro))
 
                         ' Each distinct number is appended once to the list file for its outcome,
-                        ' and AppendAllLines creates the file on first use. Legals mode writes no
+                        ' and AppendAllLines creates the file on first use. Legals and attach modes write no
                         ' list here.
-                        If Not _wizardData.Step2Choice = DataIntegrationWizardStep2Choice.UpdateExistingDocumentsLegals Then
+                        If Not _wizardData.Step2Choice = DataIntegrationWizardStep2Choice.UpdateExistingDocumentsLegals AndAlso _wizardData.Step2Choice <> DataIntegrationWizardStep2Choice.Attach Then
 
                             Dim outputFileName As String = _SetDataOutputFileName(existsInDocumentPro, isValidating)
                             Dim fileName As String = Path.Combine(_wizardData.SharedSettings.OutputFileFolder, outputFileName)

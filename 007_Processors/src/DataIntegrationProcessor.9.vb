@@ -258,7 +258,7 @@ Partial Public Class DataIntegrationProcessor
                 ElseIf _wizardData.Step2Choice = DataIntegrationWizardStep2Choice.CreateDocuments Then
                     If _wizardData.Step1Choice = DataIntegrationWizardStep1Choice.DataAndImages Then
                         If args.IsValidating Then
-                            reportName = "data_create_validate_duplicated_lines"
+                            reportName = data_and_images_create_validate_duplicated_lines_file_name
                         Else
                             reportName = data_and_images_create_duplicated_lines_file_name
                         End If

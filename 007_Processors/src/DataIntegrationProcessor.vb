@@ -82,7 +82,7 @@ Partial Public Class DataIntegrationProcessor
 
     Private Const data_delete_validate_duplicated_lines_file_name As String = "data_delete_validate_duplicated_lines"
 
-    Private Const data_and_images_create_validate_duplicated_lines_file_name As String = "data_create_validate_duplicated_lines"
+    Private Const data_and_images_create_validate_duplicated_lines_file_name As String = "data_and_images_create_validate_duplicated_lines"
 
     Private Const data_create_duplicated_lines_file_name As String = "data_create_duplicated_lines"
 
@@ -215,7 +215,7 @@ Partial Public Class DataIntegrationProcessor
         Dim results As New POCO.DataIntegrationWizard.ImageResults
 
         'Recurse the directory for image files.
-        _RecurseImageDirectory(directoryToProcess, args.IsValidating, results, Nothing)
+        _RecurseImageDirectory(directoryToProcess, args.IsValidating, results, If(_wizardData.Step1Choice = Enums.DataIntegrationWizardStep1Choice.DataExchangeProcessor, _ReadDataFile(args.IsValidating), Nothing))
 
         EndTime = Now
 
@@ -330,7 +330,7 @@ Partial Public Class DataIntegrationProcessor
 
         ' False runs the real attach; ValidateImagesOnlyAttachToExisting passes True for a dry
         ' run.
-        _RecurseImageDirectoryForImagesOnlyAttachToExisting(_wizardData.SharedSettings.ImagesFolder, False, Nothing)
+        _RecurseImageDirectoryForImagesOnlyAttachToExisting(_wizardData.SharedSettings.ImagesFolder, False, If(_wizardData.Step1Choice = Enums.DataIntegrationWizardStep1Choice.DataExchangeProcessor, _ReadDataFile(args.IsValidating), Nothing))
 
         EndTime = Now
 
@@ -374,7 +374,7 @@ Partial Public Class DataIntegrationProcessor
         ' Validation does not read ResourcePath or DepartmentName, since nothing is copied.
         _imagesOnlyAttachToExistingResults = New POCO.DataIntegrationWizard.ImageResults
 
-        _RecurseImageDirectoryForImagesOnlyAttachToExisting(_wizardData.SharedSettings.ImagesFolder, True, Nothing)
+        _RecurseImageDirectoryForImagesOnlyAttachToExisting(_wizardData.SharedSettings.ImagesFolder, True, If(_wizardData.Step1Choice = Enums.DataIntegrationWizardStep1Choice.DataExchangeProcessor, _ReadDataFile(args.IsValidating), Nothing))
 
         EndTime = Now
 

@@ -24,6 +24,15 @@ Namespace DocuProCommon.Entities
         Public Property AbstractNumber As String
         Public Property LegalCompare As String
 
+        ''' <summary>
+        ''' The legal's fields as one text (not a column), by which the data integration wizard tells a document's legals apart.
+        ''' </summary>
+        Public ReadOnly Property LegalDescription As String
+            Get
+                Return String.Join("|", Lot, Block, SubdivisionId, CityId, Township, Range, Section, SurveyName, AbstractNumber, Custom1, Custom2, Custom3, Legal, Notes)
+            End Get
+        End Property
+
         Public Overridable Property SubdivisionEntity As SubdivisionEntity
         Public Overridable Property CityEntity As CityEntity
 
