@@ -38,8 +38,8 @@ Module Program
             .ReturnToSelectionName = "", .DateRecorded = Date.Today, .CreateDateTime = Date.Now, .Pages = 1}
         document.DocumentInstruments.Add(New DocumentInstrumentEntity With {.IsPrimary = True, .Book = "12", .Page = "345",
             .InstrumentEntity = New InstrumentEntity With {.Name = "WARRANTY DEED", .Code = "WD"}})
-        document.Parties.Add(New PartyEntity With {.PartyName = partyName, .PartyType = PartyType.Grantor, .SortOrder = 1})
-        document.Parties.Add(New PartyEntity With {.PartyName = "COUNTY OF EXAMPLE", .PartyType = PartyType.Grantee, .SortOrder = 1})
+        document.Parties.Add(New PartyEntity With {.PartyName = partyName, .PartyType = PartyTypes.Grantor, .SortOrder = 1})
+        document.Parties.Add(New PartyEntity With {.PartyName = "COUNTY OF EXAMPLE", .PartyType = PartyTypes.Grantee, .SortOrder = 1})
         documents.AddDocumentEntity(document)
 
         ' It is found again by its number through the documents grid's search.
@@ -53,7 +53,7 @@ Module Program
         Console.WriteLine("Document {0} (id {1}): {2}, {3} {4} page {5}, recorded {6:d}", row.DocumentNumber, row.DocumentId, row.InstrumentName,
                           documents.GetBookLabel(), row.Book, row.Page, row.RecordedDate)
         For Each party In row.Parties
-            Console.WriteLine("  {0}: {1}", CType(party.PartyType, PartyType), party.PartyName)
+            Console.WriteLine("  {0}: {1}", CType(party.PartyType, PartyTypes), party.PartyName)
         Next
         Return If(row.Parties.Any(Function(p) p.PartyName = partyName), 0, 1)
     End Function

@@ -46,7 +46,7 @@ Public Class DocumentDalTests
         document.DocumentInstruments.Add(New DocumentInstrumentEntity With {.IsPrimary = True, .Book = "10", .Page = "20", .VolCert = "V"})
         document.Images.Add(New ImageEntity With {.PageNumber = 1, .Filename = "1.tif"})
         document.Legals.Add(New LegalEntity With {.Legal = "LOT 1", .SortOrder = 1})
-        document.Parties.Add(New PartyEntity With {.PartyName = "SMITH", .PartyType = PartyType.Grantor, .SortOrder = 1})
+        document.Parties.Add(New PartyEntity With {.PartyName = "SMITH", .PartyType = PartyTypes.Grantor, .SortOrder = 1})
         dal.AddDocumentEntityWithRelatedEntities(document, New EventLogEntity With {.Title = "Document Created", .ItemType = ItemTypes.Document})
         Assert.True(document.DocumentId > 0)
 
@@ -159,7 +159,7 @@ Public Class DocumentDalTests
         _Add(New EventLogEntity With {.ItemId = document.DocumentId, .UserId = user.UserId, .WorkflowTaskId = WorkflowTaskKeys.RecordConveyed, .EntryDateTime = Now})
         _Add(New AssessorNumberEntity With {.DocumentId = document.DocumentId, .AssessorNumber1 = "B-2", .Sort = 1})
         _Add(New AssessorNumberEntity With {.DocumentId = document.DocumentId, .AssessorNumber1 = "A-1", .Sort = 2})
-        _Add(New PartyEntity With {.DocumentId = document.DocumentId, .PartyName = "JONES", .PartyType = PartyType.Grantee})
+        _Add(New PartyEntity With {.DocumentId = document.DocumentId, .PartyName = "JONES", .PartyType = PartyTypes.Grantee})
         _Add(New LegalEntity With {.DocumentId = document.DocumentId, .Legal = "LOT 5", .SortOrder = 1})
 
         ' More than 1000 ids run in batches; the caller's list keeps its ids.
@@ -327,8 +327,8 @@ Public Class DocumentDalTests
             ctx.SaveChanges()
             ctx.DocumentEntities.Find(document.DocumentId).ReceiptId = receipt.ReceiptId
             ctx.ReceiptItemEntities.Add(New ReceiptItemEntity With {.ReceiptId = receipt.ReceiptId, .DocumentId = document.DocumentId, .ChargeTotal = 25D})
-            ctx.PartyEntities.Add(New PartyEntity With {.DocumentId = document.DocumentId, .PartyName = "SELLER", .PartyType = PartyType.Grantor, .SortOrder = 1})
-            ctx.PartyEntities.Add(New PartyEntity With {.DocumentId = document.DocumentId, .PartyName = "BUYER", .PartyType = PartyType.Grantee, .SortOrder = 1})
+            ctx.PartyEntities.Add(New PartyEntity With {.DocumentId = document.DocumentId, .PartyName = "SELLER", .PartyType = PartyTypes.Grantor, .SortOrder = 1})
+            ctx.PartyEntities.Add(New PartyEntity With {.DocumentId = document.DocumentId, .PartyName = "BUYER", .PartyType = PartyTypes.Grantee, .SortOrder = 1})
             ctx.LegalEntities.Add(New LegalEntity With {.DocumentId = document.DocumentId, .Legal = "LOT 9", .SortOrder = 1})
             ctx.SaveChanges()
         End Using
@@ -376,7 +376,7 @@ Public Class DocumentDalTests
             Next
             ctx.DocumentEntities.Find(electronic.DocumentId).IsERecorded = True
             ctx.DocumentEntities.Find(electronic.DocumentId).EVendorId = vendor.EVendorID
-            Dim owner = ctx.PartyEntities.Add(New PartyEntity With {.DocumentId = paper.DocumentId, .PartyName = "OWNER", .PartyType = PartyType.Grantor})
+            Dim owner = ctx.PartyEntities.Add(New PartyEntity With {.DocumentId = paper.DocumentId, .PartyName = "OWNER", .PartyType = PartyTypes.Grantor})
             ctx.SaveChanges()
             ctx.PartyAddressEntities.Add(New PartyAddressEntity With {.PartyId = owner.PartyId, .City = "BISMARCK"})
             ctx.SaveChanges()
@@ -438,14 +438,14 @@ Public Class DocumentDalTests
     Public Sub Parties()
         Dim dal As New PartyDal(ConnectionString)
         Dim document = _AddDocument("P-1", 95)
-        Dim grantee As New PartyEntity With {.DocumentId = document.DocumentId, .PartyName = "B", .PartyType = PartyType.Grantee, .SortOrder = 1}
+        Dim grantee As New PartyEntity With {.DocumentId = document.DocumentId, .PartyName = "B", .PartyType = PartyTypes.Grantee, .SortOrder = 1}
         dal.AddPartyEntity(grantee)
-        dal.AddPartyEntity(New PartyEntity With {.DocumentId = document.DocumentId, .PartyName = "A", .PartyType = PartyType.Grantor, .SortOrder = 1})
+        dal.AddPartyEntity(New PartyEntity With {.DocumentId = document.DocumentId, .PartyName = "A", .PartyType = PartyTypes.Grantor, .SortOrder = 1})
         grantee.PartyName = "B2"
         dal.UpdateParty(grantee)
         Assert.Equal({"A", "B2"}, dal.GetPartiesByDocumentIdRange(document.DocumentId, document.DocumentId).Select(Function(p) p.PartyName).ToArray())
         Assert.Equal({"A", "B2"}, dal.GetPartiesByDocumentIdForDocumentsGridDetailItem(New List(Of Integer) From {document.DocumentId}).Select(Function(p) p.PartyName).ToArray())
-        dal.AddPartyEntity(New PartyEntity With {.DocumentId = document.DocumentId, .PartyName = "C", .PartyType = PartyType.Grantee, .SortOrder = 2})
+        dal.AddPartyEntity(New PartyEntity With {.DocumentId = document.DocumentId, .PartyName = "C", .PartyType = PartyTypes.Grantee, .SortOrder = 2})
         Dim criteria As New PartyCriteria With {.DocumentIds = New List(Of Integer) From {document.DocumentId}, .PartyType = PartyTypes.Grantee}
         Assert.Equal({"B2", "C"}, dal.GetPartiesByDocumentId(criteria).Select(Function(p) p.PartyName).ToArray())
         criteria.ExcludePrimary = True

@@ -91,7 +91,7 @@ Namespace DAL
                 Dim sq = entities.PartyEntities.Where(Function(p) p.DocumentId = documentId).OrderBy(Function(p) p.SortOrder)
                 Dim i As Int32
                 i = 0
-                For Each party As PartyEntity In sq.Where(Function(p) p.PartyType = PartyType.Grantor)
+                For Each party As PartyEntity In sq.Where(Function(p) p.PartyType = PartyTypes.Grantor)
                     ' A missing name is sent as an empty string so the party still holds its
                     ' instance number.
                     dataFields.Add(New documentSetDocumentField() With {.name = "Grantor", .instance = i.ToString(), .fieldType = "string", .Value = If(party.PartyName Is Nothing, "", party.PartyName)})
@@ -101,7 +101,7 @@ Namespace DAL
                 ' Grantee instances are numbered from 0 separately from grantors, e.g. two
                 ' grantors and one grantee give Grantor 0, Grantor 1, Grantee 0.
                 i = 0
-                For Each party As PartyEntity In sq.Where(Function(p) p.PartyType = PartyType.Grantee)
+                For Each party As PartyEntity In sq.Where(Function(p) p.PartyType = PartyTypes.Grantee)
                     dataFields.Add(New documentSetDocumentField() With {.name = "Grantee", .instance = i.ToString(), .fieldType = "string", .Value = If(party.PartyName Is Nothing, "", party.PartyName)})
                     i = i + 1
                 Next
