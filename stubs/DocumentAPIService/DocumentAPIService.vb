@@ -4,9 +4,8 @@
 ' connection string names, so the XML that comes back is computed from the data.
 ' Start it with New ServiceHost(New DocumentAPIService.DocumentAPIService(connectionString)).Open(); the endpoints
 ' come from the host's App.config (system.serviceModel/services, service DocumentAPIService.DocumentAPIService).
-Imports System.IO
 Imports System.ServiceModel
-Imports System.Xml.Serialization
+Imports DocuProCommon.Core.Extensions
 Imports DocuProCommon.DocumentAPI.Document
 Imports Processors
 
@@ -24,24 +23,24 @@ Public Class DocumentAPIService
 
   ''' <summary>The documents the XML search request finds, without their images.</summary>
   Public Function GetDocuments(ByVal xmlSearchRequest As String, ByVal username As String, ByVal password As String) As String Implements IDocumentAPI.GetDocuments, IDocumentAPIPlugin.GetDocuments
-    Return _ToXml(_Search(xmlSearchRequest, False, username))
+    Return _Search(xmlSearchRequest, False, username).ToXml()
   End Function
 
   ''' <summary>The document of that id, with its images when asked.</summary>
   Public Function GetDocument(ByVal internalId As Integer, ByVal username As String, ByVal password As String, ByVal returnImage As Boolean) As String Implements IDocumentAPI.GetDocument, IDocumentAPIPlugin.GetDocument
-    Return _ToXml(_Search(_FilterRequest("DOCID", internalId.ToString()), returnImage, username))
+    Return _Search(_FilterRequest("DOCID", internalId.ToString()), returnImage, username).ToXml()
   End Function
 
   ''' <summary>The documents whose number is the external id, with their images when asked.</summary>
   Public Function GetDocumentsByExternalId(ByVal externalId As String, ByVal username As String, ByVal password As String, ByVal returnImages As Boolean) As String Implements IDocumentAPI.GetDocumentsByExternalId, IDocumentAPIPlugin.GetDocumentsByExternalId
-    Return _ToXml(_Search(_FilterRequest("DOCNUMBER", externalId), returnImages, username))
+    Return _Search(_FilterRequest("DOCNUMBER", externalId), returnImages, username).ToXml()
   End Function
 
   ''' <summary>The attachments (images) of the document of that id; Nothing when the caller finds no such document.</summary>
   Public Function GetDocumentAttachment(ByVal internalId As Integer, ByVal username As String, ByVal password As String) As String Implements IDocumentAPI.GetDocumentAttachment, IDocumentAPIPlugin.GetDocumentAttachment
     Dim document = _Search(_FilterRequest("DOCID", internalId.ToString()), True, username).Document.FirstOrDefault()
     If document Is Nothing Then Return Nothing
-    Return _ToXml(document.attachments)
+    Return document.attachments.ToXml()
   End Function
 
   ''' <summary>The service reads its database from its own connection string; the connection info is not used.</summary>
@@ -54,13 +53,6 @@ Public Class DocumentAPIService
 
   Private Shared Function _FilterRequest(ByVal filterName As String, ByVal value As String) As String
     Return New XElement("xmlSearchRequest", New XElement("query", New XElement("searchFilters", New XElement("Filter", New XAttribute("name", filterName), value)))).ToString()
-  End Function
-
-  Private Shared Function _ToXml(Of T)(ByVal value As T) As String
-    Using writer As New StringWriter()
-      Call New XmlSerializer(GetType(T)).Serialize(writer, value)
-      Return writer.ToString()
-    End Using
   End Function
 
 End Class

@@ -1,5 +1,3 @@
-Imports System.IO
-Imports System.Text
 Imports System.Xml.Serialization
 
 Namespace DocuProCommon.iDocSync
@@ -11,16 +9,6 @@ Namespace DocuProCommon.iDocSync
 
         <XmlElement("Image")>
         Public Property Images As List(Of HistoricalIndexImageRecord)
-
-        ''' <summary>
-        ''' The images as an XML document (declared UTF-8, as File.WriteAllText writes it).
-        ''' </summary>
-        Public Function ToXml() As String
-            Using stream As New MemoryStream()
-                Call New XmlSerializer(GetType(HistoricalIndexImages)).Serialize(stream, Me)
-                Return New UTF8Encoding(False).GetString(stream.ToArray())
-            End Using
-        End Function
 
     End Class
 

@@ -1,5 +1,6 @@
 Imports System.IO
 Imports System.Runtime.CompilerServices
+Imports System.Text
 Imports System.Xml.Serialization
 
 Namespace DocuProCommon.Core.Extensions
@@ -10,15 +11,13 @@ Namespace DocuProCommon.Core.Extensions
     Public Module XmlExtensions
 
         ''' <summary>
-        ''' The object as XML (XmlSerializer of its own type).
+        ''' The object as XML (XmlSerializer of its own type), declared as the UTF-8 its callers write it in.
         ''' </summary>
         <Extension()>
         Public Function ToXml(value As Object) As String
-            Dim serializer As New XmlSerializer(value.GetType())
-
-            Using writer As New StringWriter()
-                serializer.Serialize(writer, value)
-                Return writer.ToString()
+            Using stream As New MemoryStream()
+                Call New XmlSerializer(value.GetType()).Serialize(stream, value)
+                Return New UTF8Encoding(False).GetString(stream.ToArray())
             End Using
         End Function
 
