@@ -215,6 +215,15 @@ Public Class DataIntegrationProcessorTests
         Assert.Contains("Number of documents found in Document Pro: 1" & Environment.NewLine & Environment.NewLine & "A1", _Report(wizard, "images_analyze_docs_found_in_document_pro"))
         Assert.Contains("Q9" & Environment.NewLine & "  Page 3", _Report(wizard, "images_analyze_non_sequential_pages"))
         Assert.Contains("A1-1.TIF: 2 instances", _Report(wizard, "images_analyze_duplicate_source_files"))
+
+        ' Document.page names: a name with fewer than two periods is invalid, not a page of the file before it.
+        wizard = _Wizard("analyseimagesperiods", DataIntegrationWizardStep1Choice.ImagesOnly, DataIntegrationWizardStep2Choice.AnalyzeImagesOnly)
+        wizard.SharedSettings.ImageNameFormat = "Document.Page" : wizard.SharedSettings.ImageNameFormatId = 2
+        _Tif(wizard, "A1.1.tif")
+        _Tif(wizard, "nopage.tif")
+        Call New DataIntegrationProcessor(ConnectionString, wizard).AnalyzeImages(wizard.SharedSettings.ImagesFolder, _Args(False))
+        Assert.Contains("Number of .tif files with invalid file formats: 1", _Report(wizard, "images_analyze_summary"))
+        Assert.Contains("nopage.tif", _Report(wizard, "images_analyze_invalid_file_formats"))
     End Sub
 
     ''' <summary>
@@ -239,6 +248,8 @@ Public Class DataIntegrationProcessorTests
         Dim notAdded = _Report(wizard, "images_attach_validate_images_not_added")
         Assert.Contains("Number of images that already exist in Document Pro: 1", notAdded)
         Assert.Contains("B1-2.tiff", notAdded)
+        ' Only the file of the unknown document has no matching document, not the pages of B1 being added.
+        Assert.Contains("no matching document in Document Pro: 1" & Environment.NewLine & Environment.NewLine & "  " & Path.Combine(wizard.SharedSettings.ImagesFolder, "C1-1.tif") & Environment.NewLine & Environment.NewLine, notAdded)
         Assert.Single(_Document("B1").Images)
     End Sub
 

@@ -25,7 +25,9 @@ Public Class UtilitiesProcessorTests
         ' Mono's registry here is empty; it gets the Release value of .NET 4.8 (what Mono implements), which the
         ' workstation inventory reads (the older-framework path it takes without it calls a member Mono lacks).
         Environment.SetEnvironmentVariable("MONO_REGISTRY_PATH", Path.Combine(Path.GetTempPath(), "UtilitiesProcessorTests-registry"))
-        Microsoft.Win32.Registry.SetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\NET Framework Setup\NDP\v4\Full", "Release", 528040)
+        Using key = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("SOFTWARE\Microsoft\NET Framework Setup\NDP\v4\Full")
+            key.SetValue("Release", 528040)
+        End Using
         Using ctx As New DocuProDataContext(ConnectionString) : ctx.Database.CreateIfNotExists() : End Using
         Using ctx As New ApexProductsDataContext() : ctx.Database.CreateIfNotExists() : End Using
         _timeServer = New TimeServer.TimeServer(18923, 18937) With {.Offset = _timeOffset}
@@ -262,12 +264,13 @@ Public Class UtilitiesProcessorTests
         Assert.Equal("1-3, 5", p.GetPageRangeDisplayString(New List(Of Integer) From {1, 2, 3, 5}))
     End Sub
 
-    ''' <summary>U11: the network time comes from the (stand-in) RFC 868 time server.</summary>
+    ''' <summary>U11: the network time comes from the (stand-in) RFC 868 time server, in local time.</summary>
     <Fact>
     Public Sub NetworkTimeComesFromTheTimeServer()
         Dim networkTime = _Processor().GetNetworkTime()
-        ' The server answers 100 days ahead; the processor's own +8 h - 8 s shift (left as written) stays inside a day.
-        Assert.InRange(networkTime, Now.Add(_timeOffset).AddDays(-1), Now.Add(_timeOffset).AddDays(1))
+        ' The server answers 100 days ahead.
+        Dim serverTime = Date.UtcNow.Add(_timeOffset).ToLocalTime()
+        Assert.InRange(networkTime, serverTime.AddMinutes(-1), serverTime.AddMinutes(1))
     End Sub
 
     ''' <summary>U12: the system user and the registrar on a date (term history, else the clerk_name option).</summary>

@@ -244,9 +244,11 @@ Partial Public Class DataIntegrationProcessor
                 ' Other formats need at least two periods, and the page is the part between
                 ' the last two. For "123.4.tif", periods = 2, the page is "4" and the document
                 ' number is the first 9 - (1 + 4 + 1) = 3 characters, "123". With fewer
-                ' periods both ByRef values are left as passed in.
+                ' periods there is no document number, and the callers report an invalid name.
                 pageNumber = fileInfo.Name.ToLower.Replace(fileInfo.Extension.ToLower, String.Empty).Split("."c)(periods - 1)
                 documentNumber = fileInfo.Name.Substring(0, fileInfo.Name.Length - (pageNumber.Length + fileInfo.Extension.Length + 1))
+            Else
+                documentNumber = String.Empty
             End If
 
         End If

@@ -47,7 +47,7 @@ Partial Public Class DataIntegrationProcessor
         ' Pages with an invalid format are left out so that they are reported only under the
         ' invalid-format heading.
         Dim totalDocumentNotInDataFile As Integer = (From doc As DocumentWithPagesListing In noMatchingPageInDocumentsWithAtLeastOneUnmatchedPage From page As Page In doc.Pages Where Not page.DocumentFoundInDataFile AndAlso page.ValidFileFormat).Count
-        Dim totalImagesNotFound As Integer = (From doc As DocumentWithPagesListing In noMatchingPageInDocumentsWithAtLeastOneUnmatchedPage From page As Page In doc.Pages Where Not page.FoundInDocumentPro AndAlso page.ValidFileFormat).Count
+        Dim totalImagesNotFound As Integer = (From doc As DocumentWithPagesListing In noMatchingPageInDocumentsWithAtLeastOneUnmatchedPage From page As Page In doc.Pages Where Not doc.FoundInDocumentPro AndAlso page.ValidFileFormat).Count
         Dim totalNonSequentialImages As Integer = (From doc As DocumentWithPagesListing In noMatchingPageInDocumentsWithAtLeastOneUnmatchedPage From page As Page In doc.Pages Where page.IsNonSequential).Count
         Dim totalImagesThatAreDuplicatedInSource = (From doc As DocumentWithPagesListing In noMatchingPageInDocumentsWithAtLeastOneUnmatchedPage From page As Page In doc.Pages Where page.IsDuplicatedInSource).Count
         ' The categories overlap, so their counts can add up to more than this total.
@@ -86,7 +86,7 @@ Partial Public Class DataIntegrationProcessor
             sb.AppendLine()
             sb.AppendLine($"Number of images with no matching document in Document Pro: {totalImagesNotFound.ToString("N0")}")
             sb.AppendLine()
-            For Each page In noMatchingPageInDocumentsWithAtLeastOneUnmatchedPage.SelectMany(Function(x) x.Pages.Where(Function(item) Not item.FoundInDocumentPro AndAlso item.ValidFileFormat))
+            For Each page In noMatchingPageInDocumentsWithAtLeastOneUnmatchedPage.SelectMany(Function(x) x.Pages.Where(Function(item) Not x.FoundInDocumentPro AndAlso item.ValidFileFormat))
                 sb.AppendLine($"  {page.FullFileName}")
             Next
         End If

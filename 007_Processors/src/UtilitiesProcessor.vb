@@ -303,7 +303,7 @@ Public Class UtilitiesProcessor
 
         Do
 
-            servername = If(System.Configuration.ConfigurationManager.AppSettings("NetworkTimeServer"), "127.0.0.1")
+            servername = If(System.Configuration.ConfigurationManager.AppSettings("NetworkTimeServer"), NTPServer(ServerSelector(CurrenTimeServer), 1))
             ' Try to read data from the time servers
             ipendpoint = New IPEndPoint(Net.IPAddress.Parse(servername), CInt(If(System.Configuration.ConfigurationManager.AppSettings("NetworkTimePort"), "37")))
             socketdescryptor = New Socket(AddressFamily.InterNetwork, SocketType.Stream, ProtocolType.IP)
@@ -334,7 +334,7 @@ Public Class UtilitiesProcessor
                 long1970 = Convert.ToUInt64(tint.ToString("X"), 16)
                 holdTime = DateTime.Parse("1900-01-01 00:00:00")
                 holdTime = holdTime.AddSeconds(long1970 - 8)
-                holdTime = holdTime.AddHours(8)
+                holdTime = DateTime.SpecifyKind(holdTime, DateTimeKind.Utc)
             Catch ex As Exception
                 GetNetworkTime()
             End Try
@@ -1141,7 +1141,7 @@ Public Class UtilitiesProcessor
     Private Function _IsInternetConnected() As Boolean
         Dim isConnected As Boolean
 
-        If My.Computer.Network.Ping(If(System.Configuration.ConfigurationManager.AppSettings("ConnectivityCheckHost"), "127.0.0.1")) Then
+        If My.Computer.Network.Ping(If(System.Configuration.ConfigurationManager.AppSettings("ConnectivityCheckHost"), "www.Google.com")) Then
             isConnected = True
         End If
 

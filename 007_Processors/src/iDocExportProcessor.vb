@@ -47,7 +47,7 @@ Public Class iDocExportProcessor
     Private Const default_current_export_log_file_name As String = "CurrentExportLog.txt"
 	Private Const default_debug_export_log_file_name As String = "DebugLog.txt"
 	Private Const log_file_name As String = "SyncLog.txt"
-    Private Shared ReadOnly time_server As String = If(System.Configuration.ConfigurationManager.AppSettings("SyncTimeServer"), "127.0.0.1")
+    Private Shared ReadOnly time_server As String = If(System.Configuration.ConfigurationManager.AppSettings("SyncTimeServer"), "tick.usno.navy.mil")
 
 #End Region
 #Region "Constructors"

@@ -19,12 +19,12 @@ Namespace My
         End Property
 
         ''' <summary>
-        ''' The SNTP server the sync clock asks, as host or host:port: this machine, where the stand-in time
-        ''' server (stubs/TimeServer) answers.
+        ''' The SNTP server the sync clock asks, as host or host:port; a host's App.config points it at this
+        ''' machine, where the stand-in time server (stubs/TimeServer) answers.
         ''' </summary>
         <Global.System.Configuration.ApplicationScopedSettingAttribute(),
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),
-         Global.System.Configuration.DefaultSettingValueAttribute("127.0.0.1")>
+         Global.System.Configuration.DefaultSettingValueAttribute("tick.usno.navy.mil")>
         Public ReadOnly Property TimeServer() As String
             Get
                 Return CType(Me("TimeServer"), String)
