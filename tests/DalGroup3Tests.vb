@@ -349,7 +349,11 @@ Public Class DalGroup3Tests
         Assert.Equal(group.InstrumentGroupId, loaded.InstrumentGroups.Single().InstrumentGroupId)
 
         Assert.Equal({"Lease", "Plat"}, dal.GetInstrumentsForSelection(New InstrumentCriteria With {.DepartmentFilters = New List(Of Integer) From {91}}).Select(Function(i) i.DisplayText))
-        Assert.Equal({"Lease"}, dal.GetInstrumentsForSelection(New InstrumentCriteria With {.InstrumentGroupFilter = group.InstrumentGroupId}).Select(Function(i) i.DisplayText))
+        ' The group filter keeps the name order.
+        Dim easement As New InstrumentEntity With {.Name = "Easement", .Code = "ESM", .Active = True}
+        _Add(easement)
+        _Add(New InstrumentGroupInstrumentEntity With {.InstrumentGroupId = group.InstrumentGroupId, .InstrumentId = easement.InstrumentId})
+        Assert.Equal({"Easement", "Lease"}, dal.GetInstrumentsForSelection(New InstrumentCriteria With {.InstrumentGroupFilter = group.InstrumentGroupId}).Select(Function(i) i.DisplayText))
         Assert.Contains(dal.GetInstrumentGroupComboBoxItems(), Function(i) i.DisplayText = "Conveyances")
         Assert.Equal({"Lease"}, dal.GetFeeStructureDepartmentInstruments(5, 91).Select(Function(d) d.InstrumentName))
         Assert.Equal({lease.InstrumentId, plat.InstrumentId}, dal.GetInstrumentIdsForDepartments(New List(Of Integer) From {91}).OrderBy(Function(i) i))

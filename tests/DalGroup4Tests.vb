@@ -371,9 +371,10 @@ Public Class DalGroup4Tests
     <Fact>
     Public Sub AdjustmentsOnlyRevenueAccountSummary()
         Dim dal As New ReceiptDal(ConnectionString)
-        Dim onlyAdjusted, mixed As AccountEntity
+        Dim onlyAdjusted, netted, mixed As AccountEntity
         Using ctx As New DocuProDataContext(ConnectionString)
             onlyAdjusted = ctx.AccountEntities.Add(New AccountEntity With {.Name = "Adjusted", .AccountNumber = "100-SUM"})
+            netted = ctx.AccountEntities.Add(New AccountEntity With {.Name = "Netted", .AccountNumber = "150-SUM"})
             mixed = ctx.AccountEntities.Add(New AccountEntity With {.Name = "Mixed", .AccountNumber = "200-SUM"})
             ctx.SaveChanges()
             Dim adjustment = ctx.ReceiptEntities.Add(New ReceiptEntity With {.ReceiptNumber = "SUM-1", .Type = "Adjustment", .UserId = 77})
@@ -381,6 +382,9 @@ Public Class DalGroup4Tests
             ctx.SaveChanges()
             ctx.TransactionEntities.Add(New TransactionEntity With {.ReceiptId = adjustment.ReceiptId, .AccountId = onlyAdjusted.AccountId, .Amount = 10D})
             ctx.TransactionEntities.Add(New TransactionEntity With {.ReceiptId = adjustment.ReceiptId, .AccountId = onlyAdjusted.AccountId, .Amount = -3D})
+            ' Adjustments that net to zero leave the account out, though another account follows it.
+            ctx.TransactionEntities.Add(New TransactionEntity With {.ReceiptId = adjustment.ReceiptId, .AccountId = netted.AccountId, .Amount = 4D})
+            ctx.TransactionEntities.Add(New TransactionEntity With {.ReceiptId = adjustment.ReceiptId, .AccountId = netted.AccountId, .Amount = -4D})
             ctx.TransactionEntities.Add(New TransactionEntity With {.ReceiptId = adjustment.ReceiptId, .AccountId = mixed.AccountId, .Amount = 5D})
             ctx.TransactionEntities.Add(New TransactionEntity With {.ReceiptId = sale.ReceiptId, .AccountId = mixed.AccountId, .Amount = 8D})
             ctx.SaveChanges()

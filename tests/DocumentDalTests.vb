@@ -144,6 +144,10 @@ Public Class DocumentDalTests
         Assert.Equal(second.DocumentId, dal.GetDocumentIdForDataIntegrationWizard(wizard))
         wizard.Page = "9"
         Assert.Equal(0, dal.GetDocumentIdForDataIntegrationWizard(wizard))
+        ' The book of one instrument and the page of another do not match.
+        _Add(New DocumentInstrumentEntity With {.DocumentId = second.DocumentId, .Book = "5", .Page = "6"})
+        wizard.Page = "6"
+        Assert.Equal(0, dal.GetDocumentIdForDataIntegrationWizard(wizard))
 
         Dim dates = dal.GetDocumentsByDateDepartment(New Date(2026, 2, 2), New Date(2026, 2, 28), New List(Of Integer))
         Assert.DoesNotContain(dates, Function(d) d.RecordDateTime = New Date(2026, 2, 1))

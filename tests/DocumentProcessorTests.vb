@@ -204,6 +204,10 @@ Public Class DocumentProcessorTests
         ' A single-document filter.
         request = String.Format("<query><searchFilters><Filter name=""DOCID"">{0}</Filter></searchFilters></query>", document.DocumentId)
         Assert.Equal("API-1", processor.GetDocumentsForAPISearch(request, False, "apiuser").DocumentSet.Document.Single().documenttitle)
+        ' A user of no department, and an unknown user, see no documents.
+        _Add(New UserEntity With {.UserName = "nodeptuser", .Active = True})
+        Assert.Empty(processor.GetDocumentsForAPISearch(request, False, "nodeptuser").DocumentSet.Document)
+        Assert.Empty(processor.GetDocumentsForAPISearch(request, False, "nosuchuser").DocumentSet.Document)
     End Sub
 
     <Fact>
@@ -269,6 +273,11 @@ Public Class DocumentProcessorTests
         ' A selected department the user is not in is dropped; none selected means all the user's.
         Assert.Equal({"GRID-702"}, grid({702, 703}))
         Assert.Equal({"GRID-701", "GRID-702"}, grid({}))
+        ' Only departments the user is not in: none.
+        Assert.Empty(grid({703}))
+        ' Without a user id no restriction applies.
+        Assert.Equal({"GRID-701", "GRID-702", "GRID-703"}, processor.GetDocumentsForDocumentGrids(New DocumentSearchCriteria(Of DocumentsGridDocumentQueryableItem) With {
+            .FilterByCurrentUserDepartments = True}).Select(Function(d) d.DocumentNumber).Where(Function(n) n.StartsWith("GRID-")).OrderBy(Function(n) n))
     End Sub
 
     <Fact>
@@ -293,6 +302,14 @@ Public Class DocumentProcessorTests
             .StartDate = New Date(2026, 6, 1), .EndDate = New Date(2026, 6, 2)})
         Assert.Equal({"06-01 ERECORDING 1", "06-01 PAPER 1", "06-02 ERECORDING 0", "06-02 PAPER 1"},
                      points.Select(Function(p) p.Argument.ToString("MM-dd") & " " & p.Source & " " & p.Value).OrderBy(Function(s) s).ToArray())
+        ' E-recorded documents without a vendor are counted under one "Unknown".
+        Dim vendor = _Add(New EVendorEntity With {.VendorName = "VOL VENDOR"})
+        For Each vendorId In New Integer?() {Nothing, vendor.EVendorID, vendor.EVendorID, Nothing}
+            _Add(New DocumentEntity With {.DocumentNumber = "VOL-E", .DepartmentId = 802, .ReturnToSelectionName = "", .DateRecorded = New Date(2026, 6, 3, 9, 0, 0), .Source = "ERECORDING", .IsERecorded = True, .EVendorId = vendorId})
+        Next
+        Dim point = processor.GetRecordingVolumeBySourceChartData(New RecordingVolumeBySourceCriteria With {.DepartmentIds = New List(Of Integer) From {802},
+            .StartDate = New Date(2026, 6, 3), .EndDate = New Date(2026, 6, 3)}).Single()
+        Assert.Equal({"Unknown 2", "VOL VENDOR 2"}, point.eRecordingVendorBreakdown.Select(Function(b) b.VendorName & " " & b.DocumentCount).OrderBy(Function(s) s))
     End Sub
 
     <Fact>
@@ -323,6 +340,7 @@ Public Class DocumentProcessorTests
         Dim package = _Add(New EPackageEntity With {.PackageNumber = "PKG-1", .EVendorID = vendor.EVendorID, .GovToGovePackageFileName = ""})
         _Add(New EPackageDocumentEntity With {.EPackageID = package.EPackageID, .DocumentID = document.DocumentId, .DocumentSequence = 2})
         Assert.Equal(CLng(document.DocumentId), processor.GetDocumentIDForEPackageAndSequence("PKG-1", 2, vendor.EVendorID))
+        Assert.Equal(0L, processor.GetDocumentIDForEPackageAndSequence("PKG-1", 3, vendor.EVendorID))
 
         Dim bare As New DocumentEntity With {.DocumentNumber = "PT-2", .DocumentNumberPadded = "PT-2", .ReturnToSelectionName = ""}
         processor.AddDocumentEntity(bare)

@@ -155,7 +155,7 @@ Public Class ImageProcessorsTests
         Dim volume As New BookVaultEntity With {.Name = "Volume A", .ParentID = book.BookVaultID, .Active = True, .Restricted = False}
         processor.SaveVault(volume)
         Dim pages As New List(Of BookVaultEntity)
-        For Each entry In {New With {.Name = "Page A1", .Parent = volume}, New With {.Name = "Page A2", .Parent = volume}, New With {.Name = "Page B", .Parent = book}}
+        For Each entry In {New With {.Name = "Page A1", .Parent = volume}, New With {.Name = "Page A2", .Parent = volume}, New With {.Name = "Page B:2", .Parent = book}}
             Dim vault As New BookVaultEntity With {.Name = entry.Name, .ParentID = entry.Parent.BookVaultID, .Active = True, .Restricted = False}
             processor.SaveVault(vault)
             Dim fileName As String = entry.Name.Replace(" ", "") & ".tif"
@@ -173,9 +173,9 @@ Public Class ImageProcessorsTests
         DocuProCommonModule.DocuProEventAggregator.GetEvent(Of BookVaultExportProgressChanged)().Unsubscribe(onProgress)
 
         Dim bookFolder As String = Path.Combine(exportFolder, "book_vault", "Deeds", "Book 7")
-        Assert.Equal("Page B", File.ReadAllText(Path.Combine(bookFolder, "Page B.tif")))
+        Assert.Equal("Page B:2", File.ReadAllText(Path.Combine(bookFolder, "Page B_2.tif")))
         Assert.Equal("Page A2", File.ReadAllText(Path.Combine(bookFolder, "Volume A", "Page A2.tif")))
-        Assert.Equal({"Page A1.tif", "Page A2.tif", "Page B.tif"}, Directory.GetFiles(bookFolder, "*", SearchOption.AllDirectories).Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f))
+        Assert.Equal({"Page A1.tif", "Page A2.tif", "Page B_2.tif"}, Directory.GetFiles(bookFolder, "*", SearchOption.AllDirectories).Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f))
         Assert.Equal(3, progress.Count)
         Assert.Equal(3, processor.GetExportMax(New ExportBookVaultArgs With {.BookVaultId = book.BookVaultID}))
     End Sub
@@ -252,7 +252,7 @@ Public Class ImageProcessorsTests
         Dim processor As New HistoricalIndexProcessor(ConnectionString)
         Dim top As New HistoricalIndexListingEntity With {.Name = "Plats"}
         processor.SaveListing(top)
-        Dim child As New HistoricalIndexListingEntity With {.Name = "Town", .ParentId = top.HistoricalIndexListingId}
+        Dim child As New HistoricalIndexListingEntity With {.Name = "Misc/Old", .ParentId = top.HistoricalIndexListingId}
         processor.SaveListing(child)
         Dim relativePaths As String() = {"Plats\1901\", "Plats\1902", "1903"}
         For page As Integer = 1 To relativePaths.Length
@@ -272,7 +272,7 @@ Public Class ImageProcessorsTests
         Assert.Empty(Directory.GetDirectories(root))
         Dim zipName As String = Directory.GetFiles(root).Single()
         Using zip As ZipFile = ZipFile.Read(zipName)
-            Assert.Equal({"Historical_Index/Plats/1901-Plats-0001.tif", "Historical_Index/Plats/Town/1902-Town-0002.tif", "Historical_Index/Plats/Town/1903-Town-0003.tif"},
+            Assert.Equal({"Historical_Index/Plats/1901-Plats-0001.tif", "Historical_Index/Plats/Misc_Old/1902-Misc_Old-0002.tif", "Historical_Index/Plats/Misc_Old/1903-Misc_Old-0003.tif"},
                          zip.Entries.Where(Function(e) Not e.IsDirectory).Select(Function(e) e.FileName).OrderBy(Function(n) n))
         End Using
         Assert.Equal(3, progress.Count)

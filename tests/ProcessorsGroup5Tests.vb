@@ -125,10 +125,11 @@ Public Class ProcessorsGroup5Tests
     <Fact>
     Public Sub ReturnToAddressFollowsItsReceiptItem()
         Dim processor As New ReceiptItemReturnToProcessor(ConnectionString)
-        Dim id = processor.AddReceiptItemReturnTo(New ReceiptItemReturnToEntity With {.ReceiptItemID = 5101, .Name = "Title Co", .Address1 = "1 Main", .City = "Fargo", .State = "ND", .Zip = "58102"})
+        Dim id = processor.AddReceiptItemReturnTo(New ReceiptItemReturnToEntity With {.ReceiptItemID = 5101, .Name = "Title Co", .Address1 = "1 Main", .City = "Fargo", .State = "ND", .Zip = "58102", .Source = "Counter", .ReturnMethod = "Mail"})
         Assert.Equal(id, processor.GetByReceiptItemId(5101).ReceiptItemReturnToID)
-        processor.UpdateReceiptItemReturnTo(New ReceiptItemReturnToEntity With {.ReceiptItemReturnToID = id, .ReceiptItemID = 5101, .Name = "Abstract Co", .Address1 = "2 Main", .City = "Fargo", .State = "ND", .Zip = "58103"})
-        Assert.Equal("Abstract Co", processor.GetByReceiptItemId(5101).Name)
+        processor.UpdateReceiptItemReturnTo(New ReceiptItemReturnToEntity With {.ReceiptItemReturnToID = id, .ReceiptItemID = 5101, .Name = "Abstract Co", .Address1 = "2 Main", .City = "Fargo", .State = "ND", .Zip = "58103", .Source = "eRecording", .ReturnMethod = "Email"})
+        Dim updated = processor.GetByReceiptItemId(5101)
+        Assert.Equal({"Abstract Co", "eRecording", "Email"}, {updated.Name, updated.Source, updated.ReturnMethod})
         processor.DeleteReceiptItemReturnTo(5101)
         Assert.Null(processor.GetByReceiptItemId(5101))
     End Sub

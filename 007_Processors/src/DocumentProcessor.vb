@@ -1267,6 +1267,7 @@ Public Class DocumentProcessor
         searchCriteria.ShowRestrictedDocuments = authorizedToViewRestricted
         ' The results are restricted to the departments the user belongs to.
         searchCriteria.DepartmentFilters = departmentIds
+        searchCriteria.FilterByCurrentUserDepartments = True
         Dim doccumentResults As DocumentAPISearchResult = _documentDal.Value.GetDocumentsForAPISearch(searchCriteria)
 
 
@@ -1298,6 +1299,9 @@ Public Class DocumentProcessor
                 criteria.DepartmentFilters.AddRange(userDepartmentIds)
             End If
 
+        Else
+            ' Without a user id the departments selected, if any, filter as they are.
+            criteria.FilterByCurrentUserDepartments = False
         End If
         Return _documentDal.Value.GetDocumentsForDocumentGrids(criteria)
     End Function

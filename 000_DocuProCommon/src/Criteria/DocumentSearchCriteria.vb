@@ -32,7 +32,7 @@ Namespace DocuProCommon.Criteria
         Public Property UserId As Integer
 
         Public Function HasCriteria() As Boolean
-            Return (DocumentIdsFilter IsNot Nothing AndAlso DocumentIdsFilter.Any()) OrElse (DepartmentFilters IsNot Nothing AndAlso DepartmentFilters.Any()) OrElse
+            Return (DocumentIdsFilter IsNot Nothing AndAlso DocumentIdsFilter.Any()) OrElse (DepartmentFilters IsNot Nothing AndAlso DepartmentFilters.Any()) OrElse FilterByCurrentUserDepartments OrElse
                 Not String.IsNullOrWhiteSpace(DocumentNumber) OrElse DocumentId.HasValue OrElse Not String.IsNullOrWhiteSpace(InstrumentCode) OrElse Not String.IsNullOrWhiteSpace(FileNumber) OrElse RecordedDateBeginFilter.HasValue OrElse RecordedDateEndFilter.HasValue
         End Function
 
@@ -40,7 +40,8 @@ Namespace DocuProCommon.Criteria
             Dim item = Expression.Parameter(GetType(T), "item")
             Dim body As Expression = Expression.Constant(True)
             If DocumentIdsFilter IsNot Nothing AndAlso DocumentIdsFilter.Any() Then body = _And(body, item, "DocumentId", Function(p) _InList(p, DocumentIdsFilter))
-            If DepartmentFilters IsNot Nothing AndAlso DepartmentFilters.Any() Then body = _And(body, item, "DepartmentId", Function(p) _InList(p, DepartmentFilters))
+            ' A restriction to the user's departments keeps to DepartmentFilters even when it is empty.
+            If DepartmentFilters IsNot Nothing AndAlso (DepartmentFilters.Any() OrElse FilterByCurrentUserDepartments) Then body = _And(body, item, "DepartmentId", Function(p) _InList(p, DepartmentFilters))
             If Not String.IsNullOrWhiteSpace(DocumentNumber) Then body = _And(body, item, "DocumentNumber", Function(p) Expression.Equal(p, Expression.Constant(DocumentNumber)))
             If DocumentId.HasValue Then body = _And(body, item, "DocumentId", Function(p) Expression.Equal(p, Expression.Constant(DocumentId.Value, p.Type)))
             If Not String.IsNullOrWhiteSpace(InstrumentCode) Then body = _And(body, item, "InstrumentCode", Function(p) Expression.Equal(p, Expression.Constant(InstrumentCode)))

@@ -335,9 +335,8 @@ Namespace DAL
         Public Function GetDocumentIdForDataIntegrationWizard(criteria As DataIntegrationWizardDocumentCriteria) As Integer
             Using context As New DocuProDataContext(_connectionString)
                 Dim query = context.DocumentEntities.Where(Function(d) d.DocumentNumber = criteria.DocumentNumber AndAlso d.DepartmentId = criteria.DepartmentId)
-                If Not String.IsNullOrWhiteSpace(criteria.Book) Then query = query.Where(Function(d) d.DocumentInstruments.Any(Function(di) di.Book = criteria.Book))
-                If Not String.IsNullOrWhiteSpace(criteria.Page) Then query = query.Where(Function(d) d.DocumentInstruments.Any(Function(di) di.Page = criteria.Page))
-                If Not String.IsNullOrWhiteSpace(criteria.VolCert) Then query = query.Where(Function(d) d.DocumentInstruments.Any(Function(di) di.VolCert = criteria.VolCert))
+                Dim noBook = String.IsNullOrWhiteSpace(criteria.Book), noPage = String.IsNullOrWhiteSpace(criteria.Page), noVolCert = String.IsNullOrWhiteSpace(criteria.VolCert)
+                If Not (noBook AndAlso noPage AndAlso noVolCert) Then query = query.Where(Function(d) d.DocumentInstruments.Any(Function(di) (noBook OrElse di.Book = criteria.Book) AndAlso (noPage OrElse di.Page = criteria.Page) AndAlso (noVolCert OrElse di.VolCert = criteria.VolCert)))
                 Return query.OrderBy(Function(d) d.DocumentId).Select(Function(d) d.DocumentId).FirstOrDefault()
             End Using
         End Function

@@ -106,7 +106,7 @@ Namespace DAL
                 ' Returns 0 when no row matches and throws if the pair is not unique.
                 Return (From eDocEntity As EPackageDocumentEntity In myContext.EPackageDocumentEntities
                         Where eDocEntity.EPackageID = packageID And eDocEntity.DocumentSequence = documentSequence
-                        Select eDocEntity.DocumentID).SingleOrDefault
+                        Select eDocEntity.DocumentID).SingleOrDefault.GetValueOrDefault
             End Using
         End Function
 

@@ -18,9 +18,9 @@ Partial Public Class DocumentDal
             Exit Sub
         End If
         For Each matchedItem As InitialRecordingVolumeBySourceDataPoint In matchedItems
-            ' Matches on the raw vendor name, and SingleOrDefault throws if two breakdown entries
-            ' share a name.
-            Dim recordingVolumeBySourceERecordingBreakdown = dataPoint.eRecordingVendorBreakdown.SingleOrDefault(Function(eRecordingBreakdown) eRecordingBreakdown.VendorName = matchedItem.ERecordingVendor)
+            ' Matches on the vendor name as it is recorded (blank as "Unknown"), and SingleOrDefault
+            ' throws if two breakdown entries share a name.
+            Dim recordingVolumeBySourceERecordingBreakdown = dataPoint.eRecordingVendorBreakdown.SingleOrDefault(Function(eRecordingBreakdown) eRecordingBreakdown.VendorName = If(String.IsNullOrWhiteSpace(matchedItem.ERecordingVendor), "Unknown", matchedItem.ERecordingVendor))
             If recordingVolumeBySourceERecordingBreakdown IsNot Nothing Then
                 recordingVolumeBySourceERecordingBreakdown.DocumentCount += 1
             Else

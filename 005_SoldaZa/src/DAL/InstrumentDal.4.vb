@@ -46,6 +46,7 @@ Namespace DAL
                     queryResult = From result In queryResult
                                     Join instrumentGroupInstrumentEntity As InstrumentGroupInstrumentEntity In context.InstrumentGroupInstrumentEntities On result.InstrumentID Equals instrumentGroupInstrumentEntity.InstrumentId
                                     Where instrumentGroupInstrumentEntity.InstrumentGroupId = criteria.InstrumentGroupFilter
+                                    Order By result.DisplayText
                                     Select result
                 End If
                 ' DistinctBy is a MoreLINQ extension on IEnumerable, so the database query runs

@@ -111,11 +111,11 @@ Partial Public Class ReceiptDal
                 If currentItem.AccountID <> tempAccountTransactionSummaryItem.AccountID AndAlso
                     tempAccountTransactionSummaryItem.AccountID <> 0 Then
                     'Add tempAccountTransactionSummaryItem to distinctAccountTransactionSummaryItems if any none adjustments were not found
-                    If containsNonAdjustmentReceipts = False Then
+                    If containsNonAdjustmentReceipts = False AndAlso tempTotal <> Decimal.Zero Then
                         ' The item kept is the account's last row, and its Amount is overwritten
                         ' with the group total. For example, adjustments of 10 and -3 give 7. If
-                        ' the same account also had a receipt of another type, it would be dropped
-                        ' instead.
+                        ' the same account also had a receipt of another type, or its total were zero,
+                        ' it would be dropped instead.
                         tempAccountTransactionSummaryItem.Amount = tempTotal
                         distinctAccountTransactionSummaryItems.Add(tempAccountTransactionSummaryItem)
                     End If
@@ -146,8 +146,7 @@ Partial Public Class ReceiptDal
                 tempAccountTransactionSummaryItem.AccountID <> 0 AndAlso
                 tempTotal <> Decimal.Zero Then
 
-                ' The last group is handled after the loop. Here it is also skipped when its total
-                ' is zero.
+                ' The last group is handled after the loop, by the same rules.
                 tempAccountTransactionSummaryItem.Amount = tempTotal
                 distinctAccountTransactionSummaryItems.Add(tempAccountTransactionSummaryItem)
             End If

@@ -69,6 +69,8 @@ Public Class ReceiptItemReturnToDal
                 returnEntityToUpdate.City = returnEntity.City
                 returnEntityToUpdate.State = returnEntity.State
                 returnEntityToUpdate.Zip = returnEntity.Zip
+                returnEntityToUpdate.Source = returnEntity.Source
+                returnEntityToUpdate.ReturnMethod = returnEntity.ReturnMethod
                 ' The receipt item ID is copied too, so an update can move this address to another
                 ' receipt item.
                 returnEntityToUpdate.ReceiptItemID = returnEntity.ReceiptItemID

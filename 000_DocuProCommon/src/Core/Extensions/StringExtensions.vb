@@ -7,7 +7,7 @@ Namespace DocuProCommon.Core.Extensions
     ''' </summary>
     Public Module StringExtensions
 
-        Private ReadOnly _invalidWindowsCharacters As Char() = "<>:""/\|?*".Concat(Enumerable.Range(0, 32).Select(Function(code) ChrW(code))).ToArray()
+        Private ReadOnly _invalidWindowsCharacters As Char() = "<>:""/\|?*".ToCharArray().Concat(Enumerable.Range(0, 32).Select(Function(code) ChrW(code))).ToArray()
 
         ''' <summary>
         ''' Replaces every character a Windows file name may not hold with the replacement.
