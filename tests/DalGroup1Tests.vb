@@ -1,7 +1,5 @@
-Imports DocuProCommon.Arguments
 Imports DocuProCommon.Criteria
 Imports DocuProCommon.Entities
-Imports DocuProCommon.Entities.ApexProducts
 Imports DocuProCommon.Entities.DocuproAuditing
 Imports DocuProCommon.POCO
 Imports SoldaZa.DAL
@@ -9,30 +7,22 @@ Imports SoldaZa.Data
 Imports Xunit
 
 ''' <summary>
-''' The first group of DALs (accounts, auditing, book vault, business registrations, collateral,
-''' custom fields, dashboards, document classes) and the four DALs of issue 14 (departments,
-''' checkouts, book types, the products database), each job through the DAL as the processors
-''' call it, on in-memory stores of this class's own.
+''' The first group of DALs (accounts, auditing, book vault, collateral, custom fields, document
+''' classes) and two DALs of issue 14 (departments, book types), each job through the DAL as the processors
+''' call it, on in-memory stores of this class's own. Business registrations, checkouts, dashboards and the
+''' products database are tested through their processors (ProcessorsGroup4Tests).
 ''' </summary>
 Public Class DalGroup1Tests
 
     Private Const ConnectionString As String = "Data Source=in-process;IsTransient=false;InstanceId=DalGroup1Tests"
     Private Const AuditingConnectionString As String = "Data Source=in-process;IsTransient=false;InstanceId=DalGroup1TestsAuditing"
-    Private Const ApexConnectionString As String = "Data Source=in-process;IsTransient=false;InstanceId=DalGroup1TestsApex"
 
     Shared Sub New()
-        Using ctx As New DocuProDataContext(ConnectionString) : ctx.Database.CreateIfNotExists() : End Using
-        Using ctx As New DocuproAuditingDataContext(AuditingConnectionString) : ctx.Database.CreateIfNotExists() : End Using
-        Using ctx As New ApexProductsDataContext(ApexConnectionString) : ctx.Database.CreateIfNotExists() : End Using
+        TestStore.Create(New DocuProDataContext(ConnectionString), New DocuproAuditingDataContext(AuditingConnectionString))
     End Sub
 
     Private Shared Sub _Add(ParamArray rows() As Object)
-        Using ctx As New DocuProDataContext(ConnectionString)
-            For Each row In rows
-                ctx.Set(row.GetType()).Add(row)
-            Next
-            ctx.SaveChanges()
-        End Using
+        TestStore.Add(ConnectionString, rows)
     End Sub
 
     <Fact>
@@ -91,15 +81,6 @@ Public Class DalGroup1Tests
     End Sub
 
     <Fact>
-    Public Sub BusinessRegistrationIdIsFoundByItsDocument()
-        Dim registration As New BusinessRegistrationEntity With {.BusinessName = "ACME LLC", .DocumentID = 7301}
-        _Add(registration)
-        Dim dal As New BusinessRegistrationDal(ConnectionString)
-        Assert.Equal(registration.BusinessRegistrationID, dal.GetBusinessRegistrationIdByDocumentId(7301))
-        Assert.Equal(0, dal.GetBusinessRegistrationIdByDocumentId(7302))
-    End Sub
-
-    <Fact>
     Public Sub CollateralAndClassesAreListedForTheGivenDocuments()
         Dim deedClass As New ClassEntity With {.ClassName = "Residential"}
         _Add(deedClass,
@@ -137,34 +118,6 @@ Public Class DalGroup1Tests
         Assert.Equal(2, listed.Fields.Count)
         Assert.True(dal.IsTabNameUsed("Plat", 0))
         Assert.True(dal.IsFieldUsedOnDocument(block.CustomFieldId))
-    End Sub
-
-    <Fact>
-    Public Sub DashboardWidgetsOfOneUserAreSavedWithoutTouchingOthers()
-        Dim dal As New DashboardDal(ConnectionString)
-        Dim dashboardId = dal.AddDashboard(New DashboardEntity With {.Name = "County Dashboard", .IsShared = True, .DashboardConfig = "{}"})
-        Dim workflow As New WidgetCatalogEntity With {.Name = "Workflow"}
-        Dim documents As New WidgetCatalogEntity With {.Name = "Documents"}
-        Dim widget As New WidgetEntity With {.Name = "Recorded today", .InternalKey = 8}
-        _Add(workflow, documents, widget)
-        _Add(New WidgetCatalogWidgetEntity With {.CatalogID = CInt(documents.Id), .WidgetID = CInt(widget.Id)},
-             New UserDashboardWidgetEntity With {.DashboardId = dashboardId, .WidgetId = widget.Id, .DocumentName = "default", .DisplayStack = 0, .DisplayIndex = 0},
-             New UserDashboardWidgetEntity With {.DashboardId = dashboardId, .UserId = 2, .WidgetId = widget.Id, .DocumentName = "user 2", .DisplayStack = 0, .DisplayIndex = 0},
-             New UserDashboardWidgetEntity With {.DashboardId = dashboardId, .UserId = 1, .WidgetId = widget.Id, .DocumentName = "user 1 old", .DisplayStack = 0, .DisplayIndex = 0})
-
-        Dim categories = dal.GetWidgetCategories(New DashboardCriteria With {.HasWorkflow = False})
-        Assert.DoesNotContain(categories, Function(c) c.Name = "Workflow")
-        Assert.Equal("Recorded today", categories.Single(Function(c) c.Name = "Documents").Widgets.Single().Name)
-        Assert.Equal(CInt(widget.Id), dal.GetWidgetIdFromInternalKey(8))
-
-        dal.SaveUserDashboardWidgets(New List(Of UserDashboardWidgetEntity) From {
-            New UserDashboardWidgetEntity With {.DashboardId = dashboardId, .UserId = 1, .WidgetId = widget.Id, .DocumentName = "user 1 new", .DisplayStack = 1, .DisplayIndex = 0}})
-
-        Assert.Equal({"default", "user 1 new", "user 2"}, dal.GetDashboardWidgets(dashboardId).Select(Function(w) w.DocumentName).OrderBy(Function(n) n))
-        Dim user2 = dal.GetUserDashboardWidgets(2, CInt(dashboardId))
-        Assert.Equal({"default", "user 2"}, user2.Select(Function(w) w.DocumentName).OrderBy(Function(n) n))
-        Assert.Equal(8, user2.First().InternalKey)
-        Assert.Contains(dal.GetUserDashboardList(3, False), Function(d) d.Id = dashboardId)
     End Sub
 
     <Fact>
@@ -210,40 +163,6 @@ Public Class DalGroup1Tests
     End Sub
 
     <Fact>
-    Public Sub CheckoutLocksOthersOutButNotItsOwnHolder()
-        Dim ann As New UserEntity With {.UserName = "ann", .FullName = "Ann Smith"}
-        Dim bob As New UserEntity With {.UserName = "bob", .FullName = "Bob Jones"}
-        _Add(ann, bob)
-        _Add(New CheckoutEntity With {.ItemID = 7602, .ItemType = 2, .UserId = bob.UserId, .Workstation = "WS2", .ApplicationId = "app-b", .Expiration = Now.AddHours(-1), .CheckedOut = True})
-        Dim dal As New CheckoutDal(ConnectionString)
-
-        dal.CheckOut(7601, 2, ann.UserId, "WS1", "app-a")
-        Assert.False(dal.IsCheckedOut(7601, 2, ann.UserId, "WS1", "app-a").IsCheckedOut)
-        Dim response = dal.IsCheckedOut(7601, 2, bob.UserId, "WS2", "app-b")
-        Assert.True(response.IsCheckedOut)
-        Assert.Equal("Ann Smith", response.UserName)
-        Assert.Equal("WS1", response.Workstation)
-        Assert.True(dal.IsCheckedOut(7601, 2, ann.UserId, "WS9", "app-a").IsCheckedOut)
-        Assert.True(dal.IsCheckedOut(7601, 2, ann.UserId, "WS1", "app-other").IsCheckedOut)
-        Assert.False(dal.IsCheckedOut(7601, 3, bob.UserId, "WS2", "app-b").IsCheckedOut)
-        Assert.False(dal.IsCheckedOut(7602, 2, ann.UserId, "WS1", "app-a").IsCheckedOut)
-
-        dal.CheckIn(7601, 2, bob.UserId, "WS2", "app-b")
-        Assert.True(dal.IsCheckedOut(7601, 2, bob.UserId, "WS2", "app-b").IsCheckedOut)
-        dal.CheckIn(7601, 2, ann.UserId, "WS1", "app-a")
-        Assert.False(dal.IsCheckedOut(7601, 2, bob.UserId, "WS2", "app-b").IsCheckedOut)
-
-        dal.CheckOut(7601, 2, ann.UserId, "WS1", "app-a")
-        dal.CheckIn(7601, 2)
-        Assert.False(dal.IsCheckedOut(7601, 2, bob.UserId, "WS2", "app-b").IsCheckedOut)
-        Dim stale = dal.GetCheckouts().Single()
-        Assert.Equal(7602, stale.ItemId)
-        Assert.Equal("Bob Jones", stale.UserName)
-        dal.DeleteCheckout(stale.CheckoutId)
-        Assert.Empty(dal.GetCheckouts())
-    End Sub
-
-    <Fact>
     Public Sub BookTypesAreReadAsTheScreenEditsThem()
         Dim dal As New BookTypeDal(ConnectionString)
         Assert.False(dal.HasAnyAutoBook())
@@ -265,39 +184,6 @@ Public Class DalGroup1Tests
         Assert.True(dal.HasAnyAutoBook())
         Assert.True(dal.IsBookTypeNameUsed("Deeds", misc.BookTypeId))
         Assert.False(dal.IsBookTypeNameUsed("Deeds", deeds.BookTypeId))
-    End Sub
-
-    <Fact>
-    Public Sub ProductsDatabaseKeepsOneServerAndWorkstationRecordEach()
-        Dim customer As New ApexCustomerEntity With {.CustomerName = "Lake County", .CustomerKey = "LAKE-01", .DocuproVersion = "2018.1.2",
-            .CustomerType = New ApexCustomerTypeEntity With {.Description = "County"}}
-        Using ctx As New ApexProductsDataContext(ApexConnectionString)
-            ctx.ApexCustomerEntities.Add(customer)
-            ctx.SaveChanges()
-        End Using
-        Dim dal As New ApexProductsDal(ApexConnectionString)
-        Assert.Equal("2018.1.2", dal.GetAssignedDocumentProVersion("LAKE-01"))
-        Dim countyId = CInt(dal.GetCustomerIdFromCustomerKey("LAKE-01"))
-        Assert.Equal(customer.CustomerId, countyId)
-        Assert.Equal(0L, dal.GetCustomerIdFromCustomerKey("NONE"))
-
-        For Each version In {"5.1", "5.2"}
-            ' The upsert ApexProductsProcessor.UpdateServerInformation / UpdateWorkstationDetails run.
-            Dim server As New DPServerInfoArgs With {.CountyID = countyId, .ServerName = "REC-SQL", .ServerIP = "10.0.0.5", .DocuProServerVersion = version,
-                .OperatingSystem = "Windows Server 2016", .SQLServerName = "REC-SQL\DOCUPRO", .SQLServerVersion = "13.0", .CPU = "Xeon", .Memory = "16 GB", .FreeDiskSpace = "200 GB"}
-            If dal.DoesServerInformationRecordExist(server.CountyID, server.ServerName) Then dal.UpdateDocuProServerInfo(server) Else dal.AddDocuProServerInfo(server)
-            Dim workstation As New UpdateWorkstationDetailsArgs With {.CustomerId = countyId, .WindowsUser = "ann", .WorkstationName = "WS1", .OperatingSystem = "Windows 10",
-                .Memory = "8 GB", .CPU = "i5", .IsInternetConnected = True, .DocuProVersion = version, .MaxDotNetVersion = "4.8"}
-            If dal.DoesWorkstationDetailRecordExist(workstation.CustomerId, workstation.WindowsUser, workstation.WorkstationName) Then dal.UpdateWorkstationDetails(workstation) Else dal.AddWorkstationDetails(workstation)
-        Next
-
-        Dim serverInfo = dal.GetServerInfo(countyId).Single()
-        Assert.Equal("5.2", serverInfo.DPServerVersion)
-        Assert.Equal("REC-SQL\DOCUPRO", serverInfo.SQLServerName)
-        Dim detail = dal.GetWorkstationDetails(countyId).Single()
-        Assert.Equal("5.2", detail.DPVersion)
-        Assert.Equal("4.8", detail.MaxDotNet)
-        Assert.True(detail.FirstRunDateTime <= detail.LastRunDateTime)
     End Sub
 
 End Class

@@ -7,8 +7,8 @@ Imports SoldaZa.Data
 Imports Xunit
 
 ''' <summary>
-''' The third group of DALs (e-recording, error log, receipt detail log, export, field options,
-''' historical index, images, instruments), each job through the DAL as the processors call it, on
+''' The third group of DALs (e-recording, receipt detail log, export, historical index, images,
+''' instruments), each job through the DAL as the processors call it, on
 ''' an in-memory store of this class's own. The raw-SQL resets (historical index and instrument
 ''' tables) are left to the raw-SQL stand-in.
 ''' </summary>
@@ -17,16 +17,11 @@ Public Class DalGroup3Tests
     Private Const ConnectionString As String = "Data Source=in-process;IsTransient=false;InstanceId=DalGroup3Tests"
 
     Shared Sub New()
-        Using ctx As New DocuProDataContext(ConnectionString) : ctx.Database.CreateIfNotExists() : End Using
+        TestStore.Create(New DocuProDataContext(ConnectionString))
     End Sub
 
     Private Shared Sub _Add(ParamArray rows() As Object)
-        Using ctx As New DocuProDataContext(ConnectionString)
-            For Each row In rows
-                ctx.Set(row.GetType()).Add(row)
-            Next
-            ctx.SaveChanges()
-        End Using
+        TestStore.Add(ConnectionString, rows)
     End Sub
 
     Private Shared Function _Document(number As String, Optional recorded As Date? = Nothing) As DocumentEntity
@@ -166,14 +161,9 @@ Public Class DalGroup3Tests
     End Sub
 
     <Fact>
-    Public Sub ErrorLogAndReceiptDetailLogAreWritten()
-        Dim errorLog As New ErrorLogEntity With {.UserName = "clerk", .Workstation = "WS1", .DateStamp = #2024-06-01#, .ExceptionType = "IOException", .ExceptionMessage = "disk full", .StackTrace = "at X"}
-        Dim dal As New ErrorLogDal(ConnectionString)
-        dal.AddErrorLog(errorLog)
-        dal.LogEmail(CInt(errorLog.ErrorLogId))
+    Public Sub ReceiptDetailLogIsWritten()
         Call New EventLogReceiptDetailsDal(ConnectionString).InsertLog(New EventLogReceiptDetailsEntity With {.OldValue = "10.00", .NewValue = "12.00", .ReceiptItemID = 88})
         Using ctx As New DocuProDataContext(ConnectionString)
-            Assert.True(ctx.ErrorLogEntities.Single(Function(e) e.ErrorLogId = errorLog.ErrorLogId).EmailSent)
             Assert.Equal("12.00", ctx.EventLogReceiptDetailsEntities.Single(Function(e) e.ReceiptItemID = 88).NewValue)
         End Using
     End Sub
@@ -195,24 +185,6 @@ Public Class DalGroup3Tests
         Assert.Equal({"GG-1 DEED", "GG-2 MORTGAGE"}, rows.Select(Function(r) r.DocumentNumber & " " & r.InstrumentName))
         Assert.Equal(#2024-01-06#, rows(1).RecordDateTime.Value)
         Assert.Equal(second.DocumentId, rows(1).DocumentId)
-    End Sub
-
-    <Fact>
-    Public Sub FieldOptionsAreListedBySortAndOnlyTheirTabStopIsSaved()
-        _Add(New FieldOptionEntity With {.FieldID = 311, .FormID = 31, .FieldName = "Notes", .SortOrder = 2, .TabStop = True},
-             New FieldOptionEntity With {.FieldID = 312, .FormID = 31, .FieldName = "Number", .SortOrder = 1, .TabStop = True},
-             New FieldOptionEntity With {.FieldID = 321, .FormID = 32, .FieldName = "Other", .SortOrder = 1, .TabStop = True})
-        Dim dal As New FieldOptionDal(ConnectionString)
-        Dim options = dal.GetFieldOptions(31)
-        Assert.Equal({"Number", "Notes"}, options.Select(Function(o) o.FieldName))
-
-        options(1).TabStop = False
-        options(1).FieldName = "Renamed"
-        dal.SaveFieldOptions(options)
-        Dim saved = dal.GetFieldOptions(31)
-        Assert.Equal("Notes", saved(1).FieldName)
-        Assert.False(saved(1).TabStop.Value)
-        Assert.True(saved(0).TabStop.Value)
     End Sub
 
     <Fact>

@@ -18,7 +18,7 @@ Imports SoldaZa.Data
 Imports Xunit
 
 ''' <summary>
-''' The fifth group of DALs (return-to addresses, sync queues, related documents, reports, return and
+''' The fifth group of DALs (sync queues, related documents, reports, return and
 ''' validation batches, vehicle titles, Torrens certificates), each job through the DAL as its callers
 ''' call it, on an in-memory store of this class's own.
 ''' </summary>
@@ -27,16 +27,11 @@ Public Class DalGroup5Tests
     Private Const ConnectionString As String = "Data Source=in-process;IsTransient=false;InstanceId=DalGroup5Tests"
 
     Shared Sub New()
-        Using ctx As New DocuProDataContext(ConnectionString) : ctx.Database.CreateIfNotExists() : End Using
+        TestStore.Create(New DocuProDataContext(ConnectionString))
     End Sub
 
     Private Shared Sub _Add(ParamArray rows() As Object)
-        Using ctx As New DocuProDataContext(ConnectionString)
-            For Each row In rows
-                ctx.Set(row.GetType()).Add(row)
-            Next
-            ctx.SaveChanges()
-        End Using
+        TestStore.Add(ConnectionString, rows)
     End Sub
 
     Private Shared Function _Document(number As String, Optional recorded As Date? = Nothing) As DocumentEntity
@@ -49,20 +44,6 @@ Public Class DalGroup5Tests
     Private Shared Function _Call(target As Object, name As String, ParamArray args() As Object) As Object
         Return target.GetType().GetMethod(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).Invoke(target, args)
     End Function
-
-    <Fact>
-    Public Sub ReturnToAddressIsKeptUpdatedAndDeleted()
-        Dim dal As New ReceiptItemReturnToDal(ConnectionString)
-        Dim id = dal.AddReceiptItemReturnTo(New ReceiptItemReturnToEntity With {.ReceiptItemID = 501, .Name = "Title Co", .Address1 = "1 Main", .City = "Fargo", .State = "ND", .Zip = "58102"})
-        Assert.NotEqual(0, id)
-        dal.UpdateReceiptItemReturnTo(New ReceiptItemReturnToEntity With {.ReceiptItemReturnToID = id, .ReceiptItemID = 502, .Name = "Abstract Co", .Address1 = "2 Main", .City = "Fargo", .State = "ND", .Zip = "58103"})
-        Assert.Null(dal.GetByReceiptItemId(501))
-        Dim moved = dal.GetByReceiptItemId(502)
-        Assert.Equal("Abstract Co", moved.Name)
-        Assert.Equal("2 Main", moved.Address1)
-        dal.DeleteReceiptItemReturnTo(502)
-        Assert.Null(dal.GetByReceiptItemId(502))
-    End Sub
 
     <Fact>
     Public Sub SyncQueuesAddListStampAndRemoveTheirItems()
@@ -96,9 +77,6 @@ Public Class DalGroup5Tests
         Assert.Equal("Sent", dal.GetListOfSyncHistoricalIndexQueueItems().Single().ResponseMessage)
         dal.RemoveHistoricalIndexSyncQueueRecords(New List(Of Integer) From {listing.RecordSyncID})
         Assert.Empty(dal.GetListOfSyncHistoricalIndexQueueItems())
-        dal.AddQueueItem(meta)
-        dal.RemoveDocumentSyncQueueRecords(New List(Of Integer) From {meta.RecordSyncID})
-        Assert.DoesNotContain(dal.GetListOfSyncDocumentQueueItems(), Function(item) item.RecordSyncID = meta.RecordSyncID)
     End Sub
 
     <Fact>

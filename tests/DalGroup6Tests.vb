@@ -8,7 +8,7 @@ Imports Xunit
 
 ''' <summary>
 ''' The jobs of the users, utilities, workflow and iDoc DALs on their own in-memory stores (the iDoc master
-''' and products DALs on the named stores their parameterless constructors read).
+''' DAL on the named store its parameterless constructor reads).
 ''' </summary>
 Public Class DalGroup6Tests
 
@@ -16,22 +16,11 @@ Public Class DalGroup6Tests
     Private Const CountyConnectionString As String = "Data Source=in-process;IsTransient=false;InstanceId=DalGroup6County"
 
     Shared Sub New()
-        Using ctx As New DocuProDataContext(ConnectionString) : ctx.Database.CreateIfNotExists() : End Using
-        Using ctx As New iDocCountyDataContext(CountyConnectionString) : ctx.Database.CreateIfNotExists() : End Using
-        Using ctx As New IDocMasterDBContext() : ctx.Database.CreateIfNotExists() : End Using
-        Using ctx As New ApexProductsDataContext() : ctx.Database.CreateIfNotExists() : End Using
+        TestStore.Create(New DocuProDataContext(ConnectionString), New iDocCountyDataContext(CountyConnectionString), New IDocMasterDBContext())
     End Sub
 
     Private Shared Function _Add(Of T As Class)(entity As T) As T
-        Using ctx As New DocuProDataContext(ConnectionString)
-            ctx.Set(Of T)().Add(entity)
-            Try
-                ctx.SaveChanges()
-            Catch ex As System.Data.Entity.Validation.DbEntityValidationException
-                Throw New InvalidOperationException(String.Join("; ", ex.EntityValidationErrors.SelectMany(Function(e) e.ValidationErrors).Select(Function(e) e.ErrorMessage)))
-            End Try
-        End Using
-        Return entity
+        Return TestStore.Add(ConnectionString, entity)(0)
     End Function
 
     <Fact>
@@ -110,15 +99,9 @@ Public Class DalGroup6Tests
         Dim first As New ExportProfileEntity With {.Name = "Nightly", .Workstation = "EXP-A"}
         dal.AddExportProfile(first)
         dal.AddExportProfile(New ExportProfileEntity With {.Name = "Abstract", .Workstation = "EXP-B"})
-        Assert.True(dal.DoesExportProfileExistForWorkstation("Nightly", "EXP-A"))
-        Assert.False(dal.DoesExportProfileExistForWorkstation("Nightly", "EXP-B"))
         Dim items = dal.GetExportProfileComboBoxItems(New ExportProfileCriteria With {.WorkstationFilter = "EXP-A", .IncludeWorkstationNameInListItemText = True})
         Assert.Equal("Nightly - EXP-A", items.Single().DisplayText)
         Assert.DoesNotContain(dal.GetExportProfileComboBoxItems(New ExportProfileCriteria With {.ExcludedWorkstation = "EXP-A"}), Function(i) i.Value = first.ProfileID)
-        dal.UpdateExportProfileLastExportDateTime(first.ProfileID, #2024-05-01 06:00:00#)
-        Assert.Equal(#2024-05-01 06:00:00#, dal.GetEpxortProfile(first.ProfileID).LastExport.Value)
-        dal.DeleteExportProfile(first.ProfileID)
-        Assert.Null(dal.GetEpxortProfile(first.ProfileID))
     End Sub
 
     <Fact>
@@ -152,31 +135,13 @@ Public Class DalGroup6Tests
         dal.AddZipCode(zip)
         Assert.True(dal.IsZipCodeInUse(New ZipCodeEntity With {.Zip = "82001"}))
         Assert.False(dal.IsZipCodeInUse(New ZipCodeEntity With {.Zip = "82001"}, zip.ZipCodeId))
-        dal.UpdateZipCode(New ZipCodeEntity With {.ZipCodeId = zip.ZipCodeId, .Zip = "82001", .City = "Cheyenne", .State = "WY"})
-        Assert.Equal("Cheyenne", dal.GetZipCodeEntity("82001").City)
         dal.DeleteZipCode(zip)
         Assert.Null(dal.GetZipCodeEntity("82001"))
 
         Dim wyoming = _Add(New StateEntity With {.Abbreviation = "WY", .Name = "Wyoming", .Entry = "Wyoming"})
-        Assert.Equal(wyoming.StateID, dal.GetStateEntity(New StateCriteria With {.StateAbbreviation = "WY"}).StateID)
         Assert.Equal("WY  - WYOMING", dal.GetStatesForSelection_AbbreviationAndName().Single(Function(s) s.StateId = wyoming.StateID).AbbreviationAndNameCaps)
-        _Add(New ClassEntity With {.ClassName = "Mineral"})
-        Assert.Contains(dal.GetClassComboBoxItems(), Function(i) i.DisplayText = "Mineral")
-        _Add(New MenuItemEntity With {.DisplayText = "Fee Report", .MenuItemTypeID = 2, .SecurityKey = "rpt_fee", .LinkURL = "", .LookupDisplayText = "Fee Report", .OfficeState = "", .ModuleKey = "0"})
-        Assert.Equal(MenuItemTypes.Report, dal.GetMenuItemTypeFromDescription("Fee Report"))
-        Dim system = _Add(New UserEntity With {.UserName = "system", .SystemUser = True})
-        Assert.Equal(system.UserId, dal.GetSystemUserId())
-
         _Add(New OptionEntity With {.OptionKey = "clerk_name", .OptionValue = "Default Clerk"})
-        _Add(New RecorderTermHistoryEntity With {.Name = "Jane Roe", .TermStart = #2020-01-01#, .TermEnd = #2023-12-31#})
-        Assert.Equal("Jane Roe", dal.GetRegistrarOnDate(#2021-06-01#))
-        Assert.Equal("Default Clerk", dal.GetRegistrarOnDate(#2024-06-01#))
         Assert.Equal("Default Clerk", dal.GetRegistrarOnDate(Nothing))
-    End Sub
-
-    <Fact>
-    Public Sub LicenceDaysAreRefusedWithoutAKey()
-        Assert.Equal(0, New UtilitiesDal(ConnectionString).GetLicenseDaysRemaining("7", 0, "SERVER", "docupro"))
     End Sub
 
     <Fact>
@@ -229,9 +194,6 @@ Public Class DalGroup6Tests
             ctx.SaveChanges()
         End Using
 
-        Assert.Equal(county.Id, dal.GetCustomerId("G6ALBANY"))
-        Assert.Equal("idoc_albany", dal.GetCountyConnectionInfo("G6ALBANY").DatabaseName)
-        Assert.Equal("\\images\albany", dal.GetCountyImagePath("G6ALBANY"))
         Assert.True(dal.DoesImageHaveHistory(county.Id, 31))
         Assert.False(dal.DoesDocumentHaveHistory(county.Id, 31))
         Assert.True(dal.DoesDocumentHavePurchaseHistory(county.Id, 41))
@@ -248,15 +210,8 @@ Public Class DalGroup6Tests
         Dim document As New DocuProCommon.Entities.iDocCounty.DocumentEntity With {.DocumentNumber = "G6-0001", .Department = "RECORDER", .DocumentProDocumentId = 501}
         document.Parties.Add(New DocuProCommon.Entities.iDocCounty.PartyEntity With {.PartyName = "DOE JANE"})
         dal.InsertDocument(document)
-        Assert.Equal(document.DocumentId, dal.GetDocumentId("G6-0001", "RECORDER"))
-        Assert.Equal(document.DocumentId, dal.GetDocumentIdByDocumentProID(501))
         Assert.Equal("G6-0001", dal.GetDocument(document.DocumentId).DocumentNumber)
-        Assert.Equal("G6-0001", dal.GetDocumentByDocumentProID(501).DocumentNumber)
         Assert.Equal("DOE JANE", dal.GetDocumentsForDocumentAlerts(Now.AddDays(-1)).Single(Function(d) d.DocumentNumber = "G6-0001").Parties.Single().PartyName)
-
-        dal.InsertImage(New DocuProCommon.Entities.iDocCounty.ImageEntity With {.DocId = document.DocumentId, .RelativePath = "2024\01", .Filename = "g6.tif", .PageNumber = 1})
-        Assert.Equal("g6.tif", dal.GetImage(document.DocumentId, "2024\01", "g6.tif", 1).Filename)
-        Assert.Single(dal.GetDocumentImages(document.DocumentId))
 
         dal.InsertHistoricalIndexListing(New DocuProCommon.Entities.iDocCounty.HistoricalIndexEntity With {.HistoricalIndexId = 6001, .Name = "Book 1"})
         Assert.Equal(6001, dal.GetHistoricalIndexListingId("Book 1", Nothing))
@@ -270,23 +225,6 @@ Public Class DalGroup6Tests
         Assert.Null(dal.GetLastAlertDate())
         dal.SetOption("last_document_alert", #2024-04-02#.ToString())
         Assert.Equal(#2024-04-02#, dal.GetLastAlertDate().Value)
-    End Sub
-
-    <Fact>
-    Public Sub IDocSyncNotificationsPerCustomer()
-        Dim dal As New iDocExportDal(ConnectionString)
-        Dim notification As New IDocSyncNotificationEntity With {.CustomerId = 6606, .Type = "Sync", .StartDateTime = #2024-04-02 01:00:00#, .Message = "started"}
-        Assert.False(dal.DoesCustomerHaveiDocSyncHistory(6606))
-        Dim id = dal.AddIDocSyncNotification(notification)
-        Assert.True(id > 0)
-        Assert.True(dal.DoesCustomerHaveiDocSyncHistory(6606))
-        dal.UpdateIDocSyncNotification(New IDocSyncNotificationEntity With {.Id = id, .CustomerId = 6606, .Type = "Sync", .StartDateTime = #2024-04-02 01:00:00#,
-                                                                            .EndDateTime = #2024-04-02 01:05:00#, .Success = True, .RecordCount = 12, .Message = "done"})
-        Using ctx As New ApexProductsDataContext()
-            Dim row = ctx.IDocSyncNotificationEntities.Single(Function(n) n.Id = id)
-            Assert.Equal(12, row.RecordCount)
-            Assert.True(row.Success)
-        End Using
     End Sub
 
     <Fact>

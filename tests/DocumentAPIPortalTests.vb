@@ -23,8 +23,8 @@ Public Class DocumentAPIServiceFixture
     Private ReadOnly _host As ServiceHost
 
     Public Sub New()
+        TestStore.Create(New DocuProDataContext(ConnectionString))
         Using ctx As New DocuProDataContext(ConnectionString)
-            ctx.Database.CreateIfNotExists()
             ctx.OptionEntities.Add(New OptionEntity With {.OptionKey = "resource_path", .OptionValue = _resourcePath})
             Dim user = ctx.UserEntities.Add(New UserEntity With {.UserName = "apiclerk", .Active = True})
             ctx.SaveChanges()

@@ -16,9 +16,7 @@ Public Class DocumentDalTests
     Private Const ConnectionString As String = "Data Source=in-process;IsTransient=false;InstanceId=DocumentDalTests"
 
     Shared Sub New()
-        Using ctx As New DocuProDataContext(ConnectionString)
-            ctx.Database.CreateIfNotExists()
-        End Using
+        TestStore.Create(New DocuProDataContext(ConnectionString))
     End Sub
 
     ''' <summary>A document of the department with a primary instrument (book/page), saved the way the wizard saves one.</summary>
@@ -32,11 +30,7 @@ Public Class DocumentDalTests
     End Function
 
     Private Shared Function _Add(Of T As Class)(entity As T) As T
-        Using ctx As New DocuProDataContext(ConnectionString)
-            ctx.Set(Of T)().Add(entity)
-            ctx.SaveChanges()
-        End Using
-        Return entity
+        Return TestStore.Add(ConnectionString, entity)(0)
     End Function
 
     <Fact>

@@ -23,11 +23,8 @@ Public Class DocumentProcessorTests
 
     Shared Sub New()
         If Directory.Exists(_resourcePath) Then Directory.Delete(_resourcePath, True)
-        Using ctx As New DocuProDataContext(ConnectionString)
-            ctx.Database.CreateIfNotExists()
-            ctx.OptionEntities.Add(New OptionEntity With {.OptionKey = "resource_path", .OptionValue = _resourcePath})
-            ctx.SaveChanges()
-        End Using
+        TestStore.Create(New DocuProDataContext(ConnectionString))
+        _Add(New OptionEntity With {.OptionKey = "resource_path", .OptionValue = _resourcePath})
     End Sub
 
     ''' <summary>A document of the department with a primary instrument, saved the way the wizard saves one.</summary>
@@ -41,11 +38,7 @@ Public Class DocumentProcessorTests
     End Function
 
     Private Shared Function _Add(Of T As Class)(entity As T) As T
-        Using ctx As New DocuProDataContext(ConnectionString)
-            ctx.Set(Of T)().Add(entity)
-            ctx.SaveChanges()
-        End Using
-        Return entity
+        Return TestStore.Add(ConnectionString, entity)(0)
     End Function
 
     ''' <summary>A white TIFF page with a black top-left quarter under resource_path\images\relativePath.</summary>

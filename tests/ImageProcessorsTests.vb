@@ -23,19 +23,13 @@ Public Class ImageProcessorsTests
     Private Const XmlConnectionString As String = "Data Source=in-process;IsTransient=false;InstanceId=ImageProcessorsTestsXml"
 
     Shared Sub New()
-        Using ctx As New DocuProDataContext(ConnectionString) : ctx.Database.CreateIfNotExists() : End Using
-        Using ctx As New DocuProDataContext(XmlConnectionString) : ctx.Database.CreateIfNotExists() : End Using
+        TestStore.Create(New DocuProDataContext(ConnectionString), New DocuProDataContext(XmlConnectionString))
     End Sub
 
 #Region "Helpers"
 
     Private Shared Sub _Add(ParamArray rows() As Object)
-        Using ctx As New DocuProDataContext(ConnectionString)
-            For Each row In rows
-                ctx.Set(row.GetType()).Add(row)
-            Next
-            ctx.SaveChanges()
-        End Using
+        TestStore.Add(ConnectionString, rows)
     End Sub
 
     Private Shared Function _NewFolder() As String

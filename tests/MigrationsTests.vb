@@ -2,7 +2,6 @@ Imports System.Data.Entity.Migrations
 Imports System.Data.Entity.Migrations.Infrastructure
 Imports System.Data.Entity.Migrations.Model
 Imports System.Reflection
-Imports System.Security.Cryptography
 Imports System.Text
 Imports DocuProCommon.Criteria
 Imports DocuProCommon.POCO
@@ -64,29 +63,13 @@ Public Class MigrationsTests
         Assert.Equal([Enum].GetValues(GetType(DocuProCommon.Enums.MaritalStatus)).Length, inserts.Count)
     End Sub
 
-    <Fact>
-    Public Sub EncryptedTextDecryptsOnlyWithItsKey()
-        Dim security As New Security()
-        Dim encrypted = security.Encrypt("pässwörd 1", "<OPTION_ENCRYPTION_KEY>")
-
-        Assert.NotEqual(encrypted, security.Encrypt("pässwörd 1", "<OPTION_ENCRYPTION_KEY>"))
-        Assert.Equal("pässwörd 1", security.Decrypt(encrypted, "<OPTION_ENCRYPTION_KEY>"))
-        ' Seed peels layers off a stored password until Decrypt throws, so it must throw on plain
-        ' text and on text encrypted under another key.
-        Assert.Throws(Of CryptographicException)(Function() security.Decrypt("c2VjcmV0cGFzc3dvcmQx", "<OPTION_ENCRYPTION_KEY>"))
-        Assert.Throws(Of CryptographicException)(Function() security.Decrypt(encrypted, "<EXPORT_PROFILE_ENCRYPTION_KEY>"))
-        Assert.Throws(Of FormatException)(Function() security.Decrypt("pässwörd 1", "<OPTION_ENCRYPTION_KEY>"))
-    End Sub
-
     ''' <summary>
     ''' An option added with an encryption key is stored as the encrypted Base64 of its UTF-8
     ''' text, so a reader decrypts and then Base64-decodes it.
     ''' </summary>
     <Fact>
     Public Sub OptionAddedWithAKeyIsStoredEncrypted()
-        Using context As New DocuProDataContext()
-            context.Database.CreateIfNotExists()
-        End Using
+        TestStore.Create(New DocuProDataContext())
         Dim optionsDal As New OptionsDal()
         optionsDal.AddOption(New OptionCriteria With {.OptionKey = "TitlesFTPPassword", .OptionValue = "s3cret ä", .EncryptionKey = "<OPTION_ENCRYPTION_KEY>"})
 

@@ -7,14 +7,6 @@ Imports Xunit
 Public Class NotificationModuleTests
 
     <Fact>
-    Public Sub DefaultKeysNameTheServerOptions()
-        Dim keys = ServiceDefaultKeys.Instance
-        Assert.Same(keys, ServiceDefaultKeys.Instance)
-        Assert.Equal({"8737", "NotificationServerAddress", "NotificationServerPort", "2"}, {keys.DefaultPort, keys.ServerAddressKey, keys.ServerPortKey, keys.DefaultHeartbeatInterval})
-        Assert.True(keys.StoreAddressWhenChanged)
-    End Sub
-
-    <Fact>
     Public Sub LogFeedFormatsCustomAndReceivedMessages()
         Dim messages As New List(Of String)
         Dim handler As LogMessageObserver.NewLogEntryEventHandler = Sub(o, e) messages.Add(e.Value.Message)

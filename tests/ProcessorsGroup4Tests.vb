@@ -17,17 +17,11 @@ Public Class ProcessorsGroup4Tests
     Private Const ConnectionString As String = "Data Source=in-process;IsTransient=false;InstanceId=ProcessorsGroup4Tests"
 
     Shared Sub New()
-        Using ctx As New DocuProDataContext(ConnectionString) : ctx.Database.CreateIfNotExists() : End Using
-        Using ctx As New ApexProductsDataContext() : ctx.Database.CreateIfNotExists() : End Using
+        TestStore.Create(New DocuProDataContext(ConnectionString), New ApexProductsDataContext())
     End Sub
 
     Private Shared Sub _Add(ParamArray rows() As Object)
-        Using ctx As New DocuProDataContext(ConnectionString)
-            For Each row In rows
-                ctx.Set(row.GetType()).Add(row)
-            Next
-            ctx.SaveChanges()
-        End Using
+        TestStore.Add(ConnectionString, rows)
     End Sub
 
     <Fact>
@@ -72,13 +66,19 @@ Public Class ProcessorsGroup4Tests
         Dim ann As New UserEntity With {.UserName = "ann", .FullName = "Ann Smith"}
         Dim bob As New UserEntity With {.UserName = "bob", .FullName = "Bob Jones"}
         _Add(ann, bob)
+        _Add(New CheckoutEntity With {.ItemID = 4304, .ItemType = 1, .UserId = ann.UserId, .Workstation = "WS1", .ApplicationId = "app-a", .Expiration = Now.AddHours(-1), .CheckedOut = True})
         Dim processor As New CheckoutProcessor(ConnectionString)
 
         processor.CheckOut(4301, 1, ann.UserId, "WS1", "app-a")
         Assert.False(processor.IsCheckedOut(4301, 1, ann.UserId, "WS1", "app-a").IsCheckedOut)
         Dim response = processor.IsCheckedOut(4301, 1, bob.UserId, "WS2", "app-b")
         Assert.True(response.IsCheckedOut)
-        Assert.Equal("Ann Smith", response.UserName)
+        Assert.Equal({"Ann Smith", "WS1"}, {response.UserName, response.Workstation})
+        ' The holder is free only on its own workstation and application; another item type and an expired checkout are free.
+        Assert.True(processor.IsCheckedOut(4301, 1, ann.UserId, "WS9", "app-a").IsCheckedOut)
+        Assert.True(processor.IsCheckedOut(4301, 1, ann.UserId, "WS1", "app-other").IsCheckedOut)
+        Assert.False(processor.IsCheckedOut(4301, 2, bob.UserId, "WS2", "app-b").IsCheckedOut)
+        Assert.False(processor.IsCheckedOut(4304, 1, bob.UserId, "WS2", "app-b").IsCheckedOut)
         processor.CheckIn(4301, 1, bob.UserId, "WS2", "app-b")
         Assert.True(processor.IsCheckedOut(4301, 1, bob.UserId, "WS2", "app-b").IsCheckedOut)
         processor.CheckIn(4301, 1, ann.UserId, "WS1", "app-a")
@@ -106,15 +106,17 @@ Public Class ProcessorsGroup4Tests
         Dim receipts As New WidgetCatalogEntity With {.Name = "Receipts"}
         Dim recorded As New WidgetEntity With {.Name = "Recorded today", .InternalKey = 41}
         Dim cash As New WidgetEntity With {.Name = "Cash drawer", .InternalKey = 42}
-        _Add(documents, receipts, recorded, cash)
+        _Add(documents, receipts, recorded, cash, New WidgetCatalogEntity With {.Name = "Workflow"})
         _Add(New WidgetCatalogWidgetEntity With {.CatalogID = CInt(documents.Id), .WidgetID = CInt(recorded.Id)},
              New WidgetCatalogWidgetEntity With {.CatalogID = CInt(receipts.Id), .WidgetID = CInt(recorded.Id)},
              New WidgetCatalogWidgetEntity With {.CatalogID = CInt(receipts.Id), .WidgetID = CInt(cash.Id)})
         Dim processor As New DashboardProcessor(ConnectionString)
 
         Dim categories = processor.GetWidgetCategories(New DashboardCriteria With {.IncludeAllCategory = True})
-        Assert.Equal({"All", "Documents", "Receipts"}, categories.Select(Function(c) c.Name))
+        Assert.Equal({"All", "Documents", "Receipts", "Workflow"}, categories.Select(Function(c) c.Name))
         Assert.Equal({"Cash drawer", "Recorded today"}, categories(0).Widgets.Select(Function(w) w.Name))
+        Assert.Equal({"Documents", "Receipts"}, processor.GetWidgetCategories(New DashboardCriteria With {.HasWorkflow = False}).Select(Function(c) c.Name))
+        Assert.Equal(CInt(cash.Id), processor.GetWidgetIdFromInternalKey(42))
 
         Dim county As New DashboardEntity With {.Name = "County Dashboard", .IsShared = True, .DashboardConfig = "{}"}
         Assert.Empty(processor.SaveDashboard(county))
@@ -145,6 +147,7 @@ Public Class ProcessorsGroup4Tests
         Assert.Equal({"default"}, processor.GetUserDashboardWidgets(dora.UserId, countyId).Select(Function(w) w.DocumentName))
         Assert.Equal({"eli"}, processor.GetUserDashboardWidgets(eli.UserId, countyId).Select(Function(w) w.DocumentName))
         Assert.Equal(42, processor.GetUserDashboardWidgets(eli.UserId, countyId).Single().InternalKey)
+        Assert.Equal({"default", "eli"}, processor.GetDashboardWidgets(county.Id).Select(Function(w) w.DocumentName).OrderBy(Function(n) n))
     End Sub
 
     <Fact>
@@ -175,9 +178,11 @@ Public Class ProcessorsGroup4Tests
         Dim processor As New FieldOptionProcessor(ConnectionString)
         Dim options = processor.GetFieldOptions(44)
         Assert.Equal({"Book", "Grantor"}, options.Select(Function(o) o.FieldName))
+        ' Only the tab stop is saved.
         options(0).TabStop = False
+        options(0).FieldName = "Renamed"
         processor.SaveFieldOptions(options)
-        Assert.Equal({False, True}, processor.GetFieldOptions(44).Select(Function(o) o.TabStop.Value))
+        Assert.Equal({"Book False", "Grantor True"}, processor.GetFieldOptions(44).Select(Function(o) o.FieldName & " " & o.TabStop.Value))
         Assert.True(processor.GetFieldOptions(45).Single().TabStop.Value)
     End Sub
 

@@ -23,18 +23,11 @@ Public Class ProcessorsGroup5Tests
     Private Const MasterConnectionString As String = "Data Source=in-process;IsTransient=false;InstanceId=ProcessorsGroup5Tests.Master"
 
     Shared Sub New()
-        Using ctx As New DocuProDataContext(ConnectionString) : ctx.Database.CreateIfNotExists() : End Using
-        Using ctx As New iDocCountyDataContext(CountyConnectionString) : ctx.Database.CreateIfNotExists() : End Using
-        Using ctx As New IDocMasterDBContext(MasterConnectionString) : ctx.Database.CreateIfNotExists() : End Using
+        TestStore.Create(New DocuProDataContext(ConnectionString), New iDocCountyDataContext(CountyConnectionString), New IDocMasterDBContext(MasterConnectionString))
     End Sub
 
     Private Shared Sub _Add(ParamArray rows() As Object)
-        Using ctx As New DocuProDataContext(ConnectionString)
-            For Each row In rows
-                ctx.Set(row.GetType()).Add(row)
-            Next
-            ctx.SaveChanges()
-        End Using
+        TestStore.Add(ConnectionString, rows)
     End Sub
 
     <Fact>
@@ -42,16 +35,25 @@ Public Class ProcessorsGroup5Tests
         Dim white As New MarriageRaceEntity With {.Race = "White", .SortOrder = 1, .Active = True, .ExportValue = 7}
         Dim license As New MarriageLicenseEntity With {.LicenseNumber = "ML-G5", .MasterControlNumber = "MC-G5", .IssuedByTitle = "Clerk", .MarriageNotes = ""}
         _Add(white, license, New MarriageGenderEntity With {.DisplayText = "Female", .ExportValue = "F"},
-             New MarriageEndReasonEntity With {.Reason = "Divorce"}, New MarriageStateEntity With {.StateAbbreviation = "WY"},
+             New MarriageEndReasonEntity With {.Reason = "Divorce"}, New MarriageEndReasonEntity With {.Reason = "Death"}, New MarriageStateEntity With {.StateAbbreviation = "WY"},
+             New MarriageRaceEntity With {.Race = "Other", .SortOrder = 2, .Active = True}, New MarriageRaceEntity With {.Race = "Old", .SortOrder = 0},
              New MarriageFieldTypeEntity With {.Description = "dropdown"},
-             New MarriageStateFieldEntity With {.MarriageStateID = MarriageStates.Wyoming, .MarriageFieldID = 1, .FieldLabel = "Bride", .MarriageFieldTypeID = 1, .SortOrder = 1, .RequireProcess = False, .WarnProcess = False, .RequireRecord = False, .WarnRecord = False})
+             New MarriageStateFieldEntity With {.MarriageStateID = MarriageStates.Wyoming, .MarriageFieldID = 1, .FieldLabel = "Bride", .MarriageFieldTypeID = 1, .SortOrder = 1, .RequireProcess = False, .WarnProcess = False, .RequireRecord = False, .WarnRecord = False},
+             New MarriageStateFieldEntity With {.MarriageStateID = MarriageStates.Wyoming, .MarriageFieldID = 2, .FieldLabel = "Witness", .MarriageFieldTypeID = 2, .SortOrder = 1, .RequireProcess = True, .WarnProcess = False, .RequireRecord = False, .WarnRecord = False},
+             New MarriageStateFieldEntity With {.MarriageStateID = MarriageStates.Wyoming, .MarriageFieldID = 3, .FieldLabel = "Groom", .MarriageFieldTypeID = 1, .SortOrder = 2, .RequireProcess = False, .WarnProcess = True, .RequireRecord = False, .WarnRecord = False})
         Dim processor As New MarriageLicenseProcessor(ConnectionString)
 
         Assert.Equal("F", processor.GetGenderEntities().Single().ExportValue)
-        Assert.Equal("Divorce", processor.GetMarriageEndReasonEntity(New MarriageEndReasonCriteria With {.EndReasonDescription = "Divorce"}).Reason)
+        Dim divorce = processor.GetMarriageEndReasonEntity(New MarriageEndReasonCriteria With {.EndReasonDescription = "Divorce"})
+        Assert.Equal("Divorce", processor.GetMarriageEndReasonEntity(New MarriageEndReasonCriteria With {.EndReasonId = divorce.ReasonID}).Reason)
+        ' The criteria combine: the id with another reason's description finds nothing.
+        Assert.Null(processor.GetMarriageEndReasonEntity(New MarriageEndReasonCriteria With {.EndReasonId = divorce.ReasonID, .EndReasonDescription = "Death"}))
         Assert.Equal("White", processor.GetMarriageRaceEntity(New MarriageRaceCriteria With {.RaceDescription = "White"}).Race)
         Assert.Equal("7", processor.GetRaceExportValue(white.RaceID))
+        ' Races come by sort order, those with an export value or the inactive ones (no Active value) on request.
         Assert.Equal({"White"}, processor.GetRaces(True, False).Select(Function(r) r.Race))
+        Assert.Equal({"White", "Other"}, processor.GetRaces(False, False).Select(Function(r) r.Race))
+        Assert.Equal({"Old", "White", "Other"}, processor.GetRaces(False, True).Select(Function(r) r.Race))
         Assert.Equal("WY", processor.GetMarriageStateEntity(New StateCriteria With {.StateAbbreviation = "WY"}).StateAbbreviation.Trim())
         Assert.NotEmpty(processor.GetMarriageFieldTypes())
         Assert.True(processor.IsLicenseNumberUsed("ML-G5", 0))
@@ -61,7 +63,8 @@ Public Class ProcessorsGroup5Tests
         ' Each state's name, in any case, gives its own member; an unknown name gives 0.
         Assert.Equal({1, 2, 3, 4, 6, 7, 5, 0}, {"utah", "ARIZONA", "Oklahoma", "Indiana", "Nebraska", "Virginia", "Wyoming", "Texas"}.Select(Function(s) CInt(processor.GetMarriageStateFromString(s))))
 
-        ' The settings saved for a state decide which of its fields a context requires.
+        ' The settings saved for a state decide which of its fields a context requires or warns of, by field type, then sort order.
+        Assert.Equal({"Groom", "Witness"}, processor.GetMarriageFieldsForState(MarriageStates.Wyoming, FieldValidationContexts.Process).Select(Function(f) f.FieldLabel))
         Assert.Empty(processor.GetMarriageFieldsForState(MarriageStates.Wyoming, FieldValidationContexts.Record))
         processor.UpdateMarriageLicenseSettings(New List(Of MarriageStateFieldEntity) From {
             New MarriageStateFieldEntity With {.MarriageStateID = MarriageStates.Wyoming, .MarriageFieldID = 1, .RequireRecord = True, .WarnRecord = False, .RequireProcess = False, .WarnProcess = False}})
@@ -80,6 +83,7 @@ Public Class ProcessorsGroup5Tests
         queue.PrintQueueItems.Add(New PrintQueueItemEntity With {.DocumentID = 9101, .Amount = 2.5D, .Description = "deed"})
         processor.SavePrintQueueEntity(queue)
         Assert.NotEqual(0L, queue.PrintQueueID)
+        processor.SavePrintQueueEntity(New PrintQueueEntity With {.UserID = 51, .Workstation = "WS-G5", .PrintQueueStatusID = 2})
 
         ' A saved queue is updated in place.
         Dim open = processor.GetOpenPrintQueueEntity(51, "WS-G5")
@@ -88,7 +92,8 @@ Public Class ProcessorsGroup5Tests
         processor.SavePrintQueueEntity(open)
         Assert.Equal(3.5D, processor.GetPrintQueueTotal(queue.PrintQueueID))
         Assert.Equal(2, processor.GetPrintQueue(queue.PrintQueueID).PrintQueueItems.Count)
-        Assert.Equal({"deed", "plat"}, processor.GetPrintQueues(New PrintQueueCriteria With {.UserIdFilter = 51}).Single().PrintQueueItems.Select(Function(i) i.Description).OrderBy(Function(d) d))
+        Assert.Equal({"deed", "plat"}, processor.GetPrintQueues(New PrintQueueCriteria With {.UserIdFilter = 51, .WorkstationFilter = "WS-G5", .StatusFilter = PrintQueueStatusEnum.Open}).Single().PrintQueueItems.Select(Function(i) i.Description).OrderBy(Function(d) d))
+        Assert.Equal(2, processor.GetPrintQueues(New PrintQueueCriteria With {.UserIdFilter = 51}).Count)
 
         Dim item = processor.GetPrintQueueItemsRelatedToDocument(9102).Single()
         item.Amount = 4D
@@ -96,8 +101,23 @@ Public Class ProcessorsGroup5Tests
         Assert.Equal(6.5D, processor.GetPrintQueueTotal(queue.PrintQueueID))
         processor.DeletePrintQueueItem(item)
         Assert.Equal({9101}, processor.GetPrintQueueItems(queue.PrintQueueID).Select(Function(i) i.DocumentID))
+
+        ' An update drops the items the queue no longer holds and copies the kept ones' changes; so does the update of the listed queue.
+        Dim kept = processor.GetPrintQueue(queue.PrintQueueID)
+        kept.PrintQueueItems.Single().Printed = True
+        kept.PrintQueueItems.Add(New PrintQueueItemEntity With {.DocumentID = 9103, .Amount = 4D})
+        processor.SavePrintQueueEntity(kept)
+        kept.PrintQueueItems.Remove(kept.PrintQueueItems.Single(Function(i) i.DocumentID = 9103))
+        processor.SavePrintQueueEntity(kept)
+        Assert.Empty(processor.GetPrintQueueItemsRelatedToDocument(9103))
+        Assert.True(processor.GetPrintQueueItemsRelatedToDocument(9101).Single().Printed)
+        Dim listed = processor.GetPrintQueues(New PrintQueueCriteria With {.UserIdFilter = 51, .StatusFilter = PrintQueueStatusEnum.Open}).Single()
+        listed.PrintQueueItems = New List(Of PrintQueueItem)
+        processor.UpdatePrintQueue(listed)
+        Assert.Empty(processor.GetPrintQueueItems(queue.PrintQueueID))
         processor.DeletePrintQueue(queue.PrintQueueID)
         Assert.Null(processor.GetPrintQueue(queue.PrintQueueID))
+        Assert.Equal(0D, processor.GetPrintQueueTotal(queue.PrintQueueID))
     End Sub
 
     <Fact>

@@ -17,18 +17,12 @@ Public Class RawSqlTests
     Private Const IDocConnectionString As String = "Data Source=in-process;IsTransient=false;InstanceId=RawSqlTestsIDoc"
 
     Shared Sub New()
-        Using ctx As New DocuProDataContext(ConnectionString) : ctx.Database.CreateIfNotExists() : End Using
-        Using ctx As New DocuproAuditingDataContext(AuditingConnectionString) : ctx.Database.CreateIfNotExists() : End Using
-        Using ctx As New iDocCountyDataContext(IDocConnectionString) : ctx.Database.CreateIfNotExists() : End Using
+        TestStore.Create(New DocuProDataContext(ConnectionString), New DocuproAuditingDataContext(AuditingConnectionString), New iDocCountyDataContext(IDocConnectionString))
     End Sub
 
     ''' <summary>Adds the rows to the store and returns them with their new ids.</summary>
     Private Shared Function _Add(Of T As Class)(ParamArray rows As T()) As T()
-        Using ctx As New DocuProDataContext(ConnectionString)
-            ctx.Set(Of T)().AddRange(rows)
-            ctx.SaveChanges()
-        End Using
-        Return rows
+        Return TestStore.Add(ConnectionString, rows)
     End Function
 
     Private Shared Function _Rows(Of T As Class)() As List(Of T)

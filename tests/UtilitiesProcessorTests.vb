@@ -26,19 +26,13 @@ Public Class UtilitiesProcessorTests
         ' workstation inventory reads (the older-framework path it takes without it calls a member Mono lacks).
         Environment.SetEnvironmentVariable("MONO_REGISTRY_PATH", Path.Combine(Path.GetTempPath(), "UtilitiesProcessorTests-registry"))
         Microsoft.Win32.Registry.SetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\NET Framework Setup\NDP\v4\Full", "Release", 528040)
-        Using ctx As New DocuProDataContext(ConnectionString) : ctx.Database.CreateIfNotExists() : End Using
-        Using ctx As New ApexProductsDataContext() : ctx.Database.CreateIfNotExists() : End Using
+        TestStore.Create(New DocuProDataContext(ConnectionString), New ApexProductsDataContext())
         _timeServer = New TimeServer.TimeServer(18923, 18937) With {.Offset = _timeOffset}
         _timeServer.Start()
     End Sub
 
     Private Shared Sub _Add(ParamArray rows() As Object)
-        Using ctx As New DocuProDataContext(ConnectionString)
-            For Each row In rows
-                ctx.Set(row.GetType()).Add(row)
-            Next
-            ctx.SaveChanges()
-        End Using
+        TestStore.Add(ConnectionString, rows)
     End Sub
 
     Private Shared Function _MenuItem(id As Integer, typeId As Integer, text As String, Optional officeState As String = "", Optional moduleKey As String = "",
