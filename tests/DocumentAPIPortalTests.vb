@@ -12,7 +12,8 @@ Imports Xunit
 
 ''' <summary>
 ''' Hosts the stand-in Document API service (stubs/DocumentAPIService) on the endpoints of App.config, over an
-''' in-memory store holding two documents of one clerk's department (another clerk has another), the first with one page.
+''' in-memory store holding two documents of one clerk's department (another clerk has another), the first with one page
+''' of 400 KB (beyond the bindings' default limits).
 ''' </summary>
 Public Class DocumentAPIServiceFixture
     Implements IDisposable
@@ -37,7 +38,7 @@ Public Class DocumentAPIServiceFixture
         DocumentId = _AddDocument("2026-000801")
         _AddDocument("2026-000802")
         Directory.CreateDirectory(Path.Combine(_resourcePath, "images", "api"))
-        Using page As New Bitmap(20, 10)
+        Using page As New Bitmap(400, 250)
             page.Save(Path.Combine(_resourcePath, "images", "api", "1.tif"), ImageFormat.Tiff)
         End Using
         Using ctx As New DocuProDataContext(ConnectionString)
@@ -96,9 +97,7 @@ Public Class DocumentAPIPortalTests
 
         Dim withImage = XDocument.Parse(connector.GetDocument(_service.DocumentId, True))
         Assert.Equal("2026-000801", withImage.Descendants("documenttitle").Single().Value)
-        Using page As New Bitmap(New MemoryStream(Convert.FromBase64String(withImage.Descendants("documentSetDocumentAttachmentsMultiimageImage").Single().Element("Value").Value)))
-            Assert.Equal(20, page.Width)
-        End Using
+        Assert.Equal(400, _PageWidth(withImage))
         Assert.Null(XDocument.Parse(connector.GetDocument(_service.DocumentId, False)).Descendants("documentSetDocumentAttachmentsMultiimageImage").Single().Element("Value"))
 
         Assert.Equal("2026-000802", XDocument.Parse(connector.GetDocumentsByExternalId("2026-000802", False)).Descendants("documenttitle").Single().Value)
@@ -115,7 +114,9 @@ Public Class DocumentAPIPortalTests
     Public Sub PluginConnectionAnswersOverTheConfiguredEndpoint()
         Dim connector = DocumentAPIServiceConnectionFactory.Connection("DocumentAPIPlugin", "net.tcp://127.0.0.1:18603/DocumentAPIPlugin")
         Assert.IsType(Of DocumentAPIServiceConfiguredConnector)(connector)
-        Assert.Equal("2026-000801", XDocument.Parse(connector.GetDocument(_service.DocumentId, False)).Descendants("documenttitle").Single().Value)
+        Dim withImage = XDocument.Parse(connector.GetDocument(_service.DocumentId, True))
+        Assert.Equal("2026-000801", withImage.Descendants("documenttitle").Single().Value)
+        Assert.Equal(400, _PageWidth(withImage))
         connector.Disconnect()
     End Sub
 
@@ -125,5 +126,11 @@ Public Class DocumentAPIPortalTests
         Assert.Equal("apiclerk", DocumentWebAPIAuthenticationValidator.UserName)
         Assert.True(DocumentAPIServicePortalSettings.IsPortal())
     End Sub
+
+    Private Shared Function _PageWidth(reply As XDocument) As Integer
+        Using page As New Bitmap(New MemoryStream(Convert.FromBase64String(reply.Descendants("documentSetDocumentAttachmentsMultiimageImage").Single().Element("Value").Value)))
+            Return page.Width
+        End Using
+    End Function
 
 End Class

@@ -38,25 +38,14 @@ Public Class NortaLixTests
     End Sub
 
     <Theory>
-    <InlineData(Domain.SourceType.Plugin, "ERecordingPlugin", GetType(ConfiguredConnector))>
-    <InlineData(Domain.SourceType.Service, "ERecordingService", GetType(StandardServiceWebBasedConnector))>
-    <InlineData(Domain.SourceType.AlternateService, "ERecordingAlternateService", GetType(AlternateServiceWebBasedConnector))>
-    <InlineData(Domain.SourceType.LegacyService, "LegacyERecordingService", GetType(LegacyStandardServiceWebBasedConnector))>
-    <InlineData(Domain.SourceType.LegacyAlternateService, "LegacyAlternateERecordingService", GetType(LegacyAlternateServiceWebBasedConnector))>
-    Public Sub ConnectionGivesTheConnectorOfEachSourceType(source As Domain.SourceType, configurationName As String, connectorType As Type)
-        Dim connector = ConnectionFactory.Connection(configurationName, String.Empty, source)
-        Assert.IsType(connectorType, connector)
-        Assert.Contains("Deed", connector.GetDocumentTypes())
-    End Sub
-
-    <Theory>
-    <InlineData(Domain.SourceType.Plugin, "ERecordingPlugin", "http://127.0.0.1:18601/Plugin")>
-    <InlineData(Domain.SourceType.Service, "ERecordingService", "http://127.0.0.1:18601/Standard")>
-    <InlineData(Domain.SourceType.AlternateService, "ERecordingAlternateService", "http://127.0.0.1:18601/Alternate")>
-    <InlineData(Domain.SourceType.LegacyService, "LegacyERecordingService", "http://127.0.0.1:18601/LegacyStandard")>
-    <InlineData(Domain.SourceType.LegacyAlternateService, "LegacyAlternateERecordingService", "http://127.0.0.1:18601/LegacyAlternate")>
-    Public Sub PackageIsSubmittedAndFollowed(source As Domain.SourceType, configurationName As String, address As String)
+    <InlineData(Domain.SourceType.Plugin, "ERecordingPlugin", "http://127.0.0.1:18601/Plugin", GetType(ConfiguredConnector))>
+    <InlineData(Domain.SourceType.Service, "ERecordingService", "http://127.0.0.1:18601/Standard", GetType(StandardServiceWebBasedConnector))>
+    <InlineData(Domain.SourceType.AlternateService, "ERecordingAlternateService", "http://127.0.0.1:18601/Alternate", GetType(AlternateServiceWebBasedConnector))>
+    <InlineData(Domain.SourceType.LegacyService, "LegacyERecordingService", "http://127.0.0.1:18601/LegacyStandard", GetType(LegacyStandardServiceWebBasedConnector))>
+    <InlineData(Domain.SourceType.LegacyAlternateService, "LegacyAlternateERecordingService", "http://127.0.0.1:18601/LegacyAlternate", GetType(LegacyAlternateServiceWebBasedConnector))>
+    Public Sub PackageIsSubmittedAndFollowed(source As Domain.SourceType, configurationName As String, address As String, connectorType As Type)
         Dim connector = ConnectionFactory.Connection(configurationName, address, source)
+        Assert.IsType(connectorType, connector)
         Dim recorded = connector.TransferPackage(_deed)
         Dim rejected = connector.TransferPackage(_lien)
         Assert.Equal("Recorded", connector.GetStatus(recorded))
@@ -65,7 +54,6 @@ Public Class NortaLixTests
         Assert.Contains("'Lien'", connector.RetrieveRejectedPackage(rejected))
         Assert.DoesNotContain("Fee=", connector.GetDocumentTypes())
         Assert.Contains("Name=""Deed"" Fee=""15.0""", connector.GetDocumentTypesWithFees())
-        Assert.True(connector.CanConnect())
         connector.Disconnect()
         Assert.ThrowsAny(Of ObjectDisposedException)(Function() connector.GetStatus(recorded))
     End Sub

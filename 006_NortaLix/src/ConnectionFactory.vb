@@ -7,7 +7,6 @@ Public Class ConnectionFactory
   Private Shared _connector As AConnector
   Private Shared _address As String = String.Empty
   Private Shared _configurationName As String = String.Empty
-  Private Shared _source As Domain.SourceType
 
   ''' <summary>Retrieves a plugin based on the pluginname provided.</summary>
   ''' <param name="fipsCode">Fips code of customer.</param>
@@ -33,7 +32,7 @@ Public Class ConnectionFactory
   ''' </remarks>
   Public Overloads Shared Function Connection(ByVal configurationName As String, ByVal endpointAddress As String, ByVal source As Domain.SourceType) As AConnector
 
-    If (_configurationName <> configurationName) Or (_address <> endpointAddress) Or (_source <> source) Then
+    If (_configurationName <> configurationName) Or (_address <> endpointAddress) Then
       _connector = Nothing
     End If
     If _connector IsNot Nothing Then Return _connector
@@ -56,7 +55,6 @@ Public Class ConnectionFactory
     _connector.Connect()
     _configurationName = configurationName
     _address = endpointAddress
-    _source = source
 
     Return _connector
 

@@ -121,9 +121,8 @@ Public MustInherit Class AConnector
                                                    Authentication.UserAuthenticationValidator.Password)
   End Function
 
-  ''' <summary>Checks if we can connect to the plugin (a web connector asks its service for the document types).</summary>
+  ''' <summary>Checks if we can connect to the plugin.</summary>
   Public Overridable Function CanConnect() As Boolean
-    If _brateNoServer Is Nothing Then Return GetDocumentTypes() IsNot Nothing
     Return _brateNoServer.CanConnect(Authentication.UserAuthenticationValidator.UserName,
                                      Authentication.UserAuthenticationValidator.Password)
   End Function

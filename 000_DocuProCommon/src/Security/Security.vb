@@ -65,11 +65,7 @@ Namespace DocuProSecUtil
 
             Using hmac As New HMACSHA256(macKey)
                 Dim tag = hmac.ComputeHash(data, 0, bodyLength)
-                Dim difference = 0
-                For i = 0 To _tagLength - 1
-                    difference = difference Or (tag(i) Xor data(bodyLength + i))
-                Next
-                If difference <> 0 Then
+                If Not tag.SequenceEqual(data.Skip(bodyLength)) Then
                     Throw New CryptographicException("The text is not an encrypted value of this key.")
                 End If
             End Using

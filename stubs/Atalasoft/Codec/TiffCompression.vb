@@ -12,8 +12,6 @@ Namespace Atalasoft.Imaging.Codec
         NoCompression = 1
         ''' <summary>CCITT group 4 (T.6), pages in black and white.</summary>
         Group4FaxEncoding = 2
-        ''' <summary>LZW, pages in colour.</summary>
-        Lzw = 3
         ''' <summary>CCITT group 3 (T.4), pages in black and white.</summary>
         Group3FaxEncoding = 4
         ''' <summary>PackBits, pages in colour.</summary>

@@ -22,7 +22,7 @@ Friend Class PackageQueryWithoutXml
 		' with none. Xml is never filled here.
 		Dim result = (From package In dbContext.ePackage
 					  From PackageStatus In dbContext.ePackageStatus _
-					  .Where(Function(data) data.StatusID = package.StatusID).Take(1)
+					  .Where(Function(data) data.ePackageStatusId = package.ePackageStatusId).Take(1)
 					  From vendor In dbContext.eVendors _
 					  .Where(Function(data) data.eVendorId = package.eVendorId).Take(1)
 					  From Rejection In dbContext.ePackageRejections _
