@@ -140,16 +140,7 @@ Namespace DAL
         ''' ones before it attached.
         ''' </summary>
         Public Function GetDocumentsForiDocSync(documentIds As List(Of Integer), resourcePath As String) As List(Of Document)
-            Dim documents As New List(Of iDocEportTemporaryDocumentResult)
-
-            Using db = New DocuProDataContext(_connectionString)
-                Dim thousandDocumentsList As New List(Of Integer)
-                thousandDocumentsList.AddRange(documentIds)
-
-                While thousandDocumentsList.Any()
-                    Dim thousandDocuments = thousandDocumentsList.Take(1000).ToList()
-                    thousandDocumentsList.RemoveRange(0, thousandDocuments.Count)
-
+            Dim documents = _ForEachThousandDocuments(documentIds, Function(db, thousandDocuments)
                     Dim query = From document In db.DocumentEntities
                                 Join documentInstrument In db.DocumentInstrumentEntities On document.DocumentId Equals documentInstrument.DocumentId
                                 Join instrument In db.InstrumentEntities On documentInstrument.InstrumentId Equals instrument.InstrumentId
@@ -190,9 +181,8 @@ Namespace DAL
                                     .FieldGroupName = fieldGroup.GroupName,
                                     .TabName = fieldGroup.TabName
                                 }
-                    documents.AddRange(query.ToList().DistinctBy(Function(item) item.DocumentId))
-                End While
-            End Using
+                    Return query.ToList().DistinctBy(Function(item) item.DocumentId)
+                End Function)
 
             documents = _LoadCustomFields(documents)
             documents = _LoadParties(documents)
@@ -242,30 +232,18 @@ Namespace DAL
         ''' The parties of the documents, by document and sort order, fetched 1000 documents at a time.
         ''' </summary>
         Public Function GetPartiesForDocuments(documentIds As List(Of Integer)) As List(Of DocumentParty)
-            Dim parties As New List(Of DocumentParty)
-
-            Using db = New DocuProDataContext(_connectionString)
-                Dim thousandDocumentsList As New List(Of Integer)
-                thousandDocumentsList.AddRange(documentIds)
-
-                While thousandDocumentsList.Any()
-                    Dim thousandDocuments = thousandDocumentsList.Take(1000).ToList()
-                    thousandDocumentsList.RemoveRange(0, thousandDocuments.Count)
-
-                    parties.AddRange((From party In db.PartyEntities
-                                      Where party.DocumentId.HasValue AndAlso thousandDocuments.Contains(party.DocumentId.Value)
-                                      Order By party.DocumentId, party.SortOrder
-                                      Select New DocumentParty With {
-                                          .PartyId = party.PartyId,
-                                          .DocumentID = party.DocumentId.Value,
-                                          .PartyName = party.PartyName,
-                                          .PartyType = party.PartyType,
-                                          .SortOrder = party.SortOrder
-                                      }).ToList())
-                End While
-            End Using
-
-            Return parties
+            Return _ForEachThousandDocuments(documentIds, Function(db, thousandDocuments)
+                    Return From party In db.PartyEntities
+                           Where party.DocumentId.HasValue AndAlso thousandDocuments.Contains(party.DocumentId.Value)
+                           Order By party.DocumentId, party.SortOrder
+                           Select New DocumentParty With {
+                               .PartyId = party.PartyId,
+                               .DocumentID = party.DocumentId.Value,
+                               .PartyName = party.PartyName,
+                               .PartyType = party.PartyType,
+                               .SortOrder = party.SortOrder
+                           }
+                End Function)
         End Function
 
         ''' <summary>
@@ -273,47 +251,35 @@ Namespace DAL
         ''' and sort order, fetched 1000 documents at a time.
         ''' </summary>
         Public Function GetLegalsForDocuments(documentIds As List(Of Integer)) As List(Of DocumentLegal)
-            Dim legals As New List(Of DocumentLegal)
-
-            Using db = New DocuProDataContext(_connectionString)
-                Dim thousandDocumentsList As New List(Of Integer)
-                thousandDocumentsList.AddRange(documentIds)
-
-                While thousandDocumentsList.Any()
-                    Dim thousandDocuments = thousandDocumentsList.Take(1000).ToList()
-                    thousandDocumentsList.RemoveRange(0, thousandDocuments.Count)
-
-                    legals.AddRange((From legal In db.LegalEntities
-                                     Group Join subdivision In db.SubdivisionEntities On legal.SubdivisionId Equals subdivision.SubdivisionId Into subdivisions = Group
-                                     From subdivision In subdivisions.DefaultIfEmpty()
-                                     Group Join city In db.CityEntities On legal.CityId Equals city.CityId Into cities = Group
-                                     From city In cities.DefaultIfEmpty()
-                                     Where legal.DocumentId.HasValue AndAlso thousandDocuments.Contains(legal.DocumentId.Value)
-                                     Order By legal.DocumentId, legal.SortOrder
-                                     Select New DocumentLegal With {
-                                         .LegalId = legal.LegalId,
-                                         .DocumentID = legal.DocumentId.Value,
-                                         .Lot = legal.Lot,
-                                         .Block = legal.Block,
-                                         .Subdivision = subdivision.Name,
-                                         .City = city.CityName,
-                                         .Township = legal.Township,
-                                         .Range = legal.Range,
-                                         .Section = legal.Section,
-                                         .SurveyName = legal.SurveyName,
-                                         .AbstractNumber = legal.AbstractNumber,
-                                         .Legal = legal.Legal,
-                                         .LegalCompare = legal.LegalCompare,
-                                         .Notes = legal.Notes,
-                                         .Custom1 = legal.Custom1,
-                                         .Custom2 = legal.Custom2,
-                                         .Custom3 = legal.Custom3,
-                                         .SortOrder = legal.SortOrder
-                                     }).ToList())
-                End While
-            End Using
-
-            Return legals
+            Return _ForEachThousandDocuments(documentIds, Function(db, thousandDocuments)
+                    Return From legal In db.LegalEntities
+                           Group Join subdivision In db.SubdivisionEntities On legal.SubdivisionId Equals subdivision.SubdivisionId Into subdivisions = Group
+                           From subdivision In subdivisions.DefaultIfEmpty()
+                           Group Join city In db.CityEntities On legal.CityId Equals city.CityId Into cities = Group
+                           From city In cities.DefaultIfEmpty()
+                           Where legal.DocumentId.HasValue AndAlso thousandDocuments.Contains(legal.DocumentId.Value)
+                           Order By legal.DocumentId, legal.SortOrder
+                           Select New DocumentLegal With {
+                               .LegalId = legal.LegalId,
+                               .DocumentID = legal.DocumentId.Value,
+                               .Lot = legal.Lot,
+                               .Block = legal.Block,
+                               .Subdivision = subdivision.Name,
+                               .City = city.CityName,
+                               .Township = legal.Township,
+                               .Range = legal.Range,
+                               .Section = legal.Section,
+                               .SurveyName = legal.SurveyName,
+                               .AbstractNumber = legal.AbstractNumber,
+                               .Legal = legal.Legal,
+                               .LegalCompare = legal.LegalCompare,
+                               .Notes = legal.Notes,
+                               .Custom1 = legal.Custom1,
+                               .Custom2 = legal.Custom2,
+                               .Custom3 = legal.Custom3,
+                               .SortOrder = legal.SortOrder
+                           }
+                End Function)
         End Function
 
         ''' <summary>
@@ -321,31 +287,19 @@ Namespace DAL
         ''' fetched 1000 documents at a time.
         ''' </summary>
         Public Function GetCustomFieldInformationForDocuments(documentIds As List(Of Integer)) As List(Of DocumentCustomFieldsField)
-            Dim fields As New List(Of DocumentCustomFieldsField)
-
-            Using db = New DocuProDataContext(_connectionString)
-                Dim thousandDocumentsList As New List(Of Integer)
-                thousandDocumentsList.AddRange(documentIds)
-
-                While thousandDocumentsList.Any()
-                    Dim thousandDocuments = thousandDocumentsList.Take(1000).ToList()
-                    thousandDocumentsList.RemoveRange(0, thousandDocuments.Count)
-
-                    fields.AddRange((From fieldValue In db.CustomFieldValueEntities
-                                     Join field In db.CustomFieldEntities On fieldValue.FieldId Equals field.FieldId
-                                     Where fieldValue.DocumentId.HasValue AndAlso thousandDocuments.Contains(fieldValue.DocumentId.Value)
-                                     Order By fieldValue.DocumentId, field.SortOrder
-                                     Select New DocumentCustomFieldsField With {
-                                         .DocumentId = fieldValue.DocumentId.Value,
-                                         .FieldGroupId = field.FieldGroupId,
-                                         .FieldName = field.FieldName,
-                                         .FieldValue = fieldValue.FieldValue,
-                                         .SortOrder = field.SortOrder
-                                     }).ToList())
-                End While
-            End Using
-
-            Return fields
+            Return _ForEachThousandDocuments(documentIds, Function(db, thousandDocuments)
+                    Return From fieldValue In db.CustomFieldValueEntities
+                           Join field In db.CustomFieldEntities On fieldValue.FieldId Equals field.FieldId
+                           Where fieldValue.DocumentId.HasValue AndAlso thousandDocuments.Contains(fieldValue.DocumentId.Value)
+                           Order By fieldValue.DocumentId, field.SortOrder
+                           Select New DocumentCustomFieldsField With {
+                               .DocumentId = fieldValue.DocumentId.Value,
+                               .FieldGroupId = field.FieldGroupId,
+                               .FieldName = field.FieldName,
+                               .FieldValue = fieldValue.FieldValue,
+                               .SortOrder = field.SortOrder
+                           }
+                End Function)
         End Function
 
         ''' <summary>
@@ -353,33 +307,21 @@ Namespace DAL
         ''' documents at a time.
         ''' </summary>
         Private Function _GetRelatedDocumentsForDocument(documentIds As List(Of Integer)) As List(Of DocumentRelatedDocument)
-            Dim relatedDocuments As New List(Of DocumentRelatedDocument)
-
-            Using db = New DocuProDataContext(_connectionString)
-                Dim thousandDocumentsList As New List(Of Integer)
-                thousandDocumentsList.AddRange(documentIds)
-
-                While thousandDocumentsList.Any()
-                    Dim thousandDocuments = thousandDocumentsList.Take(1000).ToList()
-                    thousandDocumentsList.RemoveRange(0, thousandDocuments.Count)
-
-                    relatedDocuments.AddRange((From related In db.RelatedDocumentEntities
-                                               Where related.DocumentId.HasValue AndAlso thousandDocuments.Contains(related.DocumentId.Value)
-                                               Order By related.DocumentId, related.SortOrder
-                                               Select New DocumentRelatedDocument With {
-                                                   .DocumentId = related.DocumentId.Value,
-                                                   .RelatedDocumentId = related.RelatedDocumentId,
-                                                   .RelatedDocumentNumber = related.RelatedDocumentNumber,
-                                                   .Book = related.RelatedBook,
-                                                   .Page = related.RelatedPage,
-                                                   .VolCert = related.RelatedVolCert,
-                                                   .PartialRelease = related.PartialRelease,
-                                                   .FullRelease = related.FullRelease
-                                               }).ToList())
-                End While
-            End Using
-
-            Return relatedDocuments
+            Return _ForEachThousandDocuments(documentIds, Function(db, thousandDocuments)
+                    Return From related In db.RelatedDocumentEntities
+                           Where related.DocumentId.HasValue AndAlso thousandDocuments.Contains(related.DocumentId.Value)
+                           Order By related.DocumentId, related.SortOrder
+                           Select New DocumentRelatedDocument With {
+                               .DocumentId = related.DocumentId.Value,
+                               .RelatedDocumentId = related.RelatedDocumentId,
+                               .RelatedDocumentNumber = related.RelatedDocumentNumber,
+                               .Book = related.RelatedBook,
+                               .Page = related.RelatedPage,
+                               .VolCert = related.RelatedVolCert,
+                               .PartialRelease = related.PartialRelease,
+                               .FullRelease = related.FullRelease
+                           }
+                End Function)
         End Function
 
         Public Function GetRemovalsForiDocExport(lastSyncDateTime As Date?) As iDocExportRemovals
@@ -429,6 +371,27 @@ Namespace DAL
                 End If
             End Using
         End Sub
+
+        ''' <summary>
+        ''' Runs the query on one context for the documents 1000 ids at a time (a longer Contains list makes
+        ''' the SQL too big) and returns all the rows in batch order.
+        ''' </summary>
+        Private Function _ForEachThousandDocuments(Of T)(documentIds As List(Of Integer), query As Func(Of DocuProDataContext, List(Of Integer), IEnumerable(Of T))) As List(Of T)
+            Dim results As New List(Of T)
+
+            Using db = New DocuProDataContext(_connectionString)
+                Dim thousandDocumentsList As New List(Of Integer)
+                thousandDocumentsList.AddRange(documentIds)
+
+                While thousandDocumentsList.Any()
+                    Dim thousandDocuments = thousandDocumentsList.Take(1000).ToList()
+                    thousandDocumentsList.RemoveRange(0, thousandDocuments.Count)
+                    results.AddRange(query(db, thousandDocuments))
+                End While
+            End Using
+
+            Return results
+        End Function
 
 #End Region
 
