@@ -81,24 +81,14 @@ Namespace DAL
         ''' </summary>
         <ExcludeFromCodeCoverage(ExcludeFromCodeCoverageReasons.LoadData)>
         Public Function GetRelatedFromDocumentsByDocumentId(documentIds As List(Of Integer)) As List(Of DocuProCommon.Export.RelatedFromDocument)
-            Dim results As New List(Of DocuProCommon.Export.RelatedFromDocument)
-
-            Using db As New DocuProDataContext(_connectionString)
-                Dim docIds As New List(Of Integer)(documentIds)
-                While docIds.Any
-                    Dim collectedIds As List(Of Integer) = docIds.Take(1000).ToList()
-                    docIds.RemoveRange(0, collectedIds.Count)
-
-                    results.AddRange((From rde In db.RelatedDocumentEntities
-                                      Where rde.RelatedDocumentId.HasValue AndAlso rde.DocumentId.HasValue AndAlso collectedIds.Contains(rde.RelatedDocumentId.Value)
-                                      Order By rde.RelatedDocumentId, rde.DocumentId
-                                      Select New DocuProCommon.Export.RelatedFromDocument With {
-                                          .DocumentId = rde.RelatedDocumentId.Value,
-                                          .RelatedDocumentId = rde.DocumentId.Value}).ToList())
-                End While
-            End Using
-
-            Return results
+            Return ForEachThousandDocuments(_connectionString, documentIds, Function(db, collectedIds)
+                    Return From rde In db.RelatedDocumentEntities
+                           Where rde.RelatedDocumentId.HasValue AndAlso rde.DocumentId.HasValue AndAlso collectedIds.Contains(rde.RelatedDocumentId.Value)
+                           Order By rde.RelatedDocumentId, rde.DocumentId
+                           Select New DocuProCommon.Export.RelatedFromDocument With {
+                               .DocumentId = rde.RelatedDocumentId.Value,
+                               .RelatedDocumentId = rde.DocumentId.Value}
+                End Function)
         End Function
 
         ''' <summary>
@@ -108,24 +98,14 @@ Namespace DAL
         ''' </summary>
         <ExcludeFromCodeCoverage(ExcludeFromCodeCoverageReasons.LoadData)>
         Public Function GetRelatedToDocumentsByDocumentIdForExport(documentIds As List(Of Integer)) As List(Of DocuProCommon.Export.RelatedToDocument)
-            Dim results As New List(Of DocuProCommon.Export.RelatedToDocument)
-
-            Using db As New DocuProDataContext(_connectionString)
-                Dim docIds As New List(Of Integer)(documentIds)
-                While docIds.Any
-                    Dim collectedIds As List(Of Integer) = docIds.Take(1000).ToList()
-                    docIds.RemoveRange(0, collectedIds.Count)
-
-                    results.AddRange((From rde In db.RelatedDocumentEntities
-                                      Where rde.DocumentId.HasValue AndAlso rde.RelatedDocumentId.HasValue AndAlso collectedIds.Contains(rde.DocumentId.Value)
-                                      Order By rde.DocumentId, rde.SortOrder
-                                      Select New DocuProCommon.Export.RelatedToDocument With {
-                                          .DocumentId = rde.DocumentId.Value,
-                                          .RelatedDocumentId = rde.RelatedDocumentId.Value}).ToList())
-                End While
-            End Using
-
-            Return results
+            Return ForEachThousandDocuments(_connectionString, documentIds, Function(db, collectedIds)
+                    Return From rde In db.RelatedDocumentEntities
+                           Where rde.DocumentId.HasValue AndAlso rde.RelatedDocumentId.HasValue AndAlso collectedIds.Contains(rde.DocumentId.Value)
+                           Order By rde.DocumentId, rde.SortOrder
+                           Select New DocuProCommon.Export.RelatedToDocument With {
+                               .DocumentId = rde.DocumentId.Value,
+                               .RelatedDocumentId = rde.RelatedDocumentId.Value}
+                End Function)
         End Function
 
         <ExcludeFromCodeCoverage(ExcludeFromCodeCoverageReasons.Events)>

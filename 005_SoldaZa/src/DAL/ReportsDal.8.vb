@@ -62,26 +62,16 @@ Namespace DAL
         ''' </summary>
         <ExcludeFromCodeCoverage(ExcludeFromCodeCoverageReasons.EntityFramework)>
         Private Function _GetPartiesForDocuments(documentIds As List(Of Integer)) As List(Of PT55Party)
-            Dim results As New List(Of PT55Party)
-
-            Using _ctx = New DocuProDataContext(_connectionString)
-                Dim docIds As New List(Of Integer)(documentIds)
-                While docIds.Any
-                    Dim collectedIds As List(Of Integer) = docIds.Take(1000).ToList()
-                    docIds.RemoveRange(0, collectedIds.Count)
-
-                    results.AddRange((From partyEntity In _ctx.PartyEntities
-                                      Where collectedIds.Contains(partyEntity.DocumentId.Value)
-                                      Order By partyEntity.DocumentId, partyEntity.PartyType, partyEntity.SortOrder
-                                      Select New PT55Party With {
-                                          .DocumentID = partyEntity.DocumentId.Value,
-                                          .PartyName = partyEntity.PartyName,
-                                          .Type = partyEntity.PartyType,
-                                          .Sort = partyEntity.SortOrder}).ToList())
-                End While
-            End Using
-
-            Return results
+            Return ForEachThousandDocuments(_connectionString, documentIds, Function(_ctx, collectedIds)
+                    Return From partyEntity In _ctx.PartyEntities
+                           Where collectedIds.Contains(partyEntity.DocumentId.Value)
+                           Order By partyEntity.DocumentId, partyEntity.PartyType, partyEntity.SortOrder
+                           Select New PT55Party With {
+                               .DocumentID = partyEntity.DocumentId.Value,
+                               .PartyName = partyEntity.PartyName,
+                               .Type = partyEntity.PartyType,
+                               .Sort = partyEntity.SortOrder}
+                End Function)
         End Function
 
     End Class

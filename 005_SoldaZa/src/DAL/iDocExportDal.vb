@@ -140,7 +140,7 @@ Namespace DAL
         ''' ones before it attached.
         ''' </summary>
         Public Function GetDocumentsForiDocSync(documentIds As List(Of Integer), resourcePath As String) As List(Of Document)
-            Dim documents = _ForEachThousandDocuments(documentIds, Function(db, thousandDocuments)
+            Dim documents = ForEachThousandDocuments(_connectionString, documentIds, Function(db, thousandDocuments)
                     Dim query = From document In db.DocumentEntities
                                 Join documentInstrument In db.DocumentInstrumentEntities On document.DocumentId Equals documentInstrument.DocumentId
                                 Join instrument In db.InstrumentEntities On documentInstrument.InstrumentId Equals instrument.InstrumentId
@@ -232,7 +232,7 @@ Namespace DAL
         ''' The parties of the documents, by document and sort order, fetched 1000 documents at a time.
         ''' </summary>
         Public Function GetPartiesForDocuments(documentIds As List(Of Integer)) As List(Of DocumentParty)
-            Return _ForEachThousandDocuments(documentIds, Function(db, thousandDocuments)
+            Return ForEachThousandDocuments(_connectionString, documentIds, Function(db, thousandDocuments)
                     Return From party In db.PartyEntities
                            Where party.DocumentId.HasValue AndAlso thousandDocuments.Contains(party.DocumentId.Value)
                            Order By party.DocumentId, party.SortOrder
@@ -251,7 +251,7 @@ Namespace DAL
         ''' and sort order, fetched 1000 documents at a time.
         ''' </summary>
         Public Function GetLegalsForDocuments(documentIds As List(Of Integer)) As List(Of DocumentLegal)
-            Return _ForEachThousandDocuments(documentIds, Function(db, thousandDocuments)
+            Return ForEachThousandDocuments(_connectionString, documentIds, Function(db, thousandDocuments)
                     Return From legal In db.LegalEntities
                            Group Join subdivision In db.SubdivisionEntities On legal.SubdivisionId Equals subdivision.SubdivisionId Into subdivisions = Group
                            From subdivision In subdivisions.DefaultIfEmpty()
@@ -287,7 +287,7 @@ Namespace DAL
         ''' fetched 1000 documents at a time.
         ''' </summary>
         Public Function GetCustomFieldInformationForDocuments(documentIds As List(Of Integer)) As List(Of DocumentCustomFieldsField)
-            Return _ForEachThousandDocuments(documentIds, Function(db, thousandDocuments)
+            Return ForEachThousandDocuments(_connectionString, documentIds, Function(db, thousandDocuments)
                     Return From fieldValue In db.CustomFieldValueEntities
                            Join field In db.CustomFieldEntities On fieldValue.FieldId Equals field.FieldId
                            Where fieldValue.DocumentId.HasValue AndAlso thousandDocuments.Contains(fieldValue.DocumentId.Value)
@@ -307,7 +307,7 @@ Namespace DAL
         ''' documents at a time.
         ''' </summary>
         Private Function _GetRelatedDocumentsForDocument(documentIds As List(Of Integer)) As List(Of DocumentRelatedDocument)
-            Return _ForEachThousandDocuments(documentIds, Function(db, thousandDocuments)
+            Return ForEachThousandDocuments(_connectionString, documentIds, Function(db, thousandDocuments)
                     Return From related In db.RelatedDocumentEntities
                            Where related.DocumentId.HasValue AndAlso thousandDocuments.Contains(related.DocumentId.Value)
                            Order By related.DocumentId, related.SortOrder
@@ -371,27 +371,6 @@ Namespace DAL
                 End If
             End Using
         End Sub
-
-        ''' <summary>
-        ''' Runs the query on one context for the documents 1000 ids at a time (a longer Contains list makes
-        ''' the SQL too big) and returns all the rows in batch order.
-        ''' </summary>
-        Private Function _ForEachThousandDocuments(Of T)(documentIds As List(Of Integer), query As Func(Of DocuProDataContext, List(Of Integer), IEnumerable(Of T))) As List(Of T)
-            Dim results As New List(Of T)
-
-            Using db = New DocuProDataContext(_connectionString)
-                Dim thousandDocumentsList As New List(Of Integer)
-                thousandDocumentsList.AddRange(documentIds)
-
-                While thousandDocumentsList.Any()
-                    Dim thousandDocuments = thousandDocumentsList.Take(1000).ToList()
-                    thousandDocumentsList.RemoveRange(0, thousandDocuments.Count)
-                    results.AddRange(query(db, thousandDocuments))
-                End While
-            End Using
-
-            Return results
-        End Function
 
 #End Region
 
