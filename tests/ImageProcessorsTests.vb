@@ -239,12 +239,13 @@ Public Class ImageProcessorsTests
 
     ''' <summary>
     ''' Pages are named after the last folder of their relative path, with or without a trailing backslash; one
-    ''' progress event an exported image, as many as GetExportMax counts; the zip holds the tree.
+    ''' progress event an exported image, as many as GetExportMax counts; the zip holds the tree; folder names are
+    ''' cleaned alike in a full export and in a listing's own.
     ''' </summary>
     <Fact>
     Public Sub HistoricalIndexExportNamesPagesAfterTheirFolderZipsThemAndReportsProgressPerImage()
         Dim processor As New HistoricalIndexProcessor(ConnectionString)
-        Dim top As New HistoricalIndexListingEntity With {.Name = "Plats"}
+        Dim top As New HistoricalIndexListingEntity With {.Name = "Plats:1900"}
         processor.SaveListing(top)
         Dim child As New HistoricalIndexListingEntity With {.Name = "Misc/Old", .ParentId = top.HistoricalIndexListingId}
         processor.SaveListing(child)
@@ -266,11 +267,13 @@ Public Class ImageProcessorsTests
         Assert.Empty(Directory.GetDirectories(root))
         Dim zipName As String = Directory.GetFiles(root).Single()
         Using zip As ZipFile = ZipFile.Read(zipName)
-            Assert.Equal({"Historical_Index/Plats/1901-Plats-0001.tif", "Historical_Index/Plats/Misc_Old/1902-Misc_Old-0002.tif", "Historical_Index/Plats/Misc_Old/1903-Misc_Old-0003.tif"},
+            Assert.Equal({"Historical_Index/Plats_1900/1901-Plats_1900-0001.tif", "Historical_Index/Plats_1900/Misc_Old/1902-Misc_Old-0002.tif", "Historical_Index/Plats_1900/Misc_Old/1903-Misc_Old-0003.tif"},
                          zip.Entries.Where(Function(e) Not e.IsDirectory).Select(Function(e) e.FileName).OrderBy(Function(n) n))
         End Using
         Assert.Equal(3, progress.Count)
         Assert.Equal(3, processor.GetExportMax(New ExportHistoricalIndexArgs With {.HistoricalIndexId = top.HistoricalIndexListingId}))
+        processor.ExportHistoricalIndex(New ExportHistoricalIndexArgs With {.HistoricalIndexId = child.HistoricalIndexListingId, .ExportPath = exportFolder})
+        Assert.True(File.Exists(Path.Combine(root, "Plats_1900", "Misc_Old", "1902-Misc_Old-0002.tif")))
     End Sub
 
     <Fact>

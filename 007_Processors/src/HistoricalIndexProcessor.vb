@@ -187,7 +187,7 @@ Public Class HistoricalIndexProcessor
             Else
                 ' A folder is created even without children, because the entry's own images are
                 ' copied into it.
-                newPath = Path.Combine(args.ExportPath, fullPath, entity.Name)
+                newPath = Path.Combine(args.ExportPath, fullPath, entity.Name.ReplaceInvalidWindowsCharacters("_"))
                 If Not Directory.Exists(newPath) Then
                     Directory.CreateDirectory(newPath)
                 End If
@@ -353,7 +353,7 @@ Public Class HistoricalIndexProcessor
                 Exit Do
             Else
                 searchParentId = parentEntity.ParentId
-                combinedPath = Path.Combine(parentEntity.Name, combinedPath)
+                combinedPath = Path.Combine(parentEntity.Name.ReplaceInvalidWindowsCharacters("_"), combinedPath)
             End If
         Loop
 
