@@ -39,6 +39,7 @@ Public Class NotificationEventManager
                 Case Else
             End Select
         Catch ex As Exception
+            System.Diagnostics.Trace.TraceError("Notification processing failed: " & ex.ToString())
             'Attempts to reconnect the service to the server gracefully
             'This wasn't a replacement to the timers method from the old client
             'but serves more as a backup method
