@@ -63,7 +63,7 @@ Public Class NotificationLogManager
         Dim notifyMessage As String = If(_notification Is Nothing, "Message is not known", _notification.Message)
         Dim notifyType As String = If(_notification Is Nothing, "Unknown", _notification.Type.ToString)
         Select Case type
-            Case NotificationLogType.Received
+            Case NotificationLogType.Received, NotificationLogType.Callback
                 message = String.Format("BrateNo server sent a message of type {0}, {1} at: {2}", notifyType, notifyMessage, DateTime.Now)
             Case NotificationLogType.Registered
                 message = String.Format("Registered with BrateNo server at: {0}", DateTime.Now)
