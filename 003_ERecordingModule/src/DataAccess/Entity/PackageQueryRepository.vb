@@ -18,16 +18,15 @@ Friend Class PackageQueryWithoutXml
 	Public Overrides Function Query(dbContext As docupro_eRecordingEntities) As Linq.IQueryable(Of PackageQueryRepository)
 
 		' Status and vendor are joined with Take(1), so a package lacking either is dropped.
-		' Rejections use DefaultIfEmpty, giving one row per rejection and one row for a package
-		' with none. Xml is never filled here.
+		' Rejections are gathered into a collection per package, giving one row per package,
+		' with an empty collection for a package with none. Xml is never filled here.
 		Dim result = (From package In dbContext.ePackage
 					  From PackageStatus In dbContext.ePackageStatus _
 					  .Where(Function(data) data.ePackageStatusId = package.ePackageStatusId).Take(1)
 					  From vendor In dbContext.eVendors _
 					  .Where(Function(data) data.eVendorId = package.eVendorId).Take(1)
-					  From Rejection In dbContext.ePackageRejections _
-					  .Where(Function(data) data.ePackageId = package.ePackageId).DefaultIfEmpty
-					  Select New PackageQueryRepository With {.Package = package, .Status = PackageStatus, .Vendor = vendor, .Rejections = Rejection})
+					  Select New PackageQueryRepository With {.Package = package, .Status = PackageStatus, .Vendor = vendor,
+					  .Rejections = dbContext.ePackageRejections.Where(Function(data) data.ePackageId = package.ePackageId)})
 
 
 		Return result
