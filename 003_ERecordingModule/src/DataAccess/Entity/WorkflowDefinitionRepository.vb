@@ -55,7 +55,7 @@ Namespace DataAccess.Entity
 
           Dim def As IWorkflowDefinition
 
-          def = _steps.Find(Function(wf) wf.StepOrder)
+          def = _steps.Find(Function(wf) wf.StepOrder = key)
 
           If def IsNot Nothing Then Return def
 
