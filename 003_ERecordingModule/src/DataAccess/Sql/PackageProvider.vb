@@ -45,6 +45,7 @@ Namespace DataAccess.Sql
                 If package.Status.Errors.Count > 0 Then
                     Repository.Rejections.SavePackageRejections(package, package.Status)
                 End If
+                Return True
             Else
                 Throw New InvalidOperationException("Packages must have an existing ePackageId to be resaved. Use SaveNewPackage instead.")
             End If
@@ -99,6 +100,7 @@ Namespace DataAccess.Sql
 
         Public Function SaveXmlFileInformation(package As IRequestPackage) As Boolean
             ChangePackage(package)
+            Return True
         End Function
         Friend Function CountPackagesNotCheckedOut(userId As Integer) As Integer
             ' The WHERE on UserWorkflowTasks.UserID drops packages with no matching task, so only
