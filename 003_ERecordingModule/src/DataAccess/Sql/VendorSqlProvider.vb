@@ -20,8 +20,8 @@ Namespace DataAccess.Sql
         ''' Overwrites every column, Password included, on the row chosen by vendor.Id.
         ''' </summary>
         Friend Function ChangeVendorInfo(changedVendor As IVendor) As Boolean
-            Update("UPDATE eVendors SET VendorName = @VendorName, VendorCode = @VendorCode, CustomerID = @CustomerID, PaymentType = @PaymentType, Password = @Password, Username = @Username WHERE eVendorID = @eVendorID",
-                    getVendorParameters(changedVendor))
+            Return CBool(Update("UPDATE eVendors SET VendorName = @VendorName, VendorCode = @VendorCode, CustomerID = @CustomerID, PaymentType = @PaymentType, Password = @Password, Username = @Username WHERE eVendorID = @eVendorID",
+                    getVendorParameters(changedVendor)))
 
         End Function
 
@@ -34,7 +34,7 @@ Namespace DataAccess.Sql
             params.Add(New Parameter("@eVendorID", DbType.Int32, vendorId))
             params.Add(New Parameter("@Password", DbType.String, encryptedPassword))
 
-            Update("UPDATE eVendors SET  Password = @Password WHERE eVendorID = @eVendorID", params)
+            Return CBool(Update("UPDATE eVendors SET  Password = @Password WHERE eVendorID = @eVendorID", params))
 
         End Function
 
