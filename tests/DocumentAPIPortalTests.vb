@@ -124,6 +124,11 @@ Public Class DocumentAPIPortalTests
     Public Sub CredentialsAreCapturedOnlyWithBothValues()
         Assert.Throws(Of System.Security.SecurityException)(Sub() Call New DocumentWebAPIAuthenticationValidator().Validate("apiclerk", ""))
         Assert.Equal("apiclerk", DocumentWebAPIAuthenticationValidator.UserName)
+        ' Another caller, validated on its own thread, leaves this caller's credentials as they are.
+        Dim otherCaller As New Threading.Thread(Sub() Call New DocumentWebAPIAuthenticationValidator().Validate("otherclerk", "pw"))
+        otherCaller.Start()
+        otherCaller.Join()
+        Assert.Equal("apiclerk", DocumentWebAPIAuthenticationValidator.UserName)
         Assert.True(DocumentAPIServicePortalSettings.IsPortal())
     End Sub
 
