@@ -6,6 +6,7 @@ Public Class DocumentAPIServiceConnectionFactory
 #Region " Private Variables "
 
     Private Shared _connector As DocumentAPIServiceConnector
+    Private Shared ReadOnly _connectorLock As New Object()
     Shared Address As String = String.Empty
     Shared ConfigurationName As String = String.Empty
 
@@ -16,6 +17,7 @@ Public Class DocumentAPIServiceConnectionFactory
 
         Dim _resetConnection As Boolean = (ConfigurationName <> endpointName) Or (Address <> endpointAddress)
 
+        SyncLock _connectorLock
         If _resetConnection Then _connector = Nothing
         If _connector IsNot Nothing Then Return _connector
 
@@ -32,6 +34,7 @@ Public Class DocumentAPIServiceConnectionFactory
         Address = endpointAddress
 
         Return _connector
+        End SyncLock
 
     End Function
 
