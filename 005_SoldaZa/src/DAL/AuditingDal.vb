@@ -36,6 +36,7 @@ Namespace DAL
               dbContextTransaction.Commit()
             Catch ex As Exception
               dbContextTransaction.Rollback()
+              Throw
             End Try
           Finally
             dbContextTransaction.Dispose()
