@@ -123,7 +123,7 @@ Partial Public Class DocumentDal
     ''' <summary>
     ''' Saves the document and its instrument, then the event log, legals and parties, in one
     ''' database transaction. If any step fails, the transaction is rolled back and nothing is kept.
-    ''' The exception is not rethrown, so the caller returns normally.
+    ''' The exception is then rethrown to the caller.
     ''' </summary>
     <DocuProCommon.Core.Attributes.ExcludeFromCodeCoverage(DocuProCommon.Enums.ExcludeFromCodeCoverageReasons.ObjectSpaceTest)>
     Public Sub AddOrUpdateDocumentEntityWithRelatedEntities(documentEntity As DocumentEntity, eventLogEntity As EventLogEntity, docInstrumentEntity As DocumentInstrumentEntity, legals As List(Of LegalEntity), grantor As PartyEntity, grantee As PartyEntity, shouldAddGrantor As Boolean, shouldAddGrantee As Boolean, shouldAddLegal As Boolean)
@@ -178,6 +178,7 @@ Partial Public Class DocumentDal
                     dbTransaction.Commit()
                 Catch ex As Exception
                     dbTransaction.Rollback()
+                    Throw
                 End Try
             End Using
         End Using
