@@ -133,6 +133,7 @@ Public Class ImageDal
                     ' The exception is not rethrown, so the caller sees only a False result, and
                     ' the image insert is undone.
                     dbContextTransaction.Rollback()
+                    toReturn = False
                 End Try
 
             End Using
