@@ -64,7 +64,7 @@ Public Class MigrationsTests
     End Sub
 
     ''' <summary>
-    ''' An option added with an encryption key is stored as the encrypted Base64 of its UTF-8
+    ''' An option added or set with an encryption key is stored as the encrypted Base64 of its UTF-8
     ''' text, so a reader decrypts and then Base64-decodes it.
     ''' </summary>
     <Fact>
@@ -77,6 +77,10 @@ Public Class MigrationsTests
         Assert.NotEqual("s3cret ä", stored)
         Dim decrypted = New Security().Decrypt(stored, "<OPTION_ENCRYPTION_KEY>")
         Assert.Equal("s3cret ä", Encoding.UTF8.GetString(Convert.FromBase64String(decrypted)))
+
+        optionsDal.SetOption(New OptionCriteria With {.OptionKey = "TitlesFTPPassword", .OptionValue = "n3w ö", .EncryptionKey = "<OPTION_ENCRYPTION_KEY>"})
+        decrypted = New Security().Decrypt(optionsDal.GetOptionValue(New OptionCriteria("TitlesFTPPassword")), "<OPTION_ENCRYPTION_KEY>")
+        Assert.Equal("n3w ö", Encoding.UTF8.GetString(Convert.FromBase64String(decrypted)))
     End Sub
 
 End Class

@@ -138,7 +138,14 @@ Public Class OptionsDal
             ' As above, more than one match throws; no match leaves the table untouched.
             Dim entity = query.SingleOrDefault()
             If entity IsNot Nothing Then
-                entity.OptionValue = criteria.OptionValue
+                If Not String.IsNullOrWhiteSpace(criteria.EncryptionKey) Then
+                    Dim toSave = System.Text.Encoding.UTF8.GetBytes(criteria.OptionValue)
+                    Dim dataAsBase64 = Convert.ToBase64String(toSave)
+                    Dim sec = New Security
+                    entity.OptionValue = sec.Encrypt(dataAsBase64, criteria.EncryptionKey)
+                Else
+                    entity.OptionValue = criteria.OptionValue
+                End If
                 ctx.SaveChanges()
             End If
         End Using
