@@ -79,6 +79,7 @@ Namespace DAL
         <ExcludeFromCodeCoverage(Contained_SP_Calls)>
         Public Sub DeleteReceipt(receiptId As Integer, reverseAutoNumber As Boolean)
             Using ctx As New DocuProDataContext(_connectionString)
+              Using dbTransaction = ctx.Database.BeginTransaction()
                 Dim receipt = (From receiptEntity In ctx.ReceiptEntities
                                Where receiptEntity.ReceiptId = receiptId).FirstOrDefault()
                 Dim receiptItemEntities = (From receiptItemEntity In ctx.ReceiptItemEntities
@@ -102,8 +103,8 @@ Namespace DAL
                             department.NextAvailableNumber = department.NextAvailableNumber - 1
                         End If
 
-                        ' Each decrement is saved on its own, before the receipt rows are removed
-                        ' below.
+                        ' Each decrement is saved on its own, but is committed only together with
+                        ' the receipt rows removed below.
                         ctx.SaveChanges()
                     Next
                 End If
@@ -114,6 +115,8 @@ Namespace DAL
                 ctx.TransactionEntities.RemoveRange(transactionEntities)
                 ctx.ReceiptEntities.Remove(receipt)
                 ctx.SaveChanges()
+                dbTransaction.Commit()
+              End Using
             End Using
         End Sub
 
