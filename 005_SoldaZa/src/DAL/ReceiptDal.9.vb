@@ -51,7 +51,7 @@ Partial Public Class ReceiptDal
         Using context = New DocuProDataContext(_connectionString)
 
             ' Throws if more than one payment type has this name.
-            Dim adjustmentTypeId = (From adjustmentTypeEntity In context.PaymentTypeEntities Where adjustmentTypeEntity.Name = paymentType Select adjustmentTypeEntity.PaymentTypeID).SingleOrDefault()
+            Dim adjustmentTypeId = (From adjustmentTypeEntity In context.PaymentTypeEntities Where adjustmentTypeEntity.Name = paymentType Select CType(adjustmentTypeEntity.PaymentTypeID, Integer?)).SingleOrDefault()
             Return adjustmentTypeId
         End Using
 
