@@ -211,6 +211,7 @@ Namespace DAL
             ' Works through the ids in batches of 1000, because EF turns Contains into a SQL IN
             ' list. For example, 2500 ids run as 1000, 1000 and 500, each batch in its own
             ' context. An empty list skips the loop and returns an empty result.
+            Try
             Do While index < idCount
                 Dim idsToSearch = documentIds.Take(1000).ToList
                 index += idsToSearch.Count
@@ -227,8 +228,11 @@ Namespace DAL
 
                 End Using
             Loop
-            ' Only reached when every batch succeeds.
+            Finally
+            ' Restores the caller's list whether or not every batch succeeds.
+            documentIds.Clear()
             documentIds.AddRange(ids)
+            End Try
             Return result
 
         End Function
