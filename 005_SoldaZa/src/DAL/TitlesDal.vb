@@ -44,6 +44,7 @@ Public Class TitlesDal
 
 	<ExcludeFromCodeCoverage(ExcludeFromCodeCoverageReasons.DatabaseAccess)>
 	Public Sub ActivateLookUps(lookUps As List(Of ITitleLookup), active As Boolean)
+		If lookUps.Count = 0 Then Return
 		Using ctx As New DocuProDataContext(_connectionString)
 			Dim look As DbSet = ctx.Set(lookUps.FirstOrDefault.GetType)
 			For Each l As ITitleLookup In lookUps
@@ -395,7 +396,7 @@ Public Class TitlesDal
 					On titleLienEntity.TitleId Equals titleEntity.TitleId
 					Where
 						titleLienEntity.DocumentId = documentId AndAlso
-						titleLienEntity.Released = False
+						(titleLienEntity.Released Is Nothing OrElse titleLienEntity.Released = False)
 					Select New TitleLien() With {
 						.Amount = titleLienEntity.Amount,
 						.IssueDate = titleEntity.IssueDate,
