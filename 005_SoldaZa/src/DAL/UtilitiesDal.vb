@@ -183,6 +183,8 @@ Namespace DAL
                                      Where zce.ZipCodeId = zipCode.ZipCodeId
                                      Select zce).SingleOrDefault
 
+                If zipCodeEntity Is Nothing Then Return
+
                 zipCodeEntity.ZipCodeId = zipCode.ZipCodeId
                 zipCodeEntity.City = zipCode.City
                 zipCodeEntity.County = zipCode.County
