@@ -21,7 +21,7 @@ Public Class CustomerProductEntityMap
         ' Both version columns are optional, so a customer product row can exist with no version
         ' recorded.
         Me.Property(Function(x) x.CurrentVersionId).HasColumnName("CurrentVersionID").IsOptional().HasColumnType("int")
-        Me.Property(Function(x) x.UpdatedBy).HasColumnName("UpdatedBy").IsUnicode(True).HasColumnType("varchar").HasMaxLength(50).IsOptional
+        Me.Property(Function(x) x.UpdatedBy).HasColumnName("UpdatedBy").IsUnicode(False).HasColumnType("varchar").HasMaxLength(50).IsOptional
         ' The column name is ActualVersionId, unlike the ID suffix on the other columns, and it
         ' must match the table's spelling.
         Me.Property(Function(x) x.ActualVersionId).HasColumnName("ActualVersionId").IsOptional().HasColumnType("int")
