@@ -124,7 +124,7 @@ declare @bit int ,
 			Else  @sql + ',i.OptionKey'
 			End
 			select @sql = @sql + 	',''' + @UpdateDate + ''''
-			select @sql = @sql + 	',''' + @UserName + ''''
+			select @sql = @sql + 	',''' + replace(@UserName, '''', '''''') + ''''
 			select @sql = @sql + 	' from #ins i full outer join #del d'
 			select @sql = @sql + 	@PKCols
 						select @sql =
