@@ -129,9 +129,9 @@ declare @bit int ,
 		ELSE
 			BEGIN
 				if @Type = 1 OR @Type = 2
-					select @identifyingFieldSql = ', (SELECT ' + @IdentifyingFieldColumn + ' FROM #ins i JOIN ' + @IdentifyingFieldForeignKeyTable + ' ON ' + 'i.' + @IdentifyingFieldForeignKey + ' = ' + @IdentifyingFieldForeignKeyTable + '.' + @IdentifyingFieldForeignKeyColumn + ')'
+					select @identifyingFieldSql = ', (SELECT ' + @IdentifyingFieldForeignKeyTable + '.' + @IdentifyingFieldColumn + ' FROM ' + @IdentifyingFieldForeignKeyTable + ' WHERE ' + 'i.' + @IdentifyingFieldForeignKey + ' = ' + @IdentifyingFieldForeignKeyTable + '.' + @IdentifyingFieldForeignKeyColumn + ')'
 				else 
-					select @identifyingFieldSql = ', (SELECT ' + @IdentifyingFieldColumn + ' FROM #del d JOIN ' + @IdentifyingFieldForeignKeyTable + ' ON ' + 'd.' + @IdentifyingFieldForeignKey + ' = ' + @IdentifyingFieldForeignKeyTable + '.' + @IdentifyingFieldForeignKeyColumn  + ')'
+					select @identifyingFieldSql = ', (SELECT ' + @IdentifyingFieldForeignKeyTable + '.' + @IdentifyingFieldColumn + ' FROM ' + @IdentifyingFieldForeignKeyTable + ' WHERE ' + 'd.' + @IdentifyingFieldForeignKey + ' = ' + @IdentifyingFieldForeignKeyTable + '.' + @IdentifyingFieldForeignKeyColumn  + ')'
 			END
 		
 		-- Get primary key columns for full outer join
