@@ -349,6 +349,8 @@ Public NotInheritable Class Configuration
             If String.IsNullOrWhiteSpace(id) Then
                 'Export_Profiles_Encrypted never existed. Add it.
                 optionsDal.AddOption(New OptionCriteria With {.OptionKey = "Export_Profiles_Encrypted", .OptionValue = "True"})
+            Else
+                optionsDal.SetOption(New OptionCriteria With {.OptionKey = "Export_Profiles_Encrypted", .OptionValue = "True"})
             End If
         End If
 
@@ -463,7 +465,7 @@ Public NotInheritable Class Configuration
             For i As Integer = 0 To encrypt_ids.Length - 1
                 Dim eid As String = encrypt_ids(i)
                 ol.AddRange((From o As OptionEntity In context.OptionEntities
-                             Where o.OptionKey.Equals(eid, StringComparison.OrdinalIgnoreCase)
+                             Where o.OptionKey.ToLower = eid.ToLower
                              Select o))
             Next
             For Each opt In ol
