@@ -59,9 +59,9 @@ Namespace Migrations
             ' Inserts the option when it is absent and otherwise forces its value back to 'True'.
             ' Either way, the option ends as 'True'.
             Sql("IF Not EXISTS (SELECT OptionKey FROM Options WHERE OptionKey = 'erec_add_labels_to_added_pages_in_recorder')BEGIN INSERT INTO Options (DeptID, UserID, OptionKey, OptionValue)VALUES (0,0,'erec_add_labels_to_added_pages_in_recorder','True') END ELSE BEGIN UPDATE [dbo].[Options] SET [OptionValue] = 'True' WHERE OptionKey = 'erec_add_labels_to_added_pages_in_recorder'END")
-            ' The column is non-null with default True, so every existing party row gets True in
-            ' both new columns.
-            AddColumn("dbo.MarriageParties", "NotHispanic", Function(c) c.Boolean(nullable:=False, defaultValue:=True))
+            ' The columns are non-null, so every existing party row gets False in NotHispanic and
+            ' True in ChoseNotToAnswerEthnicity.
+            AddColumn("dbo.MarriageParties", "NotHispanic", Function(c) c.Boolean(nullable:=False, defaultValue:=False))
             AddColumn("dbo.MarriageParties", "ChoseNotToAnswerEthnicity", Function(c) c.Boolean(nullable:=False, defaultValue:=True))
         End Sub
 
