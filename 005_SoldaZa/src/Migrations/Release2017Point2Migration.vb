@@ -168,7 +168,7 @@ Public NotInheritable Class Release2017Point2Migration
     End Sub
 
     Public Overrides Sub Down()
-        Sql("INSERT INTO Options (DeptID, UserID, OptionKey, OptionValue) VALUES (0,0,'caps_lock_on', 'False');")
+        Sql("IF NOT EXISTS (SELECT [OptionID] FROM [dbo].[Options] Where [OptionKey] = 'caps_lock_on') BEGIN INSERT INTO Options (DeptID, UserID, OptionKey, OptionValue) VALUES (0,0,'caps_lock_on', 'False'); END")
         Sql($"DELETE FROM [dbo].[Options] WHERE [OptionKey] = 'uppercase_documents'")
         Sql($"DELETE FROM [dbo].[Options] WHERE [OptionKey] = 'uppercase_receipts'")
         Sql($"DELETE FROM [dbo].[Options] WHERE [OptionKey] = 'uppercase_ml'")
@@ -214,8 +214,6 @@ Public NotInheritable Class Release2017Point2Migration
         DropTable("dbo.SourceReturnMethods")
         DropTable("dbo.Sources")
         DropTable("dbo.ReturnMethods")
-        DropForeignKey("dbo.Customers", "SourceTypeID", "dbo.Sources")
-        DropForeignKey("dbo.Customers", "ReturnMethodID", "dbo.ReturnMethods")
         DropColumn("dbo.Customers", "SourceTypeID")
         DropColumn("dbo.Customers", "ReturnMethodID")
         Sql($"DELETE FROM [dbo].[Keys] WHERE [KeyId] = 'bv_edit_images'")
