@@ -163,10 +163,10 @@ Public NotInheritable Class _2017_1
 
         DropColumn("GovernmentLots", "Description")
 
-        Sql("DELETE FROM WidgetCatalogWidgets WHERE CatalogID = (SELECT ID From WidgetCatalog WHERE Name = 'Statistics')")
-        Sql("DELETE FROM WidgetCatalog WHERE Name = 'Statistics'")
-        Sql("DELETE FROM UserDashboardWidgets WHERE WidgetID = (SELECT ID From Widgets WHERE Name = 'Submission Type Comparison')")
-        Sql("DELETE From Widgets WHERE Name = 'Submission Type Comparison'")
+        Sql("DELETE FROM WidgetCatalogWidgets WHERE CatalogID IN (SELECT ID From WidgetCatalog WHERE Name IN ('Statistics', 'Metrics'))")
+        Sql("DELETE FROM WidgetCatalog WHERE Name IN ('Statistics', 'Metrics')")
+        Sql("DELETE FROM UserDashboardWidgets WHERE WidgetID IN (SELECT ID From Widgets WHERE Name IN ('Submission Type Comparison', 'Recording Volume By Source'))")
+        Sql("DELETE From Widgets WHERE Name IN ('Submission Type Comparison', 'Recording Volume By Source')")
 
         Sql("IF EXISTS (SELECT [KeyID] FROM [dbo].[Keys] Where [KeyID] = 'manage_doc_classes') BEGIN" &
             " DELETE FROM [dbo].[Keys] WHERE [KeyID] = 'manage_doc_classes'" &
