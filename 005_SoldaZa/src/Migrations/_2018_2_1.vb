@@ -63,10 +63,10 @@ Namespace Migrations
 
             ' Each statement inserts one RoleKeys row per Roles row the SELECT returns, all
             ' carrying the same new KeyId.
-            Sql("INSERT INTO [dbo].[RoleKeys] ([RoleId], [KeyId]) SELECT RoleID, 'tl_transfer' FROM Roles WHERE EXISTS (SELECT 1 FROM RoleKeys WHERE RoleKeys.KeyId = 'tl_edit')")
-            Sql("INSERT INTO [dbo].[RoleKeys] ([RoleId], [KeyId]) SELECT RoleID, 'tl_duplicate' FROM Roles WHERE EXISTS (SELECT 1 FROM RoleKeys WHERE RoleKeys.KeyId = 'tl_edit')")
-            Sql("INSERT INTO [dbo].[RoleKeys] ([RoleId], [KeyId]) SELECT RoleID, 'tl_inlieuof' FROM Roles WHERE EXISTS (SELECT 1 FROM RoleKeys WHERE RoleKeys.KeyId = 'tl_edit')")
-            Sql("INSERT INTO [dbo].[RoleKeys] ([RoleId], [KeyId]) SELECT RoleID, 'tl_surrender' FROM Roles WHERE EXISTS (SELECT 1 FROM RoleKeys WHERE RoleKeys.KeyId = 'tl_edit')")
+            Sql("INSERT INTO [dbo].[RoleKeys] ([RoleId], [KeyId]) SELECT RoleID, 'tl_transfer' FROM Roles WHERE EXISTS (SELECT 1 FROM RoleKeys WHERE RoleKeys.KeyId = 'tl_edit' AND RoleKeys.RoleId = Roles.RoleID)")
+            Sql("INSERT INTO [dbo].[RoleKeys] ([RoleId], [KeyId]) SELECT RoleID, 'tl_duplicate' FROM Roles WHERE EXISTS (SELECT 1 FROM RoleKeys WHERE RoleKeys.KeyId = 'tl_edit' AND RoleKeys.RoleId = Roles.RoleID)")
+            Sql("INSERT INTO [dbo].[RoleKeys] ([RoleId], [KeyId]) SELECT RoleID, 'tl_inlieuof' FROM Roles WHERE EXISTS (SELECT 1 FROM RoleKeys WHERE RoleKeys.KeyId = 'tl_edit' AND RoleKeys.RoleId = Roles.RoleID)")
+            Sql("INSERT INTO [dbo].[RoleKeys] ([RoleId], [KeyId]) SELECT RoleID, 'tl_surrender' FROM Roles WHERE EXISTS (SELECT 1 FROM RoleKeys WHERE RoleKeys.KeyId = 'tl_edit' AND RoleKeys.RoleId = Roles.RoleID)")
         End Sub
 
         Public Overrides Sub Down()
