@@ -28,7 +28,11 @@ Public Class AlternateServiceWebBasedConnector
   ''' <summary>Closes the connection with the service.</summary>
   Public Overrides Sub Disconnect()
     If _erecordingService IsNot Nothing Then
-      _erecordingService.Close()
+      If _erecordingService.State = System.ServiceModel.CommunicationState.Faulted Then
+        _erecordingService.Abort()
+      Else
+        _erecordingService.Close()
+      End If
       With _erecordingService.InnerChannel
         .Close()
         .Dispose()
