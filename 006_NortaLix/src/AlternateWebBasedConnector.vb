@@ -32,12 +32,17 @@ Public Class AlternateWebBasedConnector
     Public Overrides Sub Disconnect()
         If _erecordingService IsNot Nothing Then
             ' Close throws if the client has faulted, and the inner channel steps are then
-            ' skipped.
-            _erecordingService.Close()
-            With _erecordingService.InnerChannel()
-                .Close()
-                .Dispose()
-            End With
+            ' skipped; the client is aborted before the exception propagates.
+            Try
+                _erecordingService.Close()
+                With _erecordingService.InnerChannel()
+                    .Close()
+                    .Dispose()
+                End With
+            Catch
+                _erecordingService.Abort()
+                Throw
+            End Try
         End If
     End Sub
 
