@@ -95,6 +95,11 @@ Public Class NortaLixTests
         validator.Validate(ERecordingServiceFixture.UserName, ERecordingServiceFixture.Password)
         Assert.True(plugin.CanConnect())
         Assert.Throws(Of System.Security.SecurityException)(Sub() validator.Validate(ERecordingServiceFixture.UserName, String.Empty))
+        ' Another caller, validated on its own thread, leaves this caller's credentials as they are.
+        Dim otherCaller As New Threading.Thread(Sub() Call New Authentication.UserAuthenticationValidator().Validate("other", "wrong"))
+        otherCaller.Start()
+        otherCaller.Join()
+        Assert.True(plugin.CanConnect())
     End Sub
 
 End Class

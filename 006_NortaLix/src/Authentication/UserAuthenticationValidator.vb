@@ -8,8 +8,8 @@ Namespace Authentication
 
 #Region "Member Variables."
 
-    Private Shared _userName As String = String.Empty
-    Private Shared _password As String = String.Empty
+    <ThreadStatic()> Private Shared _userName As String = String.Empty
+    <ThreadStatic()> Private Shared _password As String = String.Empty
 
 #End Region
 
@@ -18,14 +18,14 @@ Namespace Authentication
     ''' <summary>Credentials username of the authenticated user.</summary>
     Public Shared ReadOnly Property UserName As String
       Get
-        Return _userName
+        Return If(_userName, String.Empty)
       End Get
     End Property
 
     ''' <summary>Credentials password of the authenticated user.</summary>
     Public Shared ReadOnly Property Password As String
       Get
-        Return _password
+        Return If(_password, String.Empty)
       End Get
     End Property
 
