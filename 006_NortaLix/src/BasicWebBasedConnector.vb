@@ -31,7 +31,13 @@ Public Class BasicWebBasedConnector
     Public Overrides Sub Disconnect()
         ' Lets Disconnect run even when Connect never did.
         If _erecordingService IsNot Nothing Then
-            _erecordingService.Close()
+            Try
+                _erecordingService.Close()
+            Catch ex As CommunicationException
+                _erecordingService.Abort()
+            Catch ex As System.TimeoutException
+                _erecordingService.Abort()
+            End Try
             With _erecordingService.InnerChannel
                 .Close()
                 .Dispose()
