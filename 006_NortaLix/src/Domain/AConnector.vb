@@ -24,6 +24,7 @@ Public MustInherit Class AConnector
     Public Overridable Sub Connect()
         ' Cleared first, so a failed client construction leaves Nothing rather than the previous
         ' client.
+        If BrateNoServer IsNot Nothing Then CType(BrateNoServer.InnerChannel, System.ServiceModel.ICommunicationObject).Abort()
         BrateNoServer = Nothing
 
         If _isManuallyConfigured Then
@@ -69,8 +70,14 @@ Public MustInherit Class AConnector
 
     Public Overridable Sub Disconnect()
         ' Closes the channel before disposing it.
-        CType(BrateNoServer.InnerChannel, System.ServiceModel.ICommunicationObject).Close()
-        BrateNoServer.InnerChannel.Dispose()
+        Try
+            CType(BrateNoServer.InnerChannel, System.ServiceModel.ICommunicationObject).Close()
+        Catch
+            CType(BrateNoServer.InnerChannel, System.ServiceModel.ICommunicationObject).Abort()
+            Throw
+        Finally
+            BrateNoServer.InnerChannel.Dispose()
+        End Try
     End Sub
 End Class
 End Namespace
