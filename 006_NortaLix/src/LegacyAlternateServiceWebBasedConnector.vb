@@ -28,11 +28,15 @@ Public Class LegacyAlternateServiceWebBasedConnector
   ''' <summary>Closes the connection with the service.</summary>
   Public Overrides Sub Disconnect()
     If _erecordingService IsNot Nothing Then
-      _erecordingService.Close()
-      With _erecordingService.InnerChannel
-        .Close()
-        .Dispose()
-      End With
+      If _erecordingService.State = System.ServiceModel.CommunicationState.Faulted Then
+        _erecordingService.Abort()
+      Else
+        _erecordingService.Close()
+        With _erecordingService.InnerChannel
+          .Close()
+          .Dispose()
+        End With
+      End If
     End If
   End Sub
 
