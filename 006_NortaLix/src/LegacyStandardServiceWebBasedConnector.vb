@@ -28,11 +28,16 @@ Public Class LegacyStandardServiceWebBasedConnector
   ''' <summary>Closes the connection with the service.</summary>
   Public Overrides Sub Disconnect()
     If _erecordingService IsNot Nothing Then
-      _erecordingService.Close()
-      With _erecordingService.InnerChannel
-        .Close()
-        .Dispose()
-      End With
+      Try
+        _erecordingService.Close()
+        With _erecordingService.InnerChannel
+          .Close()
+          .Dispose()
+        End With
+      Catch
+        _erecordingService.Abort()
+        Throw
+      End Try
     End If
   End Sub
 
