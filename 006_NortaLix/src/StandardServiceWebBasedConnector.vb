@@ -28,11 +28,20 @@ Public Class StandardServiceWebBasedConnector
   ''' <summary>Closes the connection with the service.</summary>
   Public Overrides Sub Disconnect()
     If _erecordingService IsNot Nothing Then
-      _erecordingService.Close()
-      With _erecordingService.InnerChannel
-        .Close()
-        .Dispose()
-      End With
+      Try
+        _erecordingService.Close()
+        With _erecordingService.InnerChannel
+          .Close()
+          .Dispose()
+        End With
+      Catch ex As System.ServiceModel.CommunicationException
+        _erecordingService.Abort()
+      Catch ex As System.TimeoutException
+        _erecordingService.Abort()
+      Catch
+        _erecordingService.Abort()
+        Throw
+      End Try
     End If
   End Sub
 
