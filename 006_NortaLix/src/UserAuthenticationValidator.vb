@@ -2,20 +2,20 @@ Imports System.IdentityModel.Selectors
 Public Class UserAuthenticationValidator
     Inherits UserNamePasswordValidator
 
-    Private Shared _userName As String = String.Empty
-    Private Shared _password As String = String.Empty
+    <System.ThreadStatic()> Private Shared _userName As String = String.Empty
+    <System.ThreadStatic()> Private Shared _password As String = String.Empty
 
 
     Public Shared ReadOnly Property UserName() As String
         Get
-            Return _userName
+            Return If(_userName, String.Empty)
         End Get
     End Property
 
 
     Public Shared ReadOnly Property Password() As String
         Get
-            Return _password
+            Return If(_password, String.Empty)
         End Get
     End Property
 
