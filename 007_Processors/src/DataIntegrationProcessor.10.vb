@@ -29,18 +29,18 @@ Partial Public Class DataIntegrationProcessor
         ' has no branch here, so no file name is set for it.
         If _wizardData.Step2Choice = DataIntegrationWizardStep2Choice.AnalyzeOnly Then
             If _wizardData.Step1Choice = DataIntegrationWizardStep1Choice.DataAndImages Then
-                outputFileName = $"data_and_images_analyze_added_subdivisions_{StartTime.ToString("yyyyMMddhhmmss")}.txt"
+                outputFileName = $"data_and_images_analyze_added_subdivisions_{StartTime.ToString("yyyyMMddHHmmss")}.txt"
             Else
-                outputFileName = $"data_analyze_added_subdivisions_{StartTime.ToString("yyyyMMddhhmmss")}.txt"
+                outputFileName = $"data_analyze_added_subdivisions_{StartTime.ToString("yyyyMMddHHmmss")}.txt"
             End If
         ElseIf _wizardData.Step2Choice = DataIntegrationWizardStep2Choice.CreateNewDocuments Then
             If _wizardData.Step1Choice = DataIntegrationWizardStep1Choice.DataAndImages Then
-                outputFileName = $"{If(args.IsValidating, "data_and_images_create_validate_added_subdivisions", "data_and_images_create_added_subdivisions")}_{StartTime.ToString("yyyyMMddhhmmss")}.txt"
+                outputFileName = $"{If(args.IsValidating, "data_and_images_create_validate_added_subdivisions", "data_and_images_create_added_subdivisions")}_{StartTime.ToString("yyyyMMddHHmmss")}.txt"
             Else
-                outputFileName = $"{If(args.IsValidating, "data_create_validate_added_subdivisions", "data_create_added_subdivisions")}_{StartTime.ToString("yyyyMMddhhmmss")}.txt"
+                outputFileName = $"{If(args.IsValidating, "data_create_validate_added_subdivisions", "data_create_added_subdivisions")}_{StartTime.ToString("yyyyMMddHHmmss")}.txt"
             End If
         ElseIf _wizardData.Step2Choice = DataIntegrationWizardStep2Choice.UpdateExistingDocuments Then
-            outputFileName = $"{If(args.IsValidating, "data_update_validate_added_subdivisions", "data_update_added_subdivisions")}_{StartTime.ToString("yyyyMMddhhmmss")}.txt"
+            outputFileName = $"{If(args.IsValidating, "data_update_validate_added_subdivisions", "data_update_added_subdivisions")}_{StartTime.ToString("yyyyMMddHHmmss")}.txt"
         End If
 
         Dim outputFile = IO.Path.Combine(_wizardData.SharedSettings.OutputFileFolder, outputFileName)
@@ -81,20 +81,20 @@ Partial Public Class DataIntegrationProcessor
         Dim outputFileName = String.Empty
         If _wizardData.Step2Choice = DataIntegrationWizardStep2Choice.AnalyzeOnly Then
             If _wizardData.Step1Choice = DataIntegrationWizardStep1Choice.DataAndImages Then
-                outputFileName = $"{data_and_images_analyze_docs_found_file_name}_{StartTime.ToString("yyyyMMddhhmmss")}.txt"
+                outputFileName = $"{data_and_images_analyze_docs_found_file_name}_{StartTime.ToString("yyyyMMddHHmmss")}.txt"
             Else
-                outputFileName = $"{data_analyze_docs_found_file_name}_{StartTime.ToString("yyyyMMddhhmmss")}.txt"
+                outputFileName = $"{data_analyze_docs_found_file_name}_{StartTime.ToString("yyyyMMddHHmmss")}.txt"
             End If
         ElseIf _wizardData.Step2Choice = DataIntegrationWizardStep2Choice.CreateNewDocuments Then
             If _wizardData.Step1Choice = DataIntegrationWizardStep1Choice.DataAndImages Then
-                outputFileName = $"{If(args.IsValidating, data_and_images_validate_docs_not_created_file_name, data_and_images_docs_not_created_file_name)}_{StartTime.ToString("yyyyMMddhhmmss")}.txt"
+                outputFileName = $"{If(args.IsValidating, data_and_images_validate_docs_not_created_file_name, data_and_images_docs_not_created_file_name)}_{StartTime.ToString("yyyyMMddHHmmss")}.txt"
             Else
-                outputFileName = $"{If(args.IsValidating, data_validate_docs_not_created_file_name, data_docs_not_created_file_name)}_{StartTime.ToString("yyyyMMddhhmmss")}.txt"
+                outputFileName = $"{If(args.IsValidating, data_validate_docs_not_created_file_name, data_docs_not_created_file_name)}_{StartTime.ToString("yyyyMMddHHmmss")}.txt"
             End If
         ElseIf _wizardData.Step2Choice = DataIntegrationWizardStep2Choice.UpdateExistingDocuments Then
-            outputFileName = $"{If(args.IsValidating, data_validate_docs_updated_file_name, data_docs_updated_file_name)}_{StartTime.ToString("yyyyMMddhhmmss")}.txt"
+            outputFileName = $"{If(args.IsValidating, data_validate_docs_updated_file_name, data_docs_updated_file_name)}_{StartTime.ToString("yyyyMMddHHmmss")}.txt"
         ElseIf _wizardData.Step2Choice = DataIntegrationWizardStep2Choice.DeleteExistingDocuments Then
-            outputFileName = $"{If(args.IsValidating, data_validate_docs_deleted_file_name, data_docs_deleted_file_name)}_{StartTime.ToString("yyyyMMddhhmmss")}.txt"
+            outputFileName = $"{If(args.IsValidating, data_validate_docs_deleted_file_name, data_docs_deleted_file_name)}_{StartTime.ToString("yyyyMMddHHmmss")}.txt"
         End If
 
         Dim outputFile = IO.Path.Combine(_wizardData.SharedSettings.OutputFileFolder, outputFileName)
