@@ -25,23 +25,23 @@ Partial Public Class DataIntegrationProcessor
         ' matches, fileName stays empty.
         If _wizardData.Step2Choice = DataIntegrationWizardStep2Choice.Analyze Then
             If _wizardData.Step1Choice = DataIntegrationWizardStep1Choice.DataAndImages Then
-                fileName = String.Format("data_and_images_analyze_summary_{0}.txt", StartTime.ToString("yyyyMMddhhmmss"))
+                fileName = String.Format("data_and_images_analyze_summary_{0}.txt", StartTime.ToString("yyyyMMddHHmmss"))
             Else
-                fileName = String.Format("data_analyze_summary_{0}.txt", StartTime.ToString("yyyyMMddhhmmss"))
+                fileName = String.Format("data_analyze_summary_{0}.txt", StartTime.ToString("yyyyMMddHHmmss"))
             End If
         ElseIf _wizardData.Step2Choice = DataIntegrationWizardStep2Choice.Create Then
             If _wizardData.Step1Choice = DataIntegrationWizardStep1Choice.DataAndImages Then
                 ' Validation inserts "validate_" before "summary", giving for example
                 ' "data_and_images_create_validate_summary_{stamp}.txt".
-                fileName = String.Format("data_and_images_create_{0}summary_{1}.txt", If(args.IsValidating, "validate_", String.Empty), StartTime.ToString("yyyyMMddhhmmss"))
+                fileName = String.Format("data_and_images_create_{0}summary_{1}.txt", If(args.IsValidating, "validate_", String.Empty), StartTime.ToString("yyyyMMddHHmmss"))
             Else
-                fileName = String.Format("data_create_{0}summary_{1}.txt", If(args.IsValidating, "validate_", String.Empty), StartTime.ToString("yyyyMMddhhmmss"))
+                fileName = String.Format("data_create_{0}summary_{1}.txt", If(args.IsValidating, "validate_", String.Empty), StartTime.ToString("yyyyMMddHHmmss"))
             End If
         ElseIf _wizardData.Step2Choice = DataIntegrationWizardStep2Choice.Update Then
             ' Update and delete names do not depend on the step 1 choice.
-            fileName = String.Format("data_update_{0}summary_{1}.txt", If(args.IsValidating, "validate_", String.Empty), StartTime.ToString("yyyyMMddhhmmss"))
+            fileName = String.Format("data_update_{0}summary_{1}.txt", If(args.IsValidating, "validate_", String.Empty), StartTime.ToString("yyyyMMddHHmmss"))
         ElseIf _wizardData.Step2Choice = DataIntegrationWizardStep2Choice.Delete Then
-            fileName = String.Format("data_delete_{0}summary_{1}.txt", If(args.IsValidating, "validate_", String.Empty), StartTime.ToString("yyyyMMddhhmmss"))
+            fileName = String.Format("data_delete_{0}summary_{1}.txt", If(args.IsValidating, "validate_", String.Empty), StartTime.ToString("yyyyMMddHHmmss"))
         End If
 
         Dim writePath As String = Path.Combine(_wizardData.SharedSettings.OutputFileFolder, fileName)
