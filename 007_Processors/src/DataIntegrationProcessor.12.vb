@@ -13,30 +13,28 @@ Partial Public Class DataIntegrationProcessor
 	Private Sub _WriteDataNotFoundDocumentsResults(args As DataIntegrationWizardDataArgs, results As DataIntegrationWorkerReadFileResults)
 		' Nothing is written when there is no wizard data or no results.
 		If _wizardData IsNot Nothing AndAlso results IsNot Nothing Then
-			' For every choice, including delete, a report is written only when at least one
-			' document was not found in the system or source.
-			If results.Documents.Any(Function(item) Not item.WasFoundInSystemOrSource) Then
+			' A report is written when at least one document was not found in the system or
+			' source, or, for delete, when at least one document is not deleted.
+			If results.Documents.Any(Function(item) Not item.WasFoundInSystemOrSource) OrElse (_wizardData.Step2Choice = DataIntegrationWizardStep2Choice.StartDeleteData AndAlso results.Documents.Any(Function(item) Not item.WasOrWillBeDeleted)) Then
 				Dim fileName As String = String.Empty
 				If (_wizardData.Step2Choice = DataIntegrationWizardStep2Choice.StartCreateData) Then
 					If (_wizardData.Step1Choice = DataIntegrationWizardStep1Choice.DataAndImages) Then
-						' "hh" is the 12-hour hour with no AM/PM marker, so 02:05:09 and 14:05:09
-						' on the same day give the same stamp.
-						fileName = $"{data_and_images_validate_docs_not_found_file_name}_{StartTime.ToString("yyyyMMddhhmmss")}.txt"
+						fileName = $"{data_and_images_validate_docs_not_found_file_name}_{StartTime.ToString("yyyyMMddHHmmss")}.txt"
 					Else
-						fileName = $"{data_validate_docs_not_found_file_name}_{StartTime.ToString("yyyyMMddhhmmss")}.txt"
+						fileName = $"{data_validate_docs_not_found_file_name}_{StartTime.ToString("yyyyMMddHHmmss")}.txt"
 					End If
 				ElseIf (_wizardData.Step2Choice = DataIntegrationWizardStep2Choice.StartCreateBaseline) Then
 					If (_wizardData.Step1Choice = DataIntegrationWizardStep1Choice.DataAndImages) Then
 						' When creating a baseline, the documents not found are the ones that are,
 						' or would be, created.
-						fileName = $"{If(args.IsValidating, data_and_images_validate_docs_created_file_name, data_and_images_docs_created_file_name)}_{StartTime.ToString("yyyyMMddhhmmss")}.txt"
+						fileName = $"{If(args.IsValidating, data_and_images_validate_docs_created_file_name, data_and_images_docs_created_file_name)}_{StartTime.ToString("yyyyMMddHHmmss")}.txt"
 					Else
-						fileName = $"{If(args.IsValidating, data_validate_docs_created_file_name, data_docs_created_file_name)}_{StartTime.ToString("yyyyMMddhhmmss")}.txt"
+						fileName = $"{If(args.IsValidating, data_validate_docs_created_file_name, data_docs_created_file_name)}_{StartTime.ToString("yyyyMMddHHmmss")}.txt"
 					End If
 				ElseIf (_wizardData.Step2Choice = DataIntegrationWizardStep2Choice.StartUpdateData) Then
-					fileName = $"{If(args.IsValidating, data_validate_docs_not_updated_file_name, data_docs_not_updated_file_name)}_{StartTime.ToString("yyyyMMddhhmmss")}.txt"
+					fileName = $"{If(args.IsValidating, data_validate_docs_not_updated_file_name, data_docs_not_updated_file_name)}_{StartTime.ToString("yyyyMMddHHmmss")}.txt"
 				ElseIf (_wizardData.Step2Choice = DataIntegrationWizardStep2Choice.StartDeleteData) Then
-					fileName = $"{If(args.IsValidating, data_validate_docs_not_deleted_file_name, data_docs_not_deleted_file_name)}_{StartTime.ToString("yyyyMMddhhmmss")}.txt"
+					fileName = $"{If(args.IsValidating, data_validate_docs_not_deleted_file_name, data_docs_not_deleted_file_name)}_{StartTime.ToString("yyyyMMddHHmmss")}.txt"
 				End If
 				Dim filePath As String = Path.Combine(_wizardData.SharedSettings.OutputFileFolder, fileName)
 				Dim builder = New StringBuilder()
@@ -77,7 +75,7 @@ Partial Public Class DataIntegrationProcessor
 					Next
 					' The delete report creates or overwrites the file.
 					File.WriteAllText(filePath, builder.ToString)
-				Else
+				ElseIf Not String.IsNullOrEmpty(fileName) Then
 					' The file must already exist under the same name and StartTime, or
 					' ReadAllText throws. The summary goes before its existing text.
 					Dim contents As String = File.ReadAllText(filePath)
