@@ -49,7 +49,7 @@ Partial Public Class DataIntegrationProcessor
 
                 ' All reports from one run share StartTime, so their 14-digit suffixes match.
                 ' WriteAllText overwrites any file with the same name.
-                Dim OutputFile As String = $"{FileName}_{StartTime.ToString("yyyyMMddhhmmss")}.txt"
+                Dim OutputFile As String = $"{FileName}_{StartTime.ToString("yyyyMMddHHmmss")}.txt"
                 Dim FileLocation = Path.Combine(_wizardData.SharedSettings.OutputFileFolder, OutputFile)
                 Dim FileContent As New StringBuilder()
 
@@ -89,7 +89,7 @@ Partial Public Class DataIntegrationProcessor
                     End If
                 End If
 
-                Dim OutputFile As String = $"{FileName}_{StartTime.ToString("yyyyMMddhhmmss")}.txt"
+                Dim OutputFile As String = $"{FileName}_{StartTime.ToString("yyyyMMddHHmmss")}.txt"
 
                 Dim FileLocation = Path.Combine(_wizardData.SharedSettings.OutputFileFolder, OutputFile)
                 Dim FileContent As New StringBuilder()
