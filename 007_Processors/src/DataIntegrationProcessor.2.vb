@@ -53,10 +53,10 @@ Partial Public Class DataIntegrationProcessor
                         fileName = images_attach_docs_found_in_document_pro_file_name
                     End If
                 End If
-                ' "hh" is the 12-hour clock, so the stamp does not tell morning from
-                ' afternoon. Every call using the same StartTime appends to one file, one
+                ' "HH" is the 24-hour clock, so the stamp tells morning from afternoon.
+                ' Every call using the same StartTime appends to one file, one
                 ' document number per line.
-                Dim actualFileNameWithDate As String = String.Format("{0}_{1}.txt", fileName, StartTime.ToString("yyyyMMddhhmmss"))
+                Dim actualFileNameWithDate As String = String.Format("{0}_{1}.txt", fileName, StartTime.ToString("yyyyMMddHHmmss"))
                 Dim outputFile = Path.Combine(_wizardData.SharedSettings.OutputFileFolder, actualFileNameWithDate)
                 Dim str = New List(Of String)
                 str.Add(documentNumber)
@@ -105,7 +105,7 @@ Partial Public Class DataIntegrationProcessor
                     fileName = images_attach_docs_found_in_data_file_file_name
                 End If
             End If
-            Dim actualFileNameWithDate As String = String.Format("{0}_{1}.txt", fileName, StartTime.ToString("yyyyMMddhhmmss"))
+            Dim actualFileNameWithDate As String = String.Format("{0}_{1}.txt", fileName, StartTime.ToString("yyyyMMddHHmmss"))
             Dim outputFile = Path.Combine(_wizardData.SharedSettings.OutputFileFolder, actualFileNameWithDate)
             Dim str = New List(Of String)
             str.Add(documentNumber)
@@ -128,7 +128,7 @@ Partial Public Class DataIntegrationProcessor
             If _wizardData.Step1Choice = DataIntegrationWizardStep1Choice.CurrentProcessor AndAlso _wizardData.Step2Choice = DataIntegrationWizardStep2Choice.Analyze Then
                 ' This name ignores isValidating and is written only in analyze mode with the
                 ' current processor.
-                Dim actualFileNameWithDate As String = String.Format("images_analyze_docs_not_found_in_document_pro_{0}.txt", StartTime.ToString("yyyyMMddhhmmss"))
+                Dim actualFileNameWithDate As String = String.Format("images_analyze_docs_not_found_in_document_pro_{0}.txt", StartTime.ToString("yyyyMMddHHmmss"))
                 Dim outputFile = Path.Combine(_wizardData.SharedSettings.OutputFileFolder, actualFileNameWithDate)
                 Dim str = New List(Of String)
                 str.Add(documentNumber)
@@ -166,7 +166,7 @@ Partial Public Class DataIntegrationProcessor
                 End If
             End If
 
-            Dim actualFileNameWithDate As String = String.Format("{0}_{1}.txt", fileName, StartTime.ToString("yyyyMMddhhmmss"))
+            Dim actualFileNameWithDate As String = String.Format("{0}_{1}.txt", fileName, StartTime.ToString("yyyyMMddHHmmss"))
             Dim outputFile = Path.Combine(_wizardData.SharedSettings.OutputFileFolder, actualFileNameWithDate)
             Dim str = New List(Of String)
             str.Add(documentNumber)
