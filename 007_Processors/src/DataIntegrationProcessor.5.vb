@@ -42,7 +42,7 @@ Partial Public Class DataIntegrationProcessor
 
         ' The validate_ prefix keeps validation reports apart from real-run reports. All files
         ' from one run share the StartTime stamp.
-        Dim shortFileName As String = $"images_create_{If(validationOnly, "validate_", String.Empty)}summary_{StartTime.ToString("yyyyMMddhhmmss")}.txt"
+        Dim shortFileName As String = $"images_create_{If(validationOnly, "validate_", String.Empty)}summary_{StartTime.ToString("yyyyMMddHHmmss")}.txt"
         Dim fileName As String = IO.Path.Combine(_wizardData.SharedSettings.OutputFileFolder, shortFileName)
 
         Dim sb As New Text.StringBuilder
@@ -92,7 +92,7 @@ Partial Public Class DataIntegrationProcessor
         If _imagesOnlyCreateNewResults Is Nothing OrElse _wizardData Is Nothing Then _
                     Exit Sub
 
-        Dim shortFileName As String = $"images_create_{If(validationOnly, "validate_", String.Empty)}docs_created_{StartTime.ToString("yyyyMMddhhmmss")}.txt"
+        Dim shortFileName As String = $"images_create_{If(validationOnly, "validate_", String.Empty)}docs_created_{StartTime.ToString("yyyyMMddHHmmss")}.txt"
         Dim fileName As String = IO.Path.Combine(_wizardData.SharedSettings.OutputFileFolder, shortFileName)
 
         Dim sb As New Text.StringBuilder
@@ -124,7 +124,7 @@ Partial Public Class DataIntegrationProcessor
         If _imagesOnlyCreateNewResults Is Nothing OrElse _wizardData Is Nothing Then _
                     Exit Sub
 
-        Dim shortFileName As String = $"images_create_{If(validationOnly, "validate_", String.Empty)}docs_not_created_{StartTime.ToString("yyyyMMddhhmmss")}.txt"
+        Dim shortFileName As String = $"images_create_{If(validationOnly, "validate_", String.Empty)}docs_not_created_{StartTime.ToString("yyyyMMddHHmmss")}.txt"
         Dim fileName As String = IO.Path.Combine(_wizardData.SharedSettings.OutputFileFolder, shortFileName)
 
         Dim notCreated = _imagesOnlyCreateNewResults.NonSequentialPages.Where(Function(item) Not item.DocumentCreated).OrderBy(Function(item) item.DocumentNumber).ToList()
@@ -165,7 +165,7 @@ Partial Public Class DataIntegrationProcessor
         If _imagesOnlyCreateNewResults Is Nothing OrElse _wizardData Is Nothing Then _
                     Exit Sub
 
-        Dim shortFileName As String = $"images_create_{If(validationOnly, "validate_", String.Empty)}non_sequential_pages_{StartTime.ToString("yyyyMMddhhmmss")}.txt"
+        Dim shortFileName As String = $"images_create_{If(validationOnly, "validate_", String.Empty)}non_sequential_pages_{StartTime.ToString("yyyyMMddHHmmss")}.txt"
         Dim fileName As String = IO.Path.Combine(_wizardData.SharedSettings.OutputFileFolder, shortFileName)
 
         Dim sb As New Text.StringBuilder
@@ -198,7 +198,7 @@ Partial Public Class DataIntegrationProcessor
                     Exit Sub
 
         Dim validationOnly As Boolean = args.IsValidating
-        Dim shortFileName As String = $"images_attach_{If(validationOnly, "validate_", String.Empty)}summary_{StartTime.ToString("yyyyMMddhhmmss")}.txt"
+        Dim shortFileName As String = $"images_attach_{If(validationOnly, "validate_", String.Empty)}summary_{StartTime.ToString("yyyyMMddHHmmss")}.txt"
         Dim fileName As String = IO.Path.Combine(_wizardData.SharedSettings.OutputFileFolder, shortFileName)
 
         Dim documents = _imagesOnlyAttachToExistingResults.DocumentsFromImages.Where(Function(item) Not String.IsNullOrWhiteSpace(item.DocumentNumber)).ToList()
@@ -229,7 +229,7 @@ Partial Public Class DataIntegrationProcessor
         If _imagesOnlyAttachToExistingResults IsNot Nothing AndAlso _wizardData IsNot Nothing Then
 
             Dim shortFileName As String =
-                    $"images_attach_{If(validationOnly, "validate_", String.Empty)}images_added_{StartTime.ToString("yyyyMMddhhmmss")}.txt"
+                    $"images_attach_{If(validationOnly, "validate_", String.Empty)}images_added_{StartTime.ToString("yyyyMMddHHmmss")}.txt"
             Dim fileName As String = IO.Path.Combine(_wizardData.SharedSettings.OutputFileFolder, shortFileName)
 
             Dim sb As New Text.StringBuilder
