@@ -26,7 +26,7 @@ Partial Public Class DataIntegrationProcessor
         ' When there are no results or no wizard data, no file is created.
         If _imagesOnlyAttachToExistingResults Is Nothing OrElse _wizardData Is Nothing Then Return
 
-        Dim fileName As String = $"images_attach_{If(validationOnly, "validate_", String.Empty )}images_not_added_{StartTime.ToString("yyyyMMddhhmmss")}.txt"
+        Dim fileName As String = $"images_attach_{If(validationOnly, "validate_", String.Empty )}images_not_added_{StartTime.ToString("yyyyMMddHHmmss")}.txt"
         Dim filePath As String = Path.Combine(_wizardData.SharedSettings.OutputFileFolder, fileName)
         Dim sb As New StringBuilder
 
