@@ -422,6 +422,21 @@ Public Class ImageProcessorsTests
         Assert.Equal(2, progress.Count)
     End Sub
 
+    ''' <summary>Every page of a multipage TIFF gets its annotations burned into the copy.</summary>
+    <Fact>
+    Public Sub WriteAnnotationDataToFileBurnsEveryPageOfAMultipageTiff()
+        Dim folder As String = _NewFolder()
+        Dim page As String() = Enumerable.Repeat("########", 8).ToArray()
+        _WriteTiff(Path.Combine(folder, "in", "pages.tif"), Compression.NONE, 200, {page, page},
+                   "<x:xmpmeta xmlns:x=""adobe:ns:meta/""><Annotations><RectangleData><Location>0,0</Location><Size>4,2</Size><Fill>#FFFFFF</Fill></RectangleData></Annotations></x:xmpmeta>")
+
+        Call New ImageProcessor(ConnectionString).WriteAnnotationDataToFile(Path.Combine(folder, "in"), folder, AnnotationExtractOutputFormats.PipeDelimited)
+
+        Using burned As Tiff = Tiff.Open(Path.Combine(folder, "in", "pages.tif.IXROLIA"), "r")
+            Assert.Equal(2, burned.NumberOfDirectories())
+        End Using
+    End Sub
+
 #End Region
 
 End Class

@@ -269,11 +269,11 @@ Public Class ImageProcessor
                     If _annotationWriterIsCancelling Then Exit For
                     Try
 
-                        Dim annotateViewer As New AnnotateViewer()
+                        Using annotateViewer As New AnnotateViewer()
                         Dim tiffFile As New TiffFile()
                         Dim img As New Annotation()
                         Dim layersWithAnnotations As New List(Of LayerAnnotation)
-                        Using tiffReadStream As New FileStream(tiffFileInfo.FullName, FileMode.Open)
+                        Using tiffReadStream As New FileStream(tiffFileInfo.FullName, FileMode.Open, FileAccess.Read)
                             tiffFile.Read(tiffReadStream)
                             Dim imageCount As Integer = tiffFile.Images.Count
                             For i As Integer = 0 To imageCount - 1
@@ -405,7 +405,7 @@ Public Class ImageProcessor
                                             Dim layerAnnotations As LayerAnnotation = layersWithAnnotations(frame)
                                             .Images.Add(documentImage)
                                             .Image = documentImage
-                                            .Annotations.Layers.Insert(frame, layerAnnotations)
+                                            .Annotations.Layers.Add(layerAnnotations)
                                             .Annotations.CurrentLayer = layerAnnotations
                                             .Burn() 'burn all the annotations into the image plus additional annotations to replace
                                         Next
@@ -416,6 +416,7 @@ Public Class ImageProcessor
                                 End Using
                             End Using
                         End If
+                        End Using
                     Catch ex As Exception
                         ' A failing file is logged with its message and the loop moves on to the
                         ' next file.
