@@ -405,7 +405,7 @@ Partial Public Class DataIntegrationProcessor
                     End If
 
                     Dim fileName As String =
-                            String.Format("{0}_{1}.txt", typeDescription, StartTime.ToString("yyyyMMddhhmmss"))
+                            String.Format("{0}_{1}.txt", typeDescription, StartTime.ToString("yyyyMMddHHmmss"))
                     Dim fileNameAndPath As String = Path.Combine(_wizardData.SharedSettings.OutputFileFolder, fileName)
                     Dim documentsFoundInDocuProTextToWrite As New StringBuilder()
                     ' Tags are stripped non-greedily so the header is plain text;
@@ -440,7 +440,7 @@ Partial Public Class DataIntegrationProcessor
 
 
                     Dim fileName As String =
-                            String.Format("{0}_{1}.txt", typeDescription, StartTime.ToString("yyyyMMddhhmmss"))
+                            String.Format("{0}_{1}.txt", typeDescription, StartTime.ToString("yyyyMMddHHmmss"))
                     Dim fileNameAndPath As String = Path.Combine(_wizardData.SharedSettings.OutputFileFolder, fileName)
                     Dim documentsFoundInDataFileTextToWrite As New StringBuilder()
                     Dim newBase As String = Regex.Replace(GetFormattedReviewText(args.BaseTitle, args.SecondaryTitle, args.ConnectionText, True), "<.*?>", String.Empty)
@@ -466,7 +466,7 @@ Partial Public Class DataIntegrationProcessor
             If results.ImagesWithInvalidFileNameFormats.Any() Then
 
                 Dim fileName As String = String.Format("images_analyze_invalid_file_formats_{0}.txt",
-                                                       StartTime.ToString("yyyyMMddhhmmss"))
+                                                       StartTime.ToString("yyyyMMddHHmmss"))
                 Dim fileNameAndPath As String = Path.Combine(_wizardData.SharedSettings.OutputFileFolder, fileName)
                 Dim totalImagesWithInvalidFileNameFormatTextToWrite As New StringBuilder()
                 Dim newBase As String = Regex.Replace(GetFormattedReviewText(args.BaseTitle, args.SecondaryTitle, args.ConnectionText, True), "<.*?>", String.Empty)

@@ -35,7 +35,7 @@ Partial Public Class DataIntegrationProcessor
         If results Is Nothing OrElse _wizardData Is Nothing Then Return
         ' StartTime is fixed for the run, so every report from one run shares this suffix.
         ' WriteAllText overwrites any earlier file with the same name.
-        Dim fileName = $"images_analyze_summary_{StartTime.ToString("yyyyMMddhhmmss")}.txt"
+        Dim fileName = $"images_analyze_summary_{StartTime.ToString("yyyyMMddHHmmss")}.txt"
         Dim outputFile = Path.Combine(_wizardData.SharedSettings.OutputFileFolder, fileName)
         Dim sb = New StringBuilder
         ' The lazy pattern removes each tag on its own. For example, "<b>Images</b> run"
@@ -86,7 +86,7 @@ Partial Public Class DataIntegrationProcessor
         ' When there are no non-sequential documents, no file is created, so an older file
         ' with the same name is left as it was.
         If results.NonSequentialPages.Any Then
-            Dim fileName = $"images_analyze_non_sequential_pages_{StartTime.ToString("yyyyMMddhhmmss")}.txt"
+            Dim fileName = $"images_analyze_non_sequential_pages_{StartTime.ToString("yyyyMMddHHmmss")}.txt"
             Dim outputFile = Path.Combine(_wizardData.SharedSettings.OutputFileFolder, fileName)
 
             Dim sb = New StringBuilder
@@ -126,7 +126,7 @@ Partial Public Class DataIntegrationProcessor
         ' nothing is touched.
         If _wizardData.Step1Choice = DataIntegrationWizardStep1Choice.RETRIEVE_DOCUMENTS_FROM_DOCUMENT_PRO AndAlso
             results.DocumentsNotFoundInDocumentPro.Any Then
-            Dim fileName = $"images_analyze_docs_not_found_in_document_pro_{StartTime.ToString("yyyyMMddhhmmss")}.txt"
+            Dim fileName = $"images_analyze_docs_not_found_in_document_pro_{StartTime.ToString("yyyyMMddHHmmss")}.txt"
             Dim outputFile = Path.Combine(_wizardData.SharedSettings.OutputFileFolder, fileName)
             Dim sb = New StringBuilder
             Dim processText =
@@ -167,7 +167,7 @@ Partial Public Class DataIntegrationProcessor
             ' The name is built the same way as in the other reports: the title, an
             ' underscore, the run timestamp, then ".txt".
             Dim fileName = String.Format("{0}_{1}.txt",
-                                             fileNameTitle, StartTime.ToString("yyyyMMddhhmmss"))
+                                             fileNameTitle, StartTime.ToString("yyyyMMddHHmmss"))
             Dim outputFile =
                     Path.Combine(
                         _wizardData.SharedSettings.OutputFileFolder,
@@ -216,7 +216,7 @@ Partial Public Class DataIntegrationProcessor
         If _wizardData Is Nothing OrElse results Is Nothing Then Return
         ' A duplicates file exists only when at least one duplicate was found.
         If results.DuplicateSourceFiles.Any Then
-            Dim fileName = $"images_analyze_duplicate_source_files_{StartTime.ToString("yyyyMMddhhmmss")}.txt"
+            Dim fileName = $"images_analyze_duplicate_source_files_{StartTime.ToString("yyyyMMddHHmmss")}.txt"
             Dim outputFile = Path.Combine(_wizardData.SharedSettings.OutputFileFolder, fileName)
 
             Dim sb = New StringBuilder

@@ -630,19 +630,18 @@ Partial Public Class DataIntegrationProcessor
             If _wizardData.Step1Choice = DataIntegrationWizardStep1Choice.DataAndImages Then
 
                 ' StartTime is fixed for the run, so all rows with the same outcome share one
-                ' file. "hh" is the 12-hour clock: a run started at 14:05:09 carries 020509, the
-                ' same as one started at 02:05:09.
-                outputFileName = String.Format("{0}_{1}.txt", If(existsInDocumentPro, data_and_images_analyze_docs_found_file_name, data_and_images_validate_docs_not_found_file_name), StartTime.ToString("yyyyMMddhhmmss"))
+                ' file.
+                outputFileName = String.Format("{0}_{1}.txt", If(existsInDocumentPro, data_and_images_analyze_docs_found_file_name, data_and_images_validate_docs_not_found_file_name), StartTime.ToString("yyyyMMddHHmmss"))
             Else
 
-                outputFileName = String.Format("{0}_{1}.txt", If(existsInDocumentPro, data_analyze_docs_found_file_name, data_validate_docs_not_found_file_name), StartTime.ToString("yyyyMMddhhmmss"))
+                outputFileName = String.Format("{0}_{1}.txt", If(existsInDocumentPro, data_analyze_docs_found_file_name, data_validate_docs_not_found_file_name), StartTime.ToString("yyyyMMddHHmmss"))
             End If
         ElseIf _wizardData.Step2Choice = DataIntegrationWizardStep2Choice.UpdateExistingDocument Then
 
             If isValidating Then
-                outputFileName = String.Format("{0}_{1}.txt", If(existsInDocumentPro, data_validate_docs_updated_file_name, data_validate_docs_not_updated_file_name), StartTime.ToString("yyyyMMddhhmmss"))
+                outputFileName = String.Format("{0}_{1}.txt", If(existsInDocumentPro, data_validate_docs_updated_file_name, data_validate_docs_not_updated_file_name), StartTime.ToString("yyyyMMddHHmmss"))
             Else
-                outputFileName = String.Format("{0}_{1}.txt", If(existsInDocumentPro, data_docs_updated_file_name, data_docs_not_updated_file_name), StartTime.ToString("yyyyMMddhhmmss"))
+                outputFileName = String.Format("{0}_{1}.txt", If(existsInDocumentPro, data_docs_updated_file_name, data_docs_not_updated_file_name), StartTime.ToString("yyyyMMddHHmmss"))
             End If
         ElseIf _wizardData.Step2Choice = DataIntegrationWizardStep2Choice.CreateNewDocument Then
 
@@ -656,17 +655,17 @@ Partial Public Class DataIntegrationProcessor
                 If isValidating Then
                     ' For create, an existing number goes to a "not_created" list and a new one to
                     ' a "created" list. Update does the opposite, where found means "updated".
-                    outputFileName = String.Format("{0}_{1}.txt", If(existsInDocumentPro, data_and_images_validate_docs_not_created_file_name, data_and_images_validate_docs_created_file_name), StartTime.ToString("yyyyMMddhhmmss"))
+                    outputFileName = String.Format("{0}_{1}.txt", If(existsInDocumentPro, data_and_images_validate_docs_not_created_file_name, data_and_images_validate_docs_created_file_name), StartTime.ToString("yyyyMMddHHmmss"))
                 Else
-                    outputFileName = String.Format("{0}_{1}.txt", If(existsInDocumentPro, data_and_images_docs_not_created_file_name, data_and_images_docs_created_file_name), StartTime.ToString("yyyyMMddhhmmss"))
+                    outputFileName = String.Format("{0}_{1}.txt", If(existsInDocumentPro, data_and_images_docs_not_created_file_name, data_and_images_docs_created_file_name), StartTime.ToString("yyyyMMddHHmmss"))
                 End If
             Else
 
                 If isValidating Then
-                    outputFileName = String.Format("{0}_{1}.txt", If(existsInDocumentPro, data_validate_docs_not_created_file_name, data_validate_docs_created_file_name), StartTime.ToString("yyyyMMddhhmmss"))
+                    outputFileName = String.Format("{0}_{1}.txt", If(existsInDocumentPro, data_validate_docs_not_created_file_name, data_validate_docs_created_file_name), StartTime.ToString("yyyyMMddHHmmss"))
                 Else
 
-                    outputFileName = String.Format("{0}_{1}.txt", If(existsInDocumentPro, data_docs_not_created_file_name, data_docs_created_file_name), StartTime.ToString("yyyyMMddhhmmss"))
+                    outputFileName = String.Format("{0}_{1}.txt", If(existsInDocumentPro, data_docs_not_created_file_name, data_docs_created_file_name), StartTime.ToString("yyyyMMddHHmmss"))
                 End If
             End If
         End If

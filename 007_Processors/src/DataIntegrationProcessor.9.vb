@@ -280,7 +280,7 @@ Partial Public Class DataIntegrationProcessor
                 ' The 14-digit stamp comes from StartTime, so every report of one run shares
                 ' the suffix. File.WriteAllText overwrites a file that already has the same
                 ' name.
-                Dim fileName As String = $"{reportName}_{Me.StartTime.ToString("yyyyMMddhhmmss")}.txt"
+                Dim fileName As String = $"{reportName}_{Me.StartTime.ToString("yyyyMMddHHmmss")}.txt"
                 Dim filePath As String = Path.Combine(Me._wizardData.SharedSettings.OutputFileFolder, fileName)
 
                 Dim reportText As New StringBuilder()
@@ -314,28 +314,28 @@ Partial Public Class DataIntegrationProcessor
                 Dim fileName As String = Nothing
                 If _wizardData.Step2Choice = DataIntegrationWizardStep2Choice.SkipData Then
                     If _wizardData.Step1Choice = DataIntegrationWizardStep1Choice.DataAndImages Then
-                        fileName = $"data_and_images_analyze_invalid_data_{Me.StartTime.ToString("yyyyMMddhhmmss")}.txt"
+                        fileName = $"data_and_images_analyze_invalid_data_{Me.StartTime.ToString("yyyyMMddHHmmss")}.txt"
                     ElseIf _wizardData.Step1Choice = DataIntegrationWizardStep1Choice.DataOnly Then
-                        fileName = $"data_analyze_invalid_data_{Me.StartTime.ToString("yyyyMMddhhmmss")}.txt"
+                        fileName = $"data_analyze_invalid_data_{Me.StartTime.ToString("yyyyMMddHHmmss")}.txt"
                     End If
                 ElseIf _wizardData.Step2Choice = DataIntegrationWizardStep2Choice.UpdateData Then
                     If args.IsValidating Then
-                        fileName = $"data_update_validate_invalid_data_{Me.StartTime.ToString("yyyyMMddhhmmss")}.txt"
+                        fileName = $"data_update_validate_invalid_data_{Me.StartTime.ToString("yyyyMMddHHmmss")}.txt"
                     Else
-                        fileName = $"data_update_invalid_data_{Me.StartTime.ToString("yyyyMMddhhmmss")}.txt"
+                        fileName = $"data_update_invalid_data_{Me.StartTime.ToString("yyyyMMddHHmmss")}.txt"
                     End If
                 ElseIf _wizardData.Step2Choice = DataIntegrationWizardStep2Choice.CreateDocuments Then
                     If _wizardData.Step1Choice = DataIntegrationWizardStep1Choice.DataAndImages Then
                         If args.IsValidating Then
-                            fileName = $"data_and_images_create_validate_invalid_data_{Me.StartTime.ToString("yyyyMMddhhmmss")}.txt"
+                            fileName = $"data_and_images_create_validate_invalid_data_{Me.StartTime.ToString("yyyyMMddHHmmss")}.txt"
                         Else
-                            fileName = $"data_and_images_create_invalid_data_{Me.StartTime.ToString("yyyyMMddhhmmss")}.txt"
+                            fileName = $"data_and_images_create_invalid_data_{Me.StartTime.ToString("yyyyMMddHHmmss")}.txt"
                         End If
                     ElseIf _wizardData.Step1Choice = DataIntegrationWizardStep1Choice.DataOnly Then
                         If args.IsValidating Then
-                            fileName = $"data_create_validate_invalid_data_{Me.StartTime.ToString("yyyyMMddhhmmss")}.txt"
+                            fileName = $"data_create_validate_invalid_data_{Me.StartTime.ToString("yyyyMMddHHmmss")}.txt"
                         Else
-                            fileName = $"data_create_invalid_data_{Me.StartTime.ToString("yyyyMMddhhmmss")}.txt"
+                            fileName = $"data_create_invalid_data_{Me.StartTime.ToString("yyyyMMddHHmmss")}.txt"
                         End If
                     End If
                 End If
@@ -371,28 +371,28 @@ Partial Public Class DataIntegrationProcessor
                 Dim fileName As String = Nothing
                 If _wizardData.Step2Choice = DataIntegrationWizardStep2Choice.SkipData Then
                     If _wizardData.Step1Choice = DataIntegrationWizardStep1Choice.DataAndImages Then
-                        fileName = $"data_and_images_analyze_truncated_fields_{Me.StartTime.ToString("yyyyMMddhhmmss")}.txt"
+                        fileName = $"data_and_images_analyze_truncated_fields_{Me.StartTime.ToString("yyyyMMddHHmmss")}.txt"
                     Else
-                        fileName = $"data_analyze_truncated_fields_{Me.StartTime.ToString("yyyyMMddhhmmss")}.txt"
+                        fileName = $"data_analyze_truncated_fields_{Me.StartTime.ToString("yyyyMMddHHmmss")}.txt"
                     End If
                 ElseIf _wizardData.Step2Choice = DataIntegrationWizardStep2Choice.UpdateData Then
                     If args.IsValidating Then
-                        fileName = $"data_update_validate_truncated_fields_{Me.StartTime.ToString("yyyyMMddhhmmss")}.txt"
+                        fileName = $"data_update_validate_truncated_fields_{Me.StartTime.ToString("yyyyMMddHHmmss")}.txt"
                     Else
-                        fileName = $"data_update_truncated_fields_{Me.StartTime.ToString("yyyyMMddhhmmss")}.txt"
+                        fileName = $"data_update_truncated_fields_{Me.StartTime.ToString("yyyyMMddHHmmss")}.txt"
                     End If
                 ElseIf _wizardData.Step2Choice = DataIntegrationWizardStep2Choice.CreateDocuments Then
                     If _wizardData.Step1Choice = DataIntegrationWizardStep1Choice.DataAndImages Then
                         If args.IsValidating Then
-                            fileName = $"data_and_images_create_validate_truncated_fields_{Me.StartTime.ToString("yyyyMMddhhmmss")}.txt"
+                            fileName = $"data_and_images_create_validate_truncated_fields_{Me.StartTime.ToString("yyyyMMddHHmmss")}.txt"
                         Else
-                            fileName = $"data_and_images_create_truncated_fields_{Me.StartTime.ToString("yyyyMMddhhmmss")}.txt"
+                            fileName = $"data_and_images_create_truncated_fields_{Me.StartTime.ToString("yyyyMMddHHmmss")}.txt"
                         End If
                     ElseIf _wizardData.Step1Choice = DataIntegrationWizardStep1Choice.DataOnly Then
                         If args.IsValidating Then
-                            fileName = $"data_create_validate_truncated_fields_{Me.StartTime.ToString("yyyyMMddhhmmss")}.txt"
+                            fileName = $"data_create_validate_truncated_fields_{Me.StartTime.ToString("yyyyMMddHHmmss")}.txt"
                         Else
-                            fileName = $"data_create_truncated_fields_{Me.StartTime.ToString("yyyyMMddhhmmss")}.txt"
+                            fileName = $"data_create_truncated_fields_{Me.StartTime.ToString("yyyyMMddHHmmss")}.txt"
                         End If
                     End If
                 End If
@@ -428,18 +428,18 @@ Partial Public Class DataIntegrationProcessor
 
             If _wizardData.Step2Choice = DataIntegrationWizardStep2Choice.SkipData Then
                 If _wizardData.Step1Choice = DataIntegrationWizardStep1Choice.DataAndImages Then
-                    reportName = $"data_and_images_analyze_added_cities_{Me.StartTime.ToString("yyyyMMddhhmmss")}.txt"
+                    reportName = $"data_and_images_analyze_added_cities_{Me.StartTime.ToString("yyyyMMddHHmmss")}.txt"
                 Else
-                    reportName = $"data_analyze_added_cities_{Me.StartTime.ToString("yyyyMMddhhmmss")}.txt"
+                    reportName = $"data_analyze_added_cities_{Me.StartTime.ToString("yyyyMMddHHmmss")}.txt"
                 End If
             ElseIf _wizardData.Step2Choice = DataIntegrationWizardStep2Choice.CreateDocuments Then
                 If _wizardData.Step1Choice = DataIntegrationWizardStep1Choice.DataAndImages Then
-                    reportName = $"{If(args.IsValidating, "data_and_images_create_validate_added_cities", "data_and_images_create_added_cities")}_{Me.StartTime.ToString("yyyyMMddhhmmss")}.txt"
+                    reportName = $"{If(args.IsValidating, "data_and_images_create_validate_added_cities", "data_and_images_create_added_cities")}_{Me.StartTime.ToString("yyyyMMddHHmmss")}.txt"
                 ElseIf _wizardData.Step1Choice = DataIntegrationWizardStep1Choice.DataOnly Then
-                    reportName = $"{If(args.IsValidating, "data_create_validate_added_cities", "data_create_added_cities")}_{Me.StartTime.ToString("yyyyMMddhhmmss")}.txt"
+                    reportName = $"{If(args.IsValidating, "data_create_validate_added_cities", "data_create_added_cities")}_{Me.StartTime.ToString("yyyyMMddHHmmss")}.txt"
                 End If
             ElseIf _wizardData.Step2Choice = DataIntegrationWizardStep2Choice.UpdateData Then
-                reportName = $"{If(args.IsValidating, "data_update_validate_added_cities", "data_update_added_cities")}_{Me.StartTime.ToString("yyyyMMddhhmmss")}.txt"
+                reportName = $"{If(args.IsValidating, "data_update_validate_added_cities", "data_update_added_cities")}_{Me.StartTime.ToString("yyyyMMddHHmmss")}.txt"
             End If
 
             Dim filePath As String = Path.Combine(Me._wizardData.SharedSettings.OutputFileFolder, reportName)
@@ -477,18 +477,18 @@ Partial Public Class DataIntegrationProcessor
 
             If _wizardData.Step2Choice = DataIntegrationWizardStep2Choice.SkipData Then
                 If _wizardData.Step1Choice = DataIntegrationWizardStep1Choice.DataAndImages Then
-                    reportName = $"data_and_images_analyze_added_instruments_{Me.StartTime.ToString("yyyyMMddhhmmss")}.txt"
+                    reportName = $"data_and_images_analyze_added_instruments_{Me.StartTime.ToString("yyyyMMddHHmmss")}.txt"
                 Else
-                    reportName = $"data_analyze_added_instruments_{Me.StartTime.ToString("yyyyMMddhhmmss")}.txt"
+                    reportName = $"data_analyze_added_instruments_{Me.StartTime.ToString("yyyyMMddHHmmss")}.txt"
                 End If
             ElseIf _wizardData.Step2Choice = DataIntegrationWizardStep2Choice.CreateDocuments Then
                 If _wizardData.Step1Choice = DataIntegrationWizardStep1Choice.DataAndImages Then
-                    reportName = $"{If(args.IsValidating, "data_and_images_create_validate_added_instruments", "data_and_images_create_added_instruments")}_{Me.StartTime.ToString("yyyyMMddhhmmss")}.txt"
+                    reportName = $"{If(args.IsValidating, "data_and_images_create_validate_added_instruments", "data_and_images_create_added_instruments")}_{Me.StartTime.ToString("yyyyMMddHHmmss")}.txt"
                 ElseIf _wizardData.Step1Choice = DataIntegrationWizardStep1Choice.DataOnly Then
-                    reportName = $"{If(args.IsValidating, "data_create_validate_added_instruments", "data_create_added_instruments")}_{Me.StartTime.ToString("yyyyMMddhhmmss")}.txt"
+                    reportName = $"{If(args.IsValidating, "data_create_validate_added_instruments", "data_create_added_instruments")}_{Me.StartTime.ToString("yyyyMMddHHmmss")}.txt"
                 End If
             ElseIf _wizardData.Step2Choice = DataIntegrationWizardStep2Choice.UpdateData Then
-                reportName = $"{If(args.IsValidating, "data_update_validate_added_instruments", "data_update_added_instruments")}_{Me.StartTime.ToString("yyyyMMddhhmmss")}.txt"
+                reportName = $"{If(args.IsValidating, "data_update_validate_added_instruments", "data_update_added_instruments")}_{Me.StartTime.ToString("yyyyMMddHHmmss")}.txt"
             End If
 
             Dim filePath As String = Path.Combine(Me._wizardData.SharedSettings.OutputFileFolder, reportName)

@@ -582,7 +582,7 @@ Partial Public Class DataIntegrationProcessor
                     ' The file name is built from StartTime, so every invalid name found in one
                     ' run is appended to the same file. AppendAllLines creates the file when it
                     ' does not exist yet.
-                    Dim outputFile = $"images_analyze_invalid_file_formats_{StartTime.ToString("yyyyMMddhhmmss")}.txt"
+                    Dim outputFile = $"images_analyze_invalid_file_formats_{StartTime.ToString("yyyyMMddHHmmss")}.txt"
                     Dim outputPath = Path.Combine(_wizardData.SharedSettings.OutputFileFolder, outputFile)
                     Dim messageLines As New List(Of String)
                     messageLines.Add(fileInfo.Name)

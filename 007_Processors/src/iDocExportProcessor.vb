@@ -576,7 +576,7 @@ Public Class iDocExportProcessor
 
 			Try
 				WriteToDebugLog("Creating Zip File for FTP", criteria.DebugMode)
-				Dim zipFileName As String = String.Format("{0}Export_{1}_{2}.zip", criteria.SubsetToExport, CurrentDateTime.Date.ToString("yyyyMMdd"), CurrentDateTime.ToString("hhmmss"))
+				Dim zipFileName As String = String.Format("{0}Export_{1}_{2}.zip", criteria.SubsetToExport, CurrentDateTime.Date.ToString("yyyyMMdd"), CurrentDateTime.ToString("HHmmss"))
 				Dim zipFileLocation As String = Path.Combine(criteria.BaseExportFolder, zipFileName)
 
 				Using zip As New ZipFile
