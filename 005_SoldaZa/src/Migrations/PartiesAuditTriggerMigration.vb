@@ -119,9 +119,9 @@ declare @bit int ,
 		ELSE
 			BEGIN
 				if @Type = 1 OR @Type = 2
-					select @identifyingFieldSql = ', (SELECT DISTINCT ' + @IdentifyingFieldColumn + ' FROM #ins i JOIN ' + @IdentifyingFieldForeignKeyTable + ' ON ' + 'i.' + @IdentifyingFieldForeignKey + ' = ' + @IdentifyingFieldForeignKeyTable + '.' + @IdentifyingFieldForeignKeyColumn + ')'
+					select @identifyingFieldSql = ', (SELECT DISTINCT ' + @IdentifyingFieldForeignKeyTable + '.' + @IdentifyingFieldColumn + ' FROM ' + @IdentifyingFieldForeignKeyTable + ' WHERE ' + 'i.' + @IdentifyingFieldForeignKey + ' = ' + @IdentifyingFieldForeignKeyTable + '.' + @IdentifyingFieldForeignKeyColumn + ')'
 				else 
-					select @identifyingFieldSql = ', (SELECT DISTINCT ' + @IdentifyingFieldColumn + ' FROM #del d JOIN ' + @IdentifyingFieldForeignKeyTable + ' ON ' + 'd.' + @IdentifyingFieldForeignKey + ' = ' + @IdentifyingFieldForeignKeyTable + '.' + @IdentifyingFieldForeignKeyColumn  + ')'
+					select @identifyingFieldSql = ', (SELECT DISTINCT ' + @IdentifyingFieldForeignKeyTable + '.' + @IdentifyingFieldColumn + ' FROM ' + @IdentifyingFieldForeignKeyTable + ' WHERE ' + 'd.' + @IdentifyingFieldForeignKey + ' = ' + @IdentifyingFieldForeignKeyTable + '.' + @IdentifyingFieldForeignKeyColumn  + ')'
 			END
 		
 		-- Get primary key columns for full outer join
@@ -168,7 +168,7 @@ declare @bit int ,
 				select @sql = @sql + 	',convert(varchar(Max),i.' + @fieldname + ')'
 				select @sql = @sql + 	@identifyingFieldSql				
 				select @sql = @sql + 	',''' + @UpdateDate + ''''
-				select @sql = @sql + 	',''' + @UserName + ''''
+				select @sql = @sql + 	',''' + replace(@UserName, '''', '''''') + ''''
 				select @sql = @sql + 	' from #ins i full outer join #del d'
 				select @sql = @sql + 	@PKCols
 							select @sql =
@@ -264,9 +264,9 @@ declare @bit int ,
 		ELSE
 			BEGIN
 				if @Type = 1 OR @Type = 2
-					select @identifyingFieldSql = ', (SELECT ' + @IdentifyingFieldColumn + ' FROM #ins i JOIN ' + @IdentifyingFieldForeignKeyTable + ' ON ' + 'i.' + @IdentifyingFieldForeignKey + ' = ' + @IdentifyingFieldForeignKeyTable + '.' + @IdentifyingFieldForeignKeyColumn + ')'
+					select @identifyingFieldSql = ', (SELECT ' + @IdentifyingFieldForeignKeyTable + '.' + @IdentifyingFieldColumn + ' FROM ' + @IdentifyingFieldForeignKeyTable + ' WHERE ' + 'i.' + @IdentifyingFieldForeignKey + ' = ' + @IdentifyingFieldForeignKeyTable + '.' + @IdentifyingFieldForeignKeyColumn + ')'
 				else 
-					select @identifyingFieldSql = ', (SELECT ' + @IdentifyingFieldColumn + ' FROM #del d JOIN ' + @IdentifyingFieldForeignKeyTable + ' ON ' + 'd.' + @IdentifyingFieldForeignKey + ' = ' + @IdentifyingFieldForeignKeyTable + '.' + @IdentifyingFieldForeignKeyColumn  + ')'
+					select @identifyingFieldSql = ', (SELECT ' + @IdentifyingFieldForeignKeyTable + '.' + @IdentifyingFieldColumn + ' FROM ' + @IdentifyingFieldForeignKeyTable + ' WHERE ' + 'd.' + @IdentifyingFieldForeignKey + ' = ' + @IdentifyingFieldForeignKeyTable + '.' + @IdentifyingFieldForeignKeyColumn  + ')'
 			END
 		
 		-- Get primary key columns for full outer join
@@ -313,7 +313,7 @@ declare @bit int ,
 				select @sql = @sql + 	',convert(varchar(Max),i.' + @fieldname + ')'
 				select @sql = @sql + 	@identifyingFieldSql				
 				select @sql = @sql + 	',''' + @UpdateDate + ''''
-				select @sql = @sql + 	',''' + @UserName + ''''
+				select @sql = @sql + 	',''' + replace(@UserName, '''', '''''') + ''''
 				select @sql = @sql + 	' from #ins i full outer join #del d'
 				select @sql = @sql + 	@PKCols
 							select @sql =
