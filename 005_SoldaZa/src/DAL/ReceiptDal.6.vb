@@ -14,7 +14,7 @@ Partial Public Class ReceiptDal
     <ExcludeFromCodeCoverage(ExcludeFromCodeCoverageReasons.LinqToEntity)>
     Public Function GetAdjustmentTypeIdByName(adjustmentType As String) As Integer?
         Using docuProContext = New DocuProDataContext(_connectionString)
-            Return (From adjustmentTypeEntity In docuProContext.ReceiptAdjustmentTypeEntities Where adjustmentTypeEntity.Name = adjustmentType Select adjustmentTypeEntity.ReceiptAdjustmentTypeID).SingleOrDefault()
+            Return (From adjustmentTypeEntity In docuProContext.ReceiptAdjustmentTypeEntities Where adjustmentTypeEntity.Name = adjustmentType Select CType(adjustmentTypeEntity.ReceiptAdjustmentTypeID, Integer?)).SingleOrDefault()
         End Using
     End Function
 
