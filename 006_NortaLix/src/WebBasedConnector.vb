@@ -22,11 +22,16 @@ Public Class WebBasedConnector
     Public Overrides Sub Disconnect()
         If _erecordingService IsNot Nothing Then
 
-            _erecordingService.Close()
-            ' Cleanup
-            Dim serviceAsObj = DirectCast(_erecordingService.InnerChannel, IClientChannel)
-            serviceAsObj.Close()
-            serviceAsObj.Dispose()
+            Try
+                _erecordingService.Close()
+                ' Cleanup
+                Dim serviceAsObj = DirectCast(_erecordingService.InnerChannel, IClientChannel)
+                serviceAsObj.Close()
+                serviceAsObj.Dispose()
+            Catch
+                _erecordingService.Abort()
+                Throw
+            End Try
         End If
     End Sub
 

@@ -23,6 +23,7 @@ Public MustInherit Class DocumentAPIServiceConnector
 
     Public Overridable Sub Connect()
 
+        If DocuProServer IsNot Nothing Then DocuProServer.Abort()
         DocuProServer = Nothing
 
         If IsManuallyConfigured Then
@@ -42,8 +43,14 @@ Public MustInherit Class DocumentAPIServiceConnector
 
     Public Overridable Sub Disconnect()
 
-        DocuProServer.InnerChannel.Close()
-        DocuProServer.InnerChannel.Dispose()
+        Try
+            DocuProServer.InnerChannel.Close()
+        Catch
+            DocuProServer.InnerChannel.Abort()
+            Throw
+        Finally
+            DocuProServer.InnerChannel.Dispose()
+        End Try
 
     End Sub
 

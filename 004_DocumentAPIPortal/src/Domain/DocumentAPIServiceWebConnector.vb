@@ -32,12 +32,17 @@ Public Class DocumentAPIServiceWebConnector
 
         If _documentWebAPIService Is Nothing Then Return
 
-        _documentWebAPIService.Close()
+        Try
+            _documentWebAPIService.Close()
 
-        Dim channe As System.ServiceModel.IClientChannel = _documentWebAPIService.InnerChannel
+            Dim channe As System.ServiceModel.IClientChannel = _documentWebAPIService.InnerChannel
 
-        channe.Close()
-        channe.Dispose()
+            channe.Close()
+            channe.Dispose()
+        Catch
+            _documentWebAPIService.Abort()
+            Throw
+        End Try
 
 
     End Sub
