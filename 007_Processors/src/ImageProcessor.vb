@@ -79,7 +79,7 @@ Public Class ImageProcessor
         Dim fi As New FileInfo(filePath)
         Dim enc As New TiffEncoder()
 
-        enc.Compression = CType(2, TiffCompression)
+        enc.Compression = TiffCompression.Group4FaxEncoding
 
         ' These two lines of code remove a meaningless tag from TIFF headers that interferes with auto file type detection
         enc.TiffTags = New TiffTagCollection()
@@ -410,7 +410,7 @@ Public Class ImageProcessor
                                             .Burn() 'burn all the annotations into the image plus additional annotations to replace
                                         Next
 
-                                        .Save(uniqueOutputFullPath, New TiffEncoder(CType(2, TiffCompression)))
+                                        .Save(uniqueOutputFullPath, New TiffEncoder(TiffCompression.Group4FaxEncoding))
                                         .Images.Dispose()
                                     End With
                                 End Using
