@@ -279,14 +279,14 @@ Public Class ImageProcessor
                             For i As Integer = 0 To imageCount - 1
                                 ' Tag 700 is loaded as XMP and takes priority over the Wang tag
                                 ' when a frame has both.
-                                Dim tyleraTag = tiffFile.Images(i).Tags.LookupTag(CType(700, TiffTagID))
+                                Dim xmpTag = tiffFile.Images(i).Tags.LookupTag(CType(700, TiffTagID))
                                 Dim wangTag = tiffFile.Images(i).Tags.LookupTag(TiffTagID.WangAnnotation)
 
-                                If tyleraTag IsNot Nothing Then
+                                If xmpTag IsNot Nothing Then
                                     Dim layer = New LayerAnnotation()
                                     annotateViewer.Annotations.Layers.Add(layer)
                                     annotateViewer.Annotations.CurrentLayer = layer
-                                    annotateViewer.Annotations.Load(tyleraTag.Data, layer, AnnotationDataFormat.Xmp)
+                                    annotateViewer.Annotations.Load(xmpTag.Data, layer, AnnotationDataFormat.Xmp)
                                 ElseIf wangTag IsNot Nothing Then
                                     Dim layer = New LayerAnnotation()
                                     annotateViewer.Annotations.Layers.Add(layer)
