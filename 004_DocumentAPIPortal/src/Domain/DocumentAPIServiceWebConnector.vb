@@ -35,10 +35,10 @@ Public Class DocumentAPIServiceWebConnector
         Try
             _documentWebAPIService.Close()
 
-            Dim channe As System.ServiceModel.IClientChannel = _documentWebAPIService.InnerChannel
+            Dim channel As System.ServiceModel.IClientChannel = _documentWebAPIService.InnerChannel
 
-            channe.Close()
-            channe.Dispose()
+            channel.Close()
+            channel.Dispose()
         Catch
             _documentWebAPIService.Abort()
             Throw
