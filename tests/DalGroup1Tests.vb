@@ -8,7 +8,7 @@ Imports Xunit
 
 ''' <summary>
 ''' The first group of DALs (accounts, auditing, book vault, collateral, custom fields, document
-''' classes) and two DALs of issue 14 (departments, book types), each job through the DAL as the processors
+''' classes) and the departments and book types DALs, each job through the DAL as the processors
 ''' call it, on in-memory stores of this class's own. Business registrations, checkouts, dashboards and the
 ''' products database are tested through their processors (ProcessorsGroup4Tests).
 ''' </summary>

@@ -88,7 +88,7 @@ Namespace Data.Mapping
             Me.Property(Function(t) t.SourceTypeID).HasColumnName("SourceTypeID")
             Me.Property(Function(t) t.ReturnMethodID).HasColumnName("ReturnMethodID")
             Me.Property(Function(t) t.Password).HasColumnName("Password")
-            'Added to fix Issue 8352 - when this was not mapped properly we saw an error converting SelectionName to Unicode
+            'When this was not mapped properly we saw an error converting SelectionName to Unicode
             Me.Property(Function(t) t.SelectionName).
                 HasColumnName("SelectionName").
                 IsUnicode(False).
