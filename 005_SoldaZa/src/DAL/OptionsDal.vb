@@ -34,17 +34,7 @@ Public Class OptionsDal
                 newOption.Workstation = criteria.WorkstationName
             End If
 
-            ' When a key is given, the value is turned into UTF-8 bytes, then Base64, then
-            ' encrypted, so a reader must decrypt, Base64-decode and then UTF-8-decode, in that
-            ' order.
-            If Not String.IsNullOrWhiteSpace(criteria.EncryptionKey) Then
-                Dim toSave = System.Text.Encoding.UTF8.GetBytes(criteria.OptionValue)
-                Dim dataAsBase64 = Convert.ToBase64String(toSave)
-                Dim sec = New Security
-                newOption.OptionValue = sec.Encrypt(dataAsBase64, criteria.EncryptionKey)
-            Else
-                newOption.OptionValue = criteria.OptionValue
-            End If
+            newOption.OptionValue = _StoredOptionValue(criteria)
 
             newOption.OptionKey = criteria.OptionKey
             ctx.OptionEntities.Add(newOption)
@@ -138,17 +128,25 @@ Public Class OptionsDal
             ' As above, more than one match throws; no match leaves the table untouched.
             Dim entity = query.SingleOrDefault()
             If entity IsNot Nothing Then
-                If Not String.IsNullOrWhiteSpace(criteria.EncryptionKey) Then
-                    Dim toSave = System.Text.Encoding.UTF8.GetBytes(criteria.OptionValue)
-                    Dim dataAsBase64 = Convert.ToBase64String(toSave)
-                    Dim sec = New Security
-                    entity.OptionValue = sec.Encrypt(dataAsBase64, criteria.EncryptionKey)
-                Else
-                    entity.OptionValue = criteria.OptionValue
-                End If
+                entity.OptionValue = _StoredOptionValue(criteria)
                 ctx.SaveChanges()
             End If
         End Using
     End Sub
+
+    ''' <summary>
+    ''' The value as it is stored. When a key is given, the value is turned into UTF-8 bytes, then
+    ''' Base64, then encrypted, so a reader must decrypt, Base64-decode and then UTF-8-decode, in
+    ''' that order.
+    ''' </summary>
+    Private Shared Function _StoredOptionValue(ByVal criteria As OptionCriteria) As String
+        If Not String.IsNullOrWhiteSpace(criteria.EncryptionKey) Then
+            Dim toSave = System.Text.Encoding.UTF8.GetBytes(criteria.OptionValue)
+            Dim dataAsBase64 = Convert.ToBase64String(toSave)
+            Dim sec = New Security
+            Return sec.Encrypt(dataAsBase64, criteria.EncryptionKey)
+        End If
+        Return criteria.OptionValue
+    End Function
 End Class
 End Namespace
