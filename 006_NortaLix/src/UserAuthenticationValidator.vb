@@ -2,8 +2,8 @@ Imports System.IdentityModel.Selectors
 Public Class UserAuthenticationValidator
     Inherits UserNamePasswordValidator
 
-    <System.ThreadStatic()> Private Shared _userName As String = String.Empty
-    <System.ThreadStatic()> Private Shared _password As String = String.Empty
+    <System.ThreadStatic()> Private Shared _userName As String
+    <System.ThreadStatic()> Private Shared _password As String
 
 
     Public Shared ReadOnly Property UserName() As String

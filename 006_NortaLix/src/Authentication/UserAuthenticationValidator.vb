@@ -8,8 +8,8 @@ Namespace Authentication
 
 #Region "Member Variables."
 
-    <ThreadStatic()> Private Shared _userName As String = String.Empty
-    <ThreadStatic()> Private Shared _password As String = String.Empty
+    <ThreadStatic()> Private Shared _userName As String
+    <ThreadStatic()> Private Shared _password As String
 
 #End Region
 
