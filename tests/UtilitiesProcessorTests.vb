@@ -388,6 +388,16 @@ Public Class UtilitiesProcessorTests
         export.WriteToDebugLog("I3 debug line", True)
         Assert.Contains("I3 debug line", File.ReadAllText(Path.Combine(folder, "DebugLog.txt")))
         export.WriteEventLog("I3 event", EventLogEntryType.Information, True)
+        ' With debug mode on (as an export with DebugMode sets it), a debug log that cannot be written (a folder
+        ' stands in its place) is reported, once.
+        GetType(iDocExportProcessor).GetField("_debugMode", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).SetValue(export, True)
+        File.Delete(Path.Combine(folder, "DebugLog.txt"))
+        Directory.CreateDirectory(Path.Combine(folder, "DebugLog.txt"))
+        Try
+            export.WriteToDebugLog("I3 unwritable", True)
+        Finally
+            Directory.Delete(Path.Combine(folder, "DebugLog.txt"))
+        End Try
     End Sub
 
 #End Region

@@ -415,8 +415,9 @@ Public Class iDocExportProcessor
 
 			End If
 		Catch ex As Exception
-			' If the debug log cannot be written, the error goes to the event log with logging
-			' forced on.
+			' If the debug log cannot be written, debug logging is off until the next export sets
+			' it again, and the error goes to the event log with logging forced on.
+			_debugMode = False
 			WriteEventLog(String.Format("Error: {0}", ex.ToString), EventLogEntryType.Error, True)
 		End Try
 	End Sub
@@ -590,10 +591,10 @@ Public Class iDocExportProcessor
 					' are listed, so it is not added to itself.
 					zip.AddDirectory(criteria.BaseExportFolder, String.Empty)
 
-					' 65535 is the most entries a zip can hold without Zip64. Zip64 is only turned
-					' on past that count, so smaller archives stay readable by tools without Zip64
-					' support.
-					If zip.Entries.Count > 65535 Then
+					' 65535 entries or 4 GB of files is the most a zip can hold without Zip64. Zip64
+					' is only turned on past either, so smaller archives stay readable by tools
+					' without Zip64 support.
+					If zip.Entries.Count > 65535 OrElse directory.EnumerateFiles("*", SearchOption.AllDirectories).Sum(Function(fileInfo) fileInfo.Length) >= UInteger.MaxValue Then
 						zip.UseZip64WhenSaving = Ionic.Zip.Zip64Option.AsNecessary
 					Else
 						zip.UseZip64WhenSaving = Ionic.Zip.Zip64Option.Never
