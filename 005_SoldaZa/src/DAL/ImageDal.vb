@@ -130,10 +130,10 @@ Public Class ImageDal
                     ' Attempt to commit the transaction
                     dbContextTransaction.Commit()
                 Catch ex As Exception
-                    ' The exception is not rethrown, so the caller sees only a False result, and
-                    ' the image insert is undone.
+                    ' The image insert is undone and the exception goes on to the caller.
                     dbContextTransaction.Rollback()
                     toReturn = False
+                    Throw
                 End Try
 
             End Using
