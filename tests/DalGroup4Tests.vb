@@ -124,6 +124,7 @@ Public Class DalGroup4Tests
 
         Assert.Equal({"FRONT"}, dal.GetCashDrawers(New CashDrawerCriteria).Select(Function(d) d.Name))
         Assert.Equal({"BACK", "FRONT"}, dal.GetCashDrawers(New CashDrawerCriteria With {.IncludeInactive = True}).Select(Function(d) d.Name))
+        Assert.Equal({"FRONT"}, dal.GetCashDrawers(New CashDrawerCriteria With {.IncludeInactive = True, .WorkstationFilter = "WS-CD"}).Select(Function(d) d.Name))
         Assert.Equal({drawer.CashDrawerId}, dal.GetCashDrawersForSelection(New CashDrawerCriteria With {.IncludeInactive = True, .WorkstationFilter = "WS-CD"}).Select(Function(d) d.Value))
 
         drawer.Name = "FRONT 2"

@@ -61,7 +61,7 @@ Partial Public Class ReceiptDal
                 results = results.Where(Function(result) result.IsActive)
             End If
             If Not String.IsNullOrWhiteSpace(criteria.WorkstationFilter) Then
-                results = results.Where(Function(result) Not result.Workstation = criteria.WorkstationFilter)
+                results = results.Where(Function(result) result.Workstation = criteria.WorkstationFilter)
             End If
             ' The list is built inside the Using because the context is disposed at its end.
             Return results.ToList()
