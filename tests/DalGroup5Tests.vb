@@ -306,6 +306,10 @@ Public Class DalGroup5Tests
         Dim result = DirectCast(_Call(dal, "_FormatPT55Legal", legals, args), PT55LegalResult)
         Assert.Equal("Lot 5 Blk 2 City of Fargo".PadRight(55), result.MainLegalDescription)
         Assert.Equal({longText, "Lot 7"}, result.AdditionalLegalDescriptions.Select(Function(item) item.LegalDescription))
+        ' A line without a space is cut at its 55th character.
+        Dim unbroken = New LegalEntity With {.SortOrder = 1, .Legal = New String("X"c, 60)}
+        result = DirectCast(_Call(dal, "_FormatPT55Legal", New List(Of LegalEntity) From {unbroken}, New PT55ReportArgs With {.LegalFormat = "[legal]", .LegalLabel = ""}), PT55LegalResult)
+        Assert.Equal(New String("X"c, 55) & "XXXXX".PadRight(55), result.MainLegalDescription)
 
         rows = DirectCast(_Call(dal, "_LoadPT55Parties", rows), List(Of PT55IntermediaryResult))
         Dim row1 = rows.Single(Function(row) row.DocumentId = doc.DocumentId)

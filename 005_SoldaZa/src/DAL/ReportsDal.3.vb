@@ -46,7 +46,9 @@ Partial Public Class ReportsDal
                     If lgd.Length >= 55 Then
                         Dim temp As String = lgd.Substring(0, 55)
                         Dim temp1 As String = lgd.Substring(temp.Length, lgd.Length - temp.Length)
-                        newDesc = temp.Substring(0, temp.LastIndexOf(" ", StringComparison.Ordinal))
+                        ' A window without a space is cut at its full 55 characters.
+                        Dim lastSpace As Integer = temp.LastIndexOf(" ", StringComparison.Ordinal)
+                        newDesc = temp.Substring(0, If(lastSpace < 0, temp.Length, lastSpace))
                         temp = Trim(temp.Substring(newDesc.Length, temp.Length - newDesc.Length)) & temp1
                         lgd = temp
                         newDesc = newDesc.PadRight(55, " "c)
