@@ -146,6 +146,10 @@ Public Class DocumentDalTests
         Dim dates = dal.GetDocumentsByDateDepartment(New Date(2026, 2, 2), New Date(2026, 2, 28), New List(Of Integer))
         Assert.DoesNotContain(dates, Function(d) d.RecordDateTime = New Date(2026, 2, 1))
         Assert.True(dal.GetEarliestDocumentRecordedDate() <= New Date(2026, 2, 1))
+        ' A store without recorded documents, such as a fresh install, gives today.
+        Const freshStore As String = "Data Source=in-process;IsTransient=false;InstanceId=DocumentDalTests-fresh"
+        TestStore.Create(New DocuProDataContext(freshStore))
+        Assert.Equal(Date.Today, New DocumentDal(freshStore).GetEarliestDocumentRecordedDate())
         Assert.Contains(dal.GetRecordingYearsForSelection(), Function(y) y.Value = 2026)
     End Sub
 

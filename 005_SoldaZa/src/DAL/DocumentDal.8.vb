@@ -44,8 +44,8 @@ Partial Public Class DocumentDal
 
     Public Function GetEarliestDocumentRecordedDate() As DateTime
         Using context = New Data.DocuProDataContext(_connectionString)
-            ' If no document has a recorded date, Min yields Nothing and .Value throws.
-            Return context.DocumentEntities.Min(Function(document) document.DateRecorded).Value
+            ' If no document has a recorded date yet, Min yields Nothing and today is given.
+            Return context.DocumentEntities.Min(Function(document) document.DateRecorded).GetValueOrDefault(DateTime.Today)
         End Using
     End Function
 
