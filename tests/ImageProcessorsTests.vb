@@ -142,7 +142,7 @@ Public Class ImageProcessorsTests
     <Fact>
     Public Sub BookVaultExportCopiesEachLevelsImagesOnceWithProgress()
         Dim processor As New BookVaultProcessor(ConnectionString)
-        Dim deeds As New BookVaultEntity With {.Name = "Deeds", .ParentID = 424242, .Active = True, .Restricted = False}
+        Dim deeds As New BookVaultEntity With {.Name = "Deeds:1900", .ParentID = 424242, .Active = True, .Restricted = False}
         processor.SaveVault(deeds)
         Dim book As New BookVaultEntity With {.Name = "Book 7", .ParentID = deeds.BookVaultID, .Active = True, .Restricted = False}
         processor.SaveVault(book)
@@ -152,6 +152,7 @@ Public Class ImageProcessorsTests
         For Each entry In {New With {.Name = "Page A1", .Parent = volume}, New With {.Name = "Page A2", .Parent = volume}, New With {.Name = "Page B:2", .Parent = book}}
             Dim vault As New BookVaultEntity With {.Name = entry.Name, .ParentID = entry.Parent.BookVaultID, .Active = True, .Restricted = False}
             processor.SaveVault(vault)
+            pages.Add(vault)
             Dim fileName As String = entry.Name.Replace(" ", "") & ".tif"
             processor.SaveImage(New BookVaultImageEntity With {.BookVaultID = vault.BookVaultID, .PageNumber = 1, .RelativePath = "b7", .FileName = fileName})
             Directory.CreateDirectory(Path.Combine(_resourcePath.Value, "Images", "b7"))
@@ -166,12 +167,16 @@ Public Class ImageProcessorsTests
         Assert.True(export.Wait(60000), "The export did not end.")
         DocuProCommonModule.DocuProEventAggregator.GetEvent(Of BookVaultExportProgressChanged)().Unsubscribe(onProgress)
 
-        Dim bookFolder As String = Path.Combine(exportFolder, "book_vault", "Deeds", "Book 7")
+        Dim bookFolder As String = Path.Combine(exportFolder, "book_vault", "Deeds_1900", "Book 7")
         Assert.Equal("Page B:2", File.ReadAllText(Path.Combine(bookFolder, "Page B_2.tif")))
         Assert.Equal("Page A2", File.ReadAllText(Path.Combine(bookFolder, "Volume A", "Page A2.tif")))
         Assert.Equal({"Page A1.tif", "Page A2.tif", "Page B_2.tif"}, Directory.GetFiles(bookFolder, "*", SearchOption.AllDirectories).Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f))
         Assert.Equal(3, progress.Count)
         Assert.Equal(3, processor.GetExportMax(New ExportBookVaultArgs With {.BookVaultId = book.BookVaultID}))
+
+        ' A vault without children, exported alone, gets its folder under its ancestors', all named safely.
+        Assert.True(Threading.Tasks.Task.Run(Sub() processor.ExportBookVault(New ExportBookVaultArgs With {.BookVaultId = pages(2).BookVaultID, .ExportPath = exportFolder})).Wait(60000))
+        Assert.Equal("Page B:2", File.ReadAllText(Path.Combine(bookFolder, "Page B_2", "Page B_2.tif")))
     End Sub
 
 #End Region

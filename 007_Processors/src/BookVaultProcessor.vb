@@ -146,7 +146,7 @@ Public Class BookVaultProcessor
                 topDirectory = Path.Combine(args.ExportPath, parentPath, vault.Name.ReplaceInvalidWindowsCharacters("_"))
                 Directory.CreateDirectory(topDirectory)
             Else
-                topDirectory = Path.Combine(args.ExportPath, parentPath, vault.Name)
+                topDirectory = Path.Combine(args.ExportPath, parentPath, vault.Name.ReplaceInvalidWindowsCharacters("_"))
                 If Not Directory.Exists(topDirectory) Then
                     Directory.CreateDirectory(topDirectory)
                 End If
@@ -268,7 +268,7 @@ Public Class BookVaultProcessor
                 Exit Do
             End If
             nextParentId = parent.ParentID
-            parentPath = Path.Combine(parent.Name, parentPath)
+            parentPath = Path.Combine(parent.Name.ReplaceInvalidWindowsCharacters("_"), parentPath)
         Loop
 
         Return parentPath
