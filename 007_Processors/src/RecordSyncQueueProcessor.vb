@@ -266,7 +266,7 @@ Public Class RecordSyncQueueProcessor
             WriteEventLog("Done adding documents to queue...", EventLogEntryType.Information, iDocExportCriteria.EnableLogging)
         End If
 
-        Dim removals = _recordSyncQueueDal.Value.GetRemovalsForiDocSync(iDocExportCriteria.LastSyncDateTime.Value)
+        Dim removals = _recordSyncQueueDal.Value.GetRemovalsForiDocSync(iDocExportCriteria.LastSyncDateTime)
         If removals IsNot Nothing AndAlso removals.Any() Then
             Try
                 WriteEventLog("Adding removals to queue...", EventLogEntryType.Information, iDocExportCriteria.EnableLogging)
