@@ -114,6 +114,16 @@ Public Class NotificationServerTests
     End Sub
 
     <Fact>
+    Public Sub ASecondClientHostOnTheSameAddressLogsWhyItCannotStart()
+        Dim log As New List(Of String)
+        Dim onLog As LogMessageObserver.NewLogEntryEventHandler = Sub(o, e) log.Add(e.Value.Message)
+        AddHandler LogMessageObserver.NewLogEntry, onLog
+        Dim secondClient As New NotificationConnectionManager()
+        RemoveHandler LogMessageObserver.NewLogEntry, onLog
+        Assert.Contains(log, Function(message) message.StartsWith("Unable to start the Client Notification Service on IP : " & ClientAddress))
+    End Sub
+
+    <Fact>
     Public Sub NotifyReachesTheRegisteredClientOnceAsItsTypesEvent()
         modMain.RegisterWithBrateNoServerNotification()
         Settle()

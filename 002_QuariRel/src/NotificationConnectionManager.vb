@@ -35,6 +35,8 @@ Public Class NotificationConnectionManager
     ''' stops retrying once it exceeds 3.
     ''' </summary>
     Private _reconnectAttempts As Integer = 0
+    ''' <summary>The reconnection timer's handler that the last RegisterClient call attached.</summary>
+    Private _reconnectionAttemptHandler As ElapsedEventHandler
 
 #End Region
 
@@ -60,7 +62,9 @@ Public Class NotificationConnectionManager
             AddHandler NotificationEventManager.BroadcastReceived, AddressOf receiveBroadcast
             ' The reconnection timer retries with the same address and port, every 10 seconds on a
             ' thread-pool thread while the timer is started.
-            AddHandler _rconnectionAttemptTimer.Elapsed, Sub(sender As Object, e As ElapsedEventArgs) RegisterClient(ipAddress, portNumber)
+            RemoveHandler _rconnectionAttemptTimer.Elapsed, _reconnectionAttemptHandler
+            _reconnectionAttemptHandler = Sub(sender As Object, e As ElapsedEventArgs) RegisterClient(ipAddress, portNumber)
+            AddHandler _rconnectionAttemptTimer.Elapsed, _reconnectionAttemptHandler
 
             ' CInt throws on a non-numeric port, and the general Catch below only logs it.
             _serverAddress = Utilities.Networking.IPNetworking.ResolveTCPServer(ipAddress, CInt(portNumber))
@@ -144,7 +148,7 @@ Public Class NotificationConnectionManager
     ''' </summary>
     Private Sub StartHost()
 
-        ' Failures are swallowed; after more than 3 attempts the reconnection timer is stopped and
+        ' Failures are logged; after more than 3 attempts the reconnection timer is stopped and
         ' the attempt count cleared.
         Try
             'Resolve the current address of this service into an IP address so we can try to use it
@@ -163,6 +167,7 @@ Public Class NotificationConnectionManager
             NotificationLogManager.LogEvent("Successfully started the Client Notification Service on IP : {0}", _hostAddress)
         Catch ex As Exception
             'If there is any errors than just log it for now
+            NotificationLogManager.LogEvent("Unable to start the Client Notification Service on IP : {0}. Error: {1}", _hostAddress, ex.Message)
             If _reconnectAttempts > 3 Then
                 NotificationLogManager.LogEvent("Attempts to host the Notify service have been stopped, use the manual start process. Error: {0}", ex.Message)
                 stopReconnectionProcess()
