@@ -63,6 +63,15 @@ Public Class MigrationsTests
         Assert.Equal([Enum].GetValues(GetType(DocuProCommon.Enums.MaritalStatus)).Length, inserts.Count)
     End Sub
 
+    ''' <summary>Down deletes the FieldOptions rows that Up inserts, so Up can run again.</summary>
+    <Fact>
+    Public Sub Release2017Point2DownDeletesTheFieldOptionsUpInserts()
+        Dim migration = _migrations.Single(Function(m) m.GetType().Name = "Release2017Point2Migration")
+        migration.Down()
+        Dim operations = CType(GetType(DbMigration).GetProperty("Operations", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(migration), IEnumerable(Of MigrationOperation))
+        Assert.Contains("DELETE FROM [dbo].[FieldOptions] WHERE [FormID] = 1 AND [FieldID] IN (23, 24, 25)", operations.OfType(Of SqlOperation)().Select(Function(o) o.Sql))
+    End Sub
+
     ''' <summary>
     ''' An option added or set with an encryption key is stored as the encrypted Base64 of its UTF-8
     ''' text, so a reader decrypts and then Base64-decodes it.

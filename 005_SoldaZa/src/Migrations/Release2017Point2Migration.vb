@@ -159,7 +159,7 @@ Public NotInheritable Class Release2017Point2Migration
         AddForeignKey("dbo.Customers", "SourceTypeID", "dbo.Sources", "SourceID")
         ' These inserts have no column list, so the values bind by position to the current column
         ' order of FieldOptions. They also use fixed IDs 23 to 25, so the insert fails if those
-        ' IDs are already taken.
+        ' IDs are already taken; Down deletes them.
         Sql("INSERT INTO [dbo].[FieldOptions] VALUES (23, 1, 'Source', 1, 23)")
         Sql("INSERT INTO [dbo].[FieldOptions] VALUES (24, 1, 'Return Method', 1, 24)")
         Sql("INSERT INTO [dbo].[FieldOptions] VALUES (25, 1, 'Received From', 1, 25)")
@@ -217,6 +217,7 @@ Public NotInheritable Class Release2017Point2Migration
         DropColumn("dbo.Customers", "SourceTypeID")
         DropColumn("dbo.Customers", "ReturnMethodID")
         Sql($"DELETE FROM [dbo].[Keys] WHERE [KeyId] = 'bv_edit_images'")
+        Sql("DELETE FROM [dbo].[FieldOptions] WHERE [FormID] = 1 AND [FieldID] IN (23, 24, 25)")
     End Sub
 
     Private Function _GetCapitalizationOptionsSql() As String
