@@ -83,14 +83,22 @@ Public Class DocumentProcessor
         ' The XMP packet is read from the raw file bytes before the image is decoded. An empty
         ' result means there are no annotations, and the page is returned as a plain copy.
         Dim xmpData = _GetXMPDataFromImage(fullPathToImage)
-        Dim currentBitmap As Image = Image.FromFile(fullPathToImage)
-        If Not String.IsNullOrWhiteSpace(xmpData) Then
-            'Burn the annotations if there were any.
-            currentBitmap = _BurnAnnotations(New Bitmap(currentBitmap), xmpData)
-        End If
-        ' A new Bitmap is returned in every case, so the caller always gets a Bitmap, whether
-        ' or not annotations were burned.
-        Return New Bitmap(currentBitmap)
+        ' The loaded file and the burned copy are released before returning, so the file is not
+        ' held open.
+        Using loadedImage As Image = Image.FromFile(fullPathToImage)
+            Dim currentBitmap As Image = loadedImage
+            If Not String.IsNullOrWhiteSpace(xmpData) Then
+                'Burn the annotations if there were any.
+                Using pageCopy As New Bitmap(loadedImage)
+                    currentBitmap = _BurnAnnotations(pageCopy, xmpData)
+                End Using
+            End If
+            ' A new Bitmap is returned in every case, so the caller always gets a Bitmap, whether
+            ' or not annotations were burned.
+            Using currentBitmap
+                Return New Bitmap(currentBitmap)
+            End Using
+        End Using
     End Function
     <Attributes.ExcludeFromCodeCoverage(ExcludeFromCodeCoverageReasons.AttachedFileHandler)>
     Private Function _BurnAnnotations(bmp As Bitmap, xmp As String) As Bitmap
@@ -150,6 +158,7 @@ Public Class DocumentProcessor
 
         ' Convert the new image to bitonal.
         Dim result = newbitmap.ToBitonal()
+        newbitmap.Dispose()
 
         Return result
     End Function
@@ -457,9 +466,10 @@ Public Class DocumentProcessor
                             Dim resourcePath As String = _optionsDal.Value.GetOptionValue(New OptionCriteria() With {.OptionKey = "resource_path"})
                             Dim combinedPath As String = Path.Combine(resourcePath, "images", image.RelativePath, image.Filename)
                             If File.Exists(combinedPath) Then
-                                Dim bmp As Bitmap = _BurnAnnotationData(combinedPath)
-                                Dim bytes As Byte() = bmp.ToMemoryStream().ToArray()
-                                currentImage.Value = Convert.ToBase64String(bytes)
+                                Using bmp As Bitmap = _BurnAnnotationData(combinedPath)
+                                    Dim bytes As Byte() = bmp.ToMemoryStream().ToArray()
+                                    currentImage.Value = Convert.ToBase64String(bytes)
+                                End Using
                             Else
                                 ' A missing file does not fail the response. The entry's Value
                                 ' carries this message instead of image data.
