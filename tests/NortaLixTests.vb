@@ -100,6 +100,11 @@ Public Class NortaLixTests
         otherCaller.Start()
         otherCaller.Join()
         Assert.True(plugin.CanConnect())
+        ' UserAuthenticated accepts the host's configured user name and password alone.
+        Assert.True(Authentication.UserAuthenticationValidator.UserAuthenticated("portal-user", "portal-secret"))
+        Assert.Throws(Of System.Security.SecurityException)(Function() Authentication.UserAuthenticationValidator.UserAuthenticated("<username>", "<password>"))
+        Assert.True(UserAuthenticationValidator.UserAuthenticated("portal-user", "portal-secret"))
+        Assert.Throws(Of System.Security.SecurityException)(Function() UserAuthenticationValidator.UserAuthenticated("J", "M"))
     End Sub
 
 End Class

@@ -34,7 +34,9 @@ Public Class UserAuthenticationValidator
 
     Public Shared Function UserAuthenticated(ByVal username As String, ByVal password As String) As Boolean
 
-        If (username = "J" AndAlso password = "M") Then
+        ' The accepted user name and password are the host's appSettings; without them every caller is refused.
+        Dim acceptedUserName As String = Configuration.ConfigurationManager.AppSettings("AuthenticatedUserName")
+        If (Not String.IsNullOrEmpty(acceptedUserName) AndAlso username = acceptedUserName AndAlso password = Configuration.ConfigurationManager.AppSettings("AuthenticatedPassword")) Then
             Return True
         Else
             Throw New Security.SecurityException("Access denied.")

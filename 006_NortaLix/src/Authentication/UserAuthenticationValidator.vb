@@ -52,7 +52,9 @@ Namespace Authentication
     ''' <summary>User authentication logic goes in this method.</summary>
     ''' <returns>true if the user is authenticated, otherwise false.</returns>
     Public Shared Function UserAuthenticated(username As String, password As String) As Boolean
-      If username = "<username>" AndAlso password = "<password>" Then
+      ' The accepted user name and password are the host's appSettings; without them every caller is refused.
+      Dim acceptedUserName As String = Configuration.ConfigurationManager.AppSettings("AuthenticatedUserName")
+      If Not String.IsNullOrEmpty(acceptedUserName) AndAlso username = acceptedUserName AndAlso password = Configuration.ConfigurationManager.AppSettings("AuthenticatedPassword") Then
         Return True
       Else
         Throw New SecurityException("Access denied.")
