@@ -34,13 +34,9 @@ Public Class UserAuthenticationValidator
 
     Public Shared Function UserAuthenticated(ByVal username As String, ByVal password As String) As Boolean
 
-        ' The accepted user name and password are the host's appSettings; without them every caller is refused.
-        Dim acceptedUserName As String = Configuration.ConfigurationManager.AppSettings("AuthenticatedUserName")
-        If (Not String.IsNullOrEmpty(acceptedUserName) AndAlso username = acceptedUserName AndAlso password = Configuration.ConfigurationManager.AppSettings("AuthenticatedPassword")) Then
-            Return True
-        Else
-            Throw New Security.SecurityException("Access denied.")
-        End If
+        ' The same check as Authentication.UserAuthenticationValidator: the host's appSettings, every caller
+        ' refused without them.
+        Return Authentication.UserAuthenticationValidator.UserAuthenticated(username, password)
 
     End Function
 End Class
