@@ -132,7 +132,6 @@ Public Class ImageDal
                 Catch ex As Exception
                     ' The image insert is undone and the exception goes on to the caller.
                     dbContextTransaction.Rollback()
-                    toReturn = False
                     Throw
                 End Try
 
