@@ -54,6 +54,7 @@ Public Class NortaLixTests
         Assert.Contains("'Lien'", connector.RetrieveRejectedPackage(rejected))
         Assert.DoesNotContain("Fee=", connector.GetDocumentTypes())
         Assert.Contains("Name=""Deed"" Fee=""15.0""", connector.GetDocumentTypesWithFees())
+        Assert.True(connector.CanConnect())
         connector.Disconnect()
         Assert.ThrowsAny(Of ObjectDisposedException)(Function() connector.GetStatus(recorded))
     End Sub
@@ -90,8 +91,10 @@ Public Class NortaLixTests
     Public Sub CapturedCredentialsGoToTheService()
         Dim validator As New Authentication.UserAuthenticationValidator()
         Dim plugin = ConnectionFactory.Connection("ERecordingPlugin", String.Empty, Domain.SourceType.Plugin)
+        Dim alternate = ConnectionFactory.Connection("ERecordingAlternateService", String.Empty, Domain.SourceType.AlternateService)
         validator.Validate(ERecordingServiceFixture.UserName, "wrong")
         Assert.False(plugin.CanConnect())
+        Assert.False(alternate.CanConnect())
         validator.Validate(ERecordingServiceFixture.UserName, ERecordingServiceFixture.Password)
         Assert.True(plugin.CanConnect())
         Assert.Throws(Of System.Security.SecurityException)(Sub() validator.Validate(ERecordingServiceFixture.UserName, String.Empty))

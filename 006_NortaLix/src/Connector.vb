@@ -122,7 +122,15 @@ Public MustInherit Class AConnector
   End Function
 
   ''' <summary>Checks if we can connect to the plugin.</summary>
+  ''' <remarks>A web service connector holds no plugin client: a call to its service answers, and a refusal gives False.</remarks>
   Public Overridable Function CanConnect() As Boolean
+    If _brateNoServer Is Nothing Then
+      Try
+        Return GetDocumentTypes() IsNot Nothing
+      Catch ex As System.ServiceModel.FaultException
+        Return False
+      End Try
+    End If
     Return _brateNoServer.CanConnect(Authentication.UserAuthenticationValidator.UserName,
                                      Authentication.UserAuthenticationValidator.Password)
   End Function
