@@ -142,7 +142,7 @@ Public Class DocumentProcessor
         ElseIf (Convert.ToDouble(atalasoftVersion) < 7) AndAlso
        (Convert.ToDouble(atalasoftVersion) >= 1) Then
             ' Any version below 1, including the 0 returned when no CreatorTool node exists,
-            ' matches neither branch, and all four XPath strings stay empty.
+            ' matches neither branch: the XPath strings stay empty and no redaction is burned.
             annotationRedactionRoot = "//RectangleAnnotation"
             locationNode = "Data/Location"
             sizeNode = "Data/Size"
@@ -150,7 +150,7 @@ Public Class DocumentProcessor
         End If
         ' All redactions are painted through the same Graphics before it is disposed.
         ' Disposing first would make FillRectangle fail.
-        _BurnRedactions(gr, xmp_xml, annotationRedactionRoot,
+        If annotationRedactionRoot <> String.Empty Then _BurnRedactions(gr, xmp_xml, annotationRedactionRoot,
     locationNode, sizeNode, rotationNode)
 
         gr.Dispose()
